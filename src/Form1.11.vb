@@ -17,7 +17,7 @@ Partial Public Class Form1
     Public Shared ordneranzahl As Double 'Ordneranzahl
     Public Shared dateispeicher As Double 'Quellpfadspeicher
     Public Shared dateispeicher_ As String
-    Public verify_marker() As Long 'Vergleicher
+    Public verify_marker(7) As Long 'Vergleicher
     Public fehler_very As String 'Verifyfehler
     ''' <summary>
     ''' Declared Ansi, so both paths are passed in the system code page.

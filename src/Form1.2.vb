@@ -8,23 +8,44 @@ Partial Public Class Form1
     ''' compare these texts directly. Two entries with identical text would therefore act as the
     ''' same state.
     ''' </summary>
-    Dim status() As String
+    Dim status(7) As String
     Public Shared quellpfad As String
     Public Shared stick As Integer
     ''' <summary>
     ''' Per-slot verify result. It is reset to "0" before verifying, and the slot callers treat "1"
     ''' as a failed verification.
     ''' </summary>
-    Public Shared Vstatus() As String
+    Public Shared Vstatus(7) As String
     ''' <summary>
     ''' Per-slot counter, reset to 0 before the copy pass and again before the verify pass.
     ''' </summary>
-    Public Shared zähler() As Long
+    Public Shared zähler(7) As Long
     ''' <summary>
     ''' Target path of each slot, stored here because pd and verifying receive only the source
     ''' folder and the slot number.
     ''' </summary>
-    Public Shared laufwerk() As String
+    Public Shared laufwerk(7) As String
+
+    Public WithEvents calc1 As datacopy1
+    Public WithEvents calc2 As datacopy2
+    Public WithEvents calc3 As datacopy3
+    Public WithEvents calc4 As datacopy4
+    Public WithEvents calc5 As datacopy5
+    Public WithEvents calc6 As datacopy6
+    Public WithEvents calc7 As datacopy7
+    Public WithEvents calcV1 As datavery1
+    Public WithEvents calcV2 As datavery2
+    Public WithEvents calcV3 As datavery3
+    Public WithEvents calcV4 As datavery4
+    Public WithEvents calcV5 As datavery5
+    Public WithEvents calcV6 As datavery6
+    Public WithEvents calcV7 As datavery7
+    Public WithEvents hub2 As hub_ermitteln_2
+    Dim USB_SN(0) As String
+    Dim USB_SN_LOG As String
+    Dim verify_marker2 As Long
+    Dim menge As Long
+    Private Declare Ansi Function Get_USB_Information2 Lib "oem_usb_support.dll" (ByVal update As Boolean, ByVal kommando As Integer, ByVal extra As Integer) As String
 
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
     Friend WithEvents Button2 As System.Windows.Forms.Button

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Text.StringBuilder
 Imports System.Management
 Imports System.Management.ManagementObjectSearcher
 Imports System.Threading

@@ -315,7 +315,8 @@ fehler:
 
     'Fortschrittsüberwachung
     Private Sub img_copy_fortschrittsüberwachung()
-        Call IMG_Write_Progress()
+        img_prog = New IMG_Write_Progress
+        img_prog.starten(quellpfad, 7)
     End Sub
 
     Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer2.Tick

@@ -31,7 +31,7 @@ Partial Public Class Form1
 
         ' Compare mode 1 is a text comparison, so a match in sprachdatei(25) or (33) is found
         ' regardless of letter case. Either match flags the drive.
-        If InStr(result, sprachdatei(25), 1) > 0 Or InStr(result, sprachdatei(33), 1) > 0 Then
+        If InStr(result, sprachdatei(25), CompareMethod.Text) > 0 Or InStr(result, sprachdatei(33), CompareMethod.Text) > 0 Then
             Vstatus(ii) = "1"
         End If
 
@@ -121,7 +121,7 @@ Partial Public Class Form1
             status(ii) = result
         End If
 
-        If InStr(result, sprachdatei(25), 1) > 0 Or InStr(result, sprachdatei(33), 1) > 0 Then
+        If InStr(result, sprachdatei(25), CompareMethod.Text) > 0 Or InStr(result, sprachdatei(33), CompareMethod.Text) > 0 Then
             Vstatus(ii) = "1"
         End If
 
@@ -203,7 +203,7 @@ Partial Public Class Form1
             status(ii) = result
         End If
 
-        If InStr(result, sprachdatei(25), 1) > 0 Or InStr(result, sprachdatei(33), 1) > 0 Then
+        If InStr(result, sprachdatei(25), CompareMethod.Text) > 0 Or InStr(result, sprachdatei(33), CompareMethod.Text) > 0 Then
             Vstatus(ii) = "1"
         End If
 
@@ -285,7 +285,7 @@ Partial Public Class Form1
             status(ii) = result
         End If
 
-        If InStr(result, sprachdatei(25), 1) > 0 Or InStr(result, sprachdatei(33), 1) > 0 Then
+        If InStr(result, sprachdatei(25), CompareMethod.Text) > 0 Or InStr(result, sprachdatei(33), CompareMethod.Text) > 0 Then
             Vstatus(ii) = "1"
         End If
 
@@ -368,7 +368,7 @@ Partial Public Class Form1
             status(ii) = result
         End If
 
-        If InStr(result, sprachdatei(25), 1) > 0 Or InStr(result, sprachdatei(33), 1) > 0 Then
+        If InStr(result, sprachdatei(25), CompareMethod.Text) > 0 Or InStr(result, sprachdatei(33), CompareMethod.Text) > 0 Then
             Vstatus(ii) = "1"
         End If
 

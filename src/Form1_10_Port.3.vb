@@ -180,16 +180,16 @@ Partial Public Class Form1_10_Port
             If masterpfad = "" Then masterpfad = "Temp\"
 
             dateinr = FreeFile()
-            If System.IO.File.Exists(ProjektPfad & "\7xCopyBox_info\" & Left(masterpfad, Len(masterpfad) - 1) & ".dat") Then
-                FileOpen(dateinr, ProjektPfad & "\7xCopyBox_info\" & Left(masterpfad, Len(masterpfad) - 1) & ".dat", OpenMode.Input)
+            If System.IO.File.Exists(ProjektPfad & "\7xCopyBox_info\" & Strings.Left(masterpfad, Len(masterpfad) - 1) & ".dat") Then
+                FileOpen(dateinr, ProjektPfad & "\7xCopyBox_info\" & Strings.Left(masterpfad, Len(masterpfad) - 1) & ".dat", OpenMode.Input)
                 zeile = LineInput(dateinr)
 
                 FileClose(dateinr)
                 VolumeName = zeile
             Else
                 'Masterdaten ucb.info
-                If System.IO.File.Exists(contentpfad & "/Masterdaten/" & Left(masterpfad, Len(masterpfad) - 1) & "\ucb.info") Then
-                    FileOpen(dateinr, contentpfad & "/Masterdaten/" & Left(masterpfad, Len(masterpfad) - 1) & "\ucb.info", OpenMode.Input)
+                If System.IO.File.Exists(contentpfad & "/Masterdaten/" & Strings.Left(masterpfad, Len(masterpfad) - 1) & "\ucb.info") Then
+                    FileOpen(dateinr, contentpfad & "/Masterdaten/" & Strings.Left(masterpfad, Len(masterpfad) - 1) & "\ucb.info", OpenMode.Input)
 
                     ' The volume name is the fourth line of ucb.info.
                     zeile = LineInput(dateinr)
@@ -274,7 +274,7 @@ L1:
         End If
 
         d = 6
-        Label20.Text = Left(masterpfad, Len(masterpfad) - 1)
+        Label20.Text = Strings.Left(masterpfad, Len(masterpfad) - 1)
         ' quellpfad keeps the trailing backslash, so file names are appended directly, as with
         ' "ucb.img".
         quellpfad = contentpfad & "\masterdaten\" & masterpfad

@@ -5,7 +5,6 @@ Imports System.Resources
 Imports System.management
 Imports System.IO
 Imports System.Math
-Imports system.string
 Partial Public Class Form1_10_Port
     Inherits System.Windows.Forms.Form
 

@@ -17,6 +17,13 @@ Partial Public Class Form1_10_Port
     Public Shared quellpfad As String
     Public Shared stick As Integer 'welcher Stick gerade verarbeitet wird bei der Hubauswaahl
 
+    Public WithEvents calc1 As datacopy1
+    Public WithEvents calc2 As datacopy2
+    Public WithEvents calc3 As datacopy3
+    Public WithEvents calc4 As datacopy4
+    Public WithEvents calc5 As datacopy5
+    Public WithEvents calc6 As datacopy6
+    Public WithEvents calc7 As datacopy7
     Public WithEvents calc8 As datacopy8
     Public WithEvents calc9 As datacopy9
     Public WithEvents calc10 As datacopy10
@@ -34,9 +41,16 @@ Partial Public Class Form1_10_Port
     Public WithEvents IMG2 As RAWmode_Port1
     Public WithEvents img_prog As IMG_Write_Progress
 
-    Public Shared Vstatus() As String ' Statusmeldung verify x
-    Public Shared zähler() As Long
-    Public Shared laufwerk() As String
+    Public Declare Ansi Function CheckFilesEqual Lib "oem_usb_support.dll" (ByVal pfad1 As String, ByVal pfad2 As String, ByVal ext As Boolean, ByVal port As Integer) As Integer
+    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Long) As Integer
+    Private Const VK_F5 As Integer = 116
+    Private Const VK_F8 As Integer = 119
+    Public fehler_very As String 'Verifyfehler
+    Dim menge As Long
+
+    Public Shared Vstatus(11) As String ' Statusmeldung verify x
+    Public Shared zähler(11) As Long
+    Public Shared laufwerk(11) As String
 
     Friend WithEvents laufwerk1 As System.Windows.Forms.TextBox
     Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
@@ -224,8 +238,8 @@ fehler:
         Dim entrance As String
         msg = sprachdatei(29)
 
-        ' The &ii& placeholder in the message text is replaced by I9(2).
-        msg = Replace(msg, "&ii&", I9(2))
+        ' The &ii& placeholder in the message text is replaced by the slot suffix -2.
+        msg = Replace(msg, "&ii&", "-2")
         entrance = MsgBox(msg, MsgBoxStyle.OkOnly, sprachdatei(28))
         Button5.BackColor = Color.FromArgb(255, 0, 0)  'rot
         ' Marks the port as failed. Because the state is not sprachdatei(18), the port is not
@@ -311,8 +325,8 @@ fehler:
         Dim msg As String
         Dim entrance As String
         msg = sprachdatei(29)
-        ' The &ii& placeholder in the message text is replaced by I9(3).
-        msg = Replace(msg, "&ii&", I9(3))
+        ' The &ii& placeholder in the message text is replaced by the slot suffix -3.
+        msg = Replace(msg, "&ii&", "-3")
         entrance = MsgBox(msg, MsgBoxStyle.OkOnly, sprachdatei(28))
 
         Button7.BackColor = Color.FromArgb(255, 0, 0)  'rot

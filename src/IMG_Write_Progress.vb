@@ -39,6 +39,21 @@ Public Class IMG_Write_Progress
     Dim looptime As Long
 
     Private Declare Function GetWriteProgress Lib "oem_usb_support.dll" (ByVal Port As Int32) As Int32
+
+    ''' <summary>
+    ''' Überwacht bei einem Image-Master (ucb.img) die Ports 1 bis ports in einem eigenen Thread.
+    ''' </summary>
+    Public Sub starten(ByVal quellpfad As String, ByVal ports As Integer)
+        If Not System.IO.File.Exists(quellpfad & "ucb.img") Then Exit Sub
+        bytes_max_ = FileLen(quellpfad & "ucb.img") - 100
+        bytes_prosector_ = 512
+        For i As Integer = 1 To ports
+            CallByName(Me, "fort" & i, CallType.Let, "1")
+        Next
+        Dim t As New System.Threading.Thread(AddressOf start)
+        t.IsBackground = True
+        t.Start()
+    End Sub
     Public Sub start()
 
         On Error Resume Next

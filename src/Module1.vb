@@ -333,4 +333,27 @@ ErrHandle:
     End Function
 
 
+    ''' <summary>
+    ''' Manuelle Prüfung (prüfen2): Port n wird geprüft, wenn alle oder genau er gewählt ist und
+    ''' sein Stick da ist.
+    ''' </summary>
+    Public Function prüfport(ByVal n As Integer, ByVal auswahl As String, ByVal port As String, ByVal pfad As String) As Boolean
+        Return (auswahl = "alle" Or Val(port) = n) And pfad <> "" And System.IO.Directory.Exists(pfad)
+    End Function
+
+    ''' <summary>
+    ''' Startet den Verify-Thread (dataveryN.p1) eines Ports mit seinen Eingaben.
+    ''' </summary>
+    Public Sub verify_start(ByVal calcV As Object, ByVal n As Integer, ByVal pfad As String, ByVal bild As System.Windows.Forms.PictureBox, ByVal quellpfad As String)
+        portstatus(n) = 1
+        bild.Visible = True
+        calcV.stick_ = CStr(n)
+        calcV.laufwerk_ = IIf(pfad.EndsWith("\"), pfad, pfad & "\")
+        calcV.quellpfad_ = quellpfad
+        calcV.dir1_ = New System.IO.DirectoryInfo(quellpfad)
+        calcV.ph_drive = Val(physical_drive(n))
+        Dim t As New System.Threading.Thread(Sub() calcV.p1())
+        t.Start()
+    End Sub
+
 End Module

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.io.file
 Imports System.Management
 Imports System.IO.Ports
 Imports Microsoft.VisualBasic

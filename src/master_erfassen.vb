@@ -828,6 +828,54 @@ fehler:
         End If
     End Sub
 
+    ''' <summary>
+    ''' Leert einen vorhandenen Masterordner (Dateien und Unterordner).
+    ''' </summary>
+    Sub master_löschen(ByVal pfad As String)
+        dateilöschen(New DirectoryInfo(pfad), pfad)
+    End Sub
+
+    ''' <summary>
+    ''' Modus image_k: schreibt ucb.info (Zeile 4 = Volumename, wie Form1 sie liest) und liest das
+    ''' ganze Volume von drive2 mit RAWimage1.IMG_lesen auf mythread nach laufwerk (UCB.IMG).
+    ''' Kehrt sofort zurück; Fortschritt und Ende melden RAWimage1_refresh_1.
+    ''' </summary>
+    Private Sub image_copy_completely_neu()
+        FileOpen(1, contentpfad & "\Masterdaten\" & masterpfad & "ucb.info", OpenMode.Output)
+        PrintLine(1, Strings.Left(masterpfad, Len(masterpfad) - 1))
+        PrintLine(1, drive2)
+        PrintLine(1, "image file")
+        PrintLine(1, VolumeName)
+        FileClose(1)
+
+        RAWimage1 = New RAWmode_Port1
+        RAWimage1.quelle = drive2
+        RAWimage1.ziel = laufwerk
+        mythread = New Threading.Thread(AddressOf RAWimage1.IMG_lesen)
+        mythread.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Modus image_v: liest nur den belegten Bereich von masterpfad1 (Volume ohne die freien Cluster
+    ''' laut Get_PDI) mit master_read nach laufwerk; master_for meldet den Fortschritt. Kehrt sofort zurück.
+    ''' </summary>
+    Private Sub image_copy_short()
+        p_pdi = Get_PDI(Asc(masterpfad1) - 65, p_sektorenprocluster, p_bytesprosektor, p_freiecluster, p_maxcluster)
+
+        master_read = New mastering_read
+        master_read.quelle = masterpfad1
+        master_read.ziel = laufwerk
+        master_read.frei = CLng(p_freiecluster) * p_sektorenprocluster * p_bytesprosektor
+        master_for = New mastering_fortschritt
+        master_for.leser = master_read
+
+        lesezeit = timer()
+        mythread_read = New Threading.Thread(AddressOf master_read.lesen)
+        mythread_fortschritt = New Threading.Thread(AddressOf master_for.start)
+        mythread_read.Start()
+        mythread_fortschritt.Start()
+    End Sub
+
     Sub dateilöschen(ByVal dir As DirectoryInfo, ByVal quellpfad As String)
         Dim pfad_temp As String = ""
         Dim dzu As String

@@ -3,13 +3,13 @@ Imports Microsoft.Win32.SafeHandles
 Namespace Iso_Modul
 Class Win32
     <DllImportAttribute("kernel32.dll", EntryPoint:="CreateFile", SetLastError:=True)> _
-    private Shared Function CreateFile(lpFileName As string, dwDesiredAccess As uint, dwShareMode As uint, lpSecurityAttributes As IntPtr, dwCreationDisposition As uint, dwFlagsAndAttributes As uint, hTemplateFile As IntPtr) As IntPtr
+    private Shared Function CreateFile(lpFileName As string, dwDesiredAccess As UInteger, dwShareMode As UInteger, lpSecurityAttributes As IntPtr, dwCreationDisposition As UInteger, dwFlagsAndAttributes As UInteger, hTemplateFile As IntPtr) As IntPtr
     End function
 
-    private shared GENERIC_READ As uint = &h80000000UI
-    private shared FILE_SHARE_READ As uint = &h00000001UI
-    private shared OPEN_EXISTING As uint = 3
-    private shared FILE_ATTRIBUTE_NORMAL As uint = &h80
+    private shared GENERIC_READ As UInteger = &h80000000UI
+    private shared FILE_SHARE_READ As UInteger = &h00000001UI
+    private shared OPEN_EXISTING As UInteger = 3
+    private shared FILE_ATTRIBUTE_NORMAL As UInteger = &h80
 
     Public Shared Function CreateFile(device As string) As SafeFileHandle
         Dim hCreateFile As IntPtr

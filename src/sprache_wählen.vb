@@ -1,0 +1,13 @@
+Public Class sprache_wählen
+
+    ' OK setzt sprache1 auf die gewählte Sprachdatei. sprachversion liest danach sprache1.
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If RadioButton1.Checked = True Then
+            sprache1 = "german1.dat"
+        Else
+            sprache1 = "english1.dat"
+        End If
+        Me.Close()
+    End Sub
+
+End Class

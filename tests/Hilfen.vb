@@ -1,0 +1,40 @@
+Imports System.Reflection
+
+''' <summary>
+''' Was die Tests hinter der Lizenzprüfung brauchen: private Routinen der Fenster aufrufen und
+''' Felder lesen, die Sprache laden, ohne Form_Load (und damit startstick) auszuführen.
+''' </summary>
+Public Module Hilfen
+
+    Public Function Rufe(ByVal ziel As Object, ByVal name As String, ParamArray ByVal args() As Object) As Object
+        Dim m As MethodInfo = ziel.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+        Return m.Invoke(ziel, args)
+    End Function
+
+    Public Function Feld(Of T)(ByVal ziel As Object, ByVal name As String) As T
+        Dim f As FieldInfo = ziel.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public)
+        Return CType(f.GetValue(ziel), T)
+    End Function
+
+    ''' <summary>
+    ''' Das Programm liest seine Dateien neben der gestarteten exe (Application.StartupPath), unter
+    ''' dotnet test ist das der Testhost: die mitgelieferten Sprachdateien kommen dorthin.
+    ''' </summary>
+    Public Sub DateienBereitstellen()
+        For Each datei As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dat")
+            File.Copy(datei, Path.Combine(Application.StartupPath, Path.GetFileName(datei)), True)
+        Next
+    End Sub
+
+    ''' <summary>Schreibt language.dat neben das Programm und lädt die Sprache in das Fenster.</summary>
+    Public Sub SpracheLaden(ByVal fenster As Form, ByVal datei As String)
+        DateienBereitstellen()
+        File.WriteAllText(Path.Combine(Application.StartupPath, "language.dat"), datei & vbCrLf)
+        Rufe(fenster, "sprachversion")
+    End Sub
+
+    Public Function Zeile(ByVal datei As String, ByVal n As Integer) As String
+        Return File.ReadAllLines(Path.Combine(Application.StartupPath, datei), System.Text.Encoding.Default)(n - 1)
+    End Function
+
+End Module
