@@ -1,5 +1,8 @@
 Imports System.Reflection
 
+' Die Tests teilen die Felder von Module1, die Dateien neben dem Programm und USBCOPY_DRIVES.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Was die Tests hinter der Lizenzprüfung brauchen: private Routinen der Fenster aufrufen und
 ''' Felder lesen, die Sprache laden, ohne Form_Load (und damit startstick) auszuführen.
@@ -32,6 +35,31 @@ Public Module Hilfen
         File.WriteAllText(Path.Combine(Application.StartupPath, "language.dat"), datei & vbCrLf)
         Rufe(fenster, "sprachversion")
     End Sub
+
+    ''' <summary>
+    ''' Ein frischer Laufwerksordner für die Stick-Stand-ins (USBCOPY_DRIVES); sticks nennt die
+    ''' Buchstaben der vorhandenen Sticks, z. B. "EFI".
+    ''' </summary>
+    Public Function NeueSticks(ByVal sticks As String) As String
+        Dim ordner As String = Path.Combine(Path.GetTempPath(), "usbcopy-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(ordner)
+        For Each c As Char In sticks
+            Directory.CreateDirectory(Path.Combine(ordner, c))
+        Next
+        Environment.SetEnvironmentVariable("USBCOPY_DRIVES", ordner)
+        Return ordner
+    End Function
+
+    ''' <summary>Wartet (und lässt die Fenster arbeiten), bis bedingung gilt oder die Zeit um ist.</summary>
+    Public Function Warten(ByVal bedingung As Func(Of Boolean), Optional ByVal sekunden As Integer = 30) As Boolean
+        Dim ende As Date = Now.AddSeconds(sekunden)
+        While Now < ende
+            If bedingung() Then Return True
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Return bedingung()
+    End Function
 
     Public Function Zeile(ByVal datei As String, ByVal n As Integer) As String
         Return File.ReadAllLines(Path.Combine(Application.StartupPath, datei), System.Text.Encoding.Default)(n - 1)
