@@ -298,7 +298,7 @@ siError:
             w = 1
             Do
                 ''''''CreateFile
-                FileHandle = CreateFile(Me.ziel & "." & Format(i1, "000"), &H40000000, 2, IntPtr.Zero, 1, 536870912, IntPtr.Zero)
+                FileHandle = CreateFile(Me.ziel & "." & Format(w, "000"), &H40000000, 2, IntPtr.Zero, 1, 536870912, IntPtr.Zero)
 
                 ' Writes UBound(byte1) bytes, which equals the requested size because ReDim
                 ' byte1(n) gives n + 1 elements. For n = 1048576 the array holds 1048577 elements
@@ -410,7 +410,7 @@ LoopLabelMain:
 
                     End While
                 End If
-                aktuellerblock = CLng((Me.menge - (Fix(w)) * Me.dateigröße) / (timer() - laufzeit_block))
+                aktuellerblock = CLng((Me.menge - (Fix(w) - 1) * Me.dateigröße) / (timer() - laufzeit_block))
                 RaiseEvent fortschritt(Me, CLng(w), CLng(w), aktuellerblock)
             End If
 
@@ -427,8 +427,8 @@ LoopLabelMain:
         RaiseEvent refresh_status(Me, "writing end", 18, w)
 
         'flusfilebuffer
-        ziel = "\\.\" & Left(ziel, 2)
-        FileHandle = CreateFile(ziel, &H40000000, 2, IntPtr.Zero, 4, 536870912, IntPtr.Zero)
+        str2_ = "\\.\" & Left(ziel, 2)
+        FileHandle = CreateFile(str2_, &H40000000, 2, IntPtr.Zero, 4, 536870912, IntPtr.Zero)
         result = FlushFileBuffers(FileHandle)
         CloseHandle(FileHandle)
         '''''''''''''''''''''''''''''''''''Errorbehandlung''''''''''''''''''''''''''''''''''''''''''''

@@ -244,7 +244,7 @@ fehler:
             Color2 = Split(manual1, ".")
             manual1 = Color2(0)
         Else
-            manual1 = "english"
+            manual1 = "english1"
         End If
 
         manual1 = Microsoft.VisualBasic.Left(manual1, Len(manual1) - 1)

@@ -258,7 +258,7 @@ errhandling400:
 
 #Region "Info"
 
-    Private Sub MenuItem25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem25.Click
         Dim text1, text2 As String
         Dim i, k As Integer
         Dim ha As String
@@ -294,13 +294,13 @@ errhandling400:
         For i = 0 To UBound(ha_sp) - 1 Step 5
             ' This test ignores case.
             If InStr(UCase(ha_sp(i)), "VID_2001&PID_F103", CompareMethod.Text) > 0 Then
-                text1 = text1 & "* " & ha_sp(i + 0) & " \ " & ha_sp(i + 1) & " \ " & ha_sp(i + 2)
+                text1 = text1 & "* " & ha_sp(i + 0) & " \ " & ha_sp(i + 1) & " \ " & ha_sp(i + 2) & vbNewLine
                 ' Field 2 of the marked hub becomes the prefix for the stick search below. If
                 ' several hubs match, the last one wins. If none match, text2 stays Nothing and
                 ' the search tests only for "-".
                 text2 = ha_sp(i + 2)
             Else
-                text1 = text1 & ha_sp(i + 0) & " \ " & ha_sp(i + 1) & " \ " & ha_sp(i + 2)
+                text1 = text1 & ha_sp(i + 0) & " \ " & ha_sp(i + 1) & " \ " & ha_sp(i + 2) & vbNewLine
             End If
         Next
         TextBox23.Text = text1

@@ -249,7 +249,7 @@ Partial Public Class Form1
     ''' Drives ProgressBar1 and Label27. It always writes slot 1 of the per-port arrays, whatever
     ''' port is passed, and takes rate as a Long.
     ''' </summary>
-    Private Sub calcV1_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Long) Handles calcV1.img_verify_response1
+    Private Sub calcV1_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Long) Handles calcV1.img_verify_response1, calc1.img_verify_response1
         On Error Resume Next
         If soll > 2147483640 Then
 

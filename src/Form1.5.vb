@@ -449,25 +449,6 @@ port_check:
                 GoTo p_suche
 p_suche:
 
-
-                If InStr(hub_str2(ch + 2), port4 & "-", CompareMethod.Text) > 0 _
-                Or InStr(hub_str2(ch + 2), port5 & "-", CompareMethod.Text) > 0 Then
-                    stick_count = stick_count + 1
-                    If stick_count > 60 Then prot_2("****** Counter owerflow>60 ****** Code: " & index)
-                    hub_setup_stick(stick_count) = UCase(hub_str2(ch + 3))
-                    hub_setup_stick(stick_count) = ""
-
-                    If hub_setup_stick(stick_count) = "" Then
-                        hub_str = Split(hub_str2(ch), "\")
-                        stick_id_(stick_count) = hub_str2(ch)
-                        If UBound(hub_str) = 2 Then hub_setup_stick(stick_count) = hub_str(2)
-                        prot_2(" > Stick HUB E/D v1 " & hub_str2(ch + 2))
-                        prot_2(" > Stick S/N = " & hub_str(2))
-                    End If
-                    xPortValue(stick_count) = Microsoft.VisualBasic.Right(hub_str2(ch + 2), Len(hub_str2(ch + 2)) - Len(port4) - 1)
-
-                End If
-
             End If
 
 

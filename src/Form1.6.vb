@@ -188,8 +188,8 @@ fehler:
 
 
         ' When unchecked, kopie_s1 to kopie_s7 handle the ports one after another before the
-        ' button turns blue again and the total is written. When checked, that step moves to
-        ' calc1_done.
+        ' button turns blue again and the total is written. When checked, kopiertimer starts the
+        ' ports, the done handlers write the total and kopiertimer turns the button blue again.
         If CheckBox2.Checked = False Then
 
 
@@ -212,6 +212,7 @@ fehler:
         Else
             kopie_start = "start"
             kopie_start_nr = 0
+            kopiertimer.Enabled = True
             Call counter_write()
         End If
 

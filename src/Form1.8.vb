@@ -443,7 +443,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' End stops the process at once, without raising the form's closing events.
     ''' </summary>
-    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
         End
 
     End Sub

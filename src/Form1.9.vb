@@ -100,7 +100,7 @@ Partial Public Class Form1
         Label1.Text = VolumeName
     End Sub
 
-    Private Sub TextBox14_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox14_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles textbox14.TextChanged
 
     End Sub
 
@@ -120,10 +120,9 @@ Partial Public Class Form1
         TextBox30.Text = 0
         TextBox33.Text = 0
 
-        ' Dir returns an empty string when counter.dat is absent, so Kill only runs on an existing
-        ' file.
-        If Dir(Application.StartupPath & "\counter.dat") <> "" Then
-            Kill(Application.StartupPath & "\counter.dat")
+        ' Deletes counter.dat only when it exists.
+        If File.Exists(Application.StartupPath & "\counter.dat") Then
+            File.Delete(Application.StartupPath & "\counter.dat")
         End If
     End Sub
 
@@ -206,7 +205,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub MenuItem6_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem6_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
         Dim tmp1(), tmp2() As String
 
         Dim reg_wert As Long

@@ -30,11 +30,11 @@ Partial Class Form1
         Me.MainMenu1 = New System.Windows.Forms.MainMenu(Me.components)
         Me.MenuItem1 = New System.Windows.Forms.MenuItem
         Me.MenuItem12 = New System.Windows.Forms.MenuItem
-        Me.MenuItem2 = New System.Windows.Forms.MenuItem
+        Me.MenuItem4 = New System.Windows.Forms.MenuItem
         Me.MenuItem5 = New System.Windows.Forms.MenuItem
         Me.MenuItem13 = New System.Windows.Forms.MenuItem
         Me.MenuItem26 = New System.Windows.Forms.MenuItem
-        Me.MenuItem4 = New System.Windows.Forms.MenuItem
+        Me.MenuItem2 = New System.Windows.Forms.MenuItem
         Me.MenuItem3 = New System.Windows.Forms.MenuItem
         Me.MenuItem27 = New System.Windows.Forms.MenuItem
         Me.MenuItem9 = New System.Windows.Forms.MenuItem
@@ -54,7 +54,7 @@ Partial Class Form1
         Me.MenuItem17 = New System.Windows.Forms.MenuItem
         Me.MenuItem6 = New System.Windows.Forms.MenuItem
         Me.MenuItem25 = New System.Windows.Forms.MenuItem
-        Me.GroupBox2 = New System.Windows.Forms.GroupBox
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox
         Me.Label19 = New System.Windows.Forms.Label
         Me.Label20 = New System.Windows.Forms.Label
         Me.Label21 = New System.Windows.Forms.Label
@@ -65,7 +65,7 @@ Partial Class Form1
         Me.TextBox13 = New System.Windows.Forms.TextBox
         Me.textbox14 = New System.Windows.Forms.Label
         Me.Label18 = New System.Windows.Forms.Label
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox
         Me.CheckBox1 = New System.Windows.Forms.CheckBox
         Me.CheckBox2 = New System.Windows.Forms.CheckBox
         Me.CheckBox3 = New System.Windows.Forms.CheckBox
@@ -172,8 +172,8 @@ Partial Class Form1
         Me.Timer3 = New System.Windows.Forms.Timer(Me.components)
         Me.Timer4 = New System.Timers.Timer
         Me.kopiertimer = New System.Windows.Forms.Timer(Me.components)
-        Me.GroupBox2.SuspendLayout()
         Me.GroupBox1.SuspendLayout()
+        Me.GroupBox2.SuspendLayout()
         Me.GroupBox3.SuspendLayout()
         CType(Me.PictureBox5, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.PictureBox9, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -200,11 +200,11 @@ Partial Class Form1
         Me.MenuItem12.Index = 0
         Me.MenuItem12.Text = "Beenden"
         '
-        'MenuItem2
+        'MenuItem4
         '
-        Me.MenuItem2.Index = 1
-        Me.MenuItem2.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem5, Me.MenuItem13, Me.MenuItem26})
-        Me.MenuItem2.Text = "Master"
+        Me.MenuItem4.Index = 2
+        Me.MenuItem4.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem5, Me.MenuItem13, Me.MenuItem26})
+        Me.MenuItem4.Text = "Master"
         '
         'MenuItem5
         '
@@ -221,11 +221,11 @@ Partial Class Form1
         Me.MenuItem26.Index = 2
         Me.MenuItem26.Text = "Master löschen"
         '
-        'MenuItem4
+        'MenuItem2
         '
-        Me.MenuItem4.Index = 2
-        Me.MenuItem4.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem3, Me.MenuItem27, Me.MenuItem9, Me.MenuItem7, Me.MenuItem22, Me.MenuItem16, Me.MenuItem20})
-        Me.MenuItem4.Text = "Einstellungen"
+        Me.MenuItem2.Index = 1
+        Me.MenuItem2.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem3, Me.MenuItem27, Me.MenuItem9, Me.MenuItem7, Me.MenuItem22, Me.MenuItem16, Me.MenuItem20})
+        Me.MenuItem2.Text = "Einstellungen"
         '
         'MenuItem3
         '
@@ -333,23 +333,23 @@ Partial Class Form1
         Me.MenuItem25.Index = 4
         Me.MenuItem25.Text = "USB-Info"
         '
-        'GroupBox2
+        'GroupBox1
         '
-        Me.GroupBox2.Controls.Add(Me.Label19)
-        Me.GroupBox2.Controls.Add(Me.Label20)
-        Me.GroupBox2.Controls.Add(Me.Label21)
-        Me.GroupBox2.Controls.Add(Me.Label1)
-        Me.GroupBox2.Controls.Add(Me.Label47)
-        Me.GroupBox2.Controls.Add(Me.Label46)
-        Me.GroupBox2.Controls.Add(Me.TextBox12)
-        Me.GroupBox2.Controls.Add(Me.TextBox13)
-        Me.GroupBox2.Controls.Add(Me.textbox14)
-        Me.GroupBox2.Controls.Add(Me.Label18)
-        Me.GroupBox2.Location = New System.Drawing.Point(8, 6)
-        Me.GroupBox2.Name = "GroupBox2"
-        Me.GroupBox2.Size = New System.Drawing.Size(412, 130)
-        Me.GroupBox2.TabIndex = 0
-        Me.GroupBox2.Text = "Master"
+        Me.GroupBox1.Controls.Add(Me.Label19)
+        Me.GroupBox1.Controls.Add(Me.Label20)
+        Me.GroupBox1.Controls.Add(Me.Label21)
+        Me.GroupBox1.Controls.Add(Me.Label1)
+        Me.GroupBox1.Controls.Add(Me.Label47)
+        Me.GroupBox1.Controls.Add(Me.Label46)
+        Me.GroupBox1.Controls.Add(Me.TextBox12)
+        Me.GroupBox1.Controls.Add(Me.TextBox13)
+        Me.GroupBox1.Controls.Add(Me.textbox14)
+        Me.GroupBox1.Controls.Add(Me.Label18)
+        Me.GroupBox1.Location = New System.Drawing.Point(8, 6)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(412, 130)
+        Me.GroupBox1.TabIndex = 0
+        Me.GroupBox1.Text = "Master"
         '
         'Label19
         '
@@ -430,16 +430,16 @@ Partial Class Form1
         Me.Label18.TabIndex = 10
         Me.Label18.Text = ""
         '
-        'GroupBox1
+        'GroupBox2
         '
-        Me.GroupBox1.Controls.Add(Me.CheckBox1)
-        Me.GroupBox1.Controls.Add(Me.CheckBox2)
-        Me.GroupBox1.Controls.Add(Me.CheckBox3)
-        Me.GroupBox1.Location = New System.Drawing.Point(428, 6)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(206, 130)
-        Me.GroupBox1.TabIndex = 11
-        Me.GroupBox1.Text = "Einstellungen"
+        Me.GroupBox2.Controls.Add(Me.CheckBox1)
+        Me.GroupBox2.Controls.Add(Me.CheckBox2)
+        Me.GroupBox2.Controls.Add(Me.CheckBox3)
+        Me.GroupBox2.Location = New System.Drawing.Point(428, 6)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Size = New System.Drawing.Size(206, 130)
+        Me.GroupBox2.TabIndex = 11
+        Me.GroupBox2.Text = "Einstellungen"
         '
         'CheckBox1
         '
@@ -1370,16 +1370,16 @@ Partial Class Form1
         Me.Controls.Add(Me.laufwerk1)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.GroupBox3)
-        Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.GroupBox2)
+        Me.Controls.Add(Me.GroupBox1)
         Me.KeyPreview = True
         Me.Menu = Me.MainMenu1
         Me.Name = "Form1"
         Me.Text = "Form1"
-        Me.GroupBox2.ResumeLayout(False)
-        Me.GroupBox2.PerformLayout()
         Me.GroupBox1.ResumeLayout(False)
         Me.GroupBox1.PerformLayout()
+        Me.GroupBox2.ResumeLayout(False)
+        Me.GroupBox2.PerformLayout()
         Me.GroupBox3.ResumeLayout(False)
         Me.GroupBox3.PerformLayout()
         CType(Me.PictureBox5, System.ComponentModel.ISupportInitialize).EndInit()

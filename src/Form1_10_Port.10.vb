@@ -25,7 +25,7 @@ Partial Public Class Form1_10_Port
     ''' <summary>
     ''' End stops the process at once, so form closing events are not raised.
     ''' </summary>
-    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
         End
     End Sub
 

@@ -235,7 +235,7 @@ Partial Public Class Form1_10_Port
 
     End Sub
 
-    Private Sub TextBox14_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox14_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles textbox14.TextChanged
 
     End Sub
 
@@ -259,9 +259,8 @@ Partial Public Class Form1_10_Port
         TextBox22.Text = 0
         TextBox19.Text = 0
         TextBox16.Text = 0
-        ' Deleting counter.dat keeps the reset from being undone by the saved counts. Dir returns
-        ' "" when the file is absent.
-        If Dir(System.Windows.Forms.Application.StartupPath & "\counter.dat") <> "" Then Kill(System.Windows.Forms.Application.StartupPath & "\counter.dat")
+        ' Deleting counter.dat keeps the reset from being undone by the saved counts.
+        If File.Exists(System.Windows.Forms.Application.StartupPath & "\counter.dat") Then File.Delete(System.Windows.Forms.Application.StartupPath & "\counter.dat")
 
     End Sub
     ''' <summary>
@@ -329,7 +328,7 @@ ein:
 
     End Sub
 
-    Private Sub MenuItem6_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem6_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
         On Error Resume Next
         ListBox1.Items.Clear()
         ListBox1.Visible = True

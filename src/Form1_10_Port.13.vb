@@ -51,9 +51,9 @@ Partial Public Class Form1_10_Port
 
 
         If CheckBox2.Checked = True Then
-            ' The total covers seven port counters and is only recomputed and saved while
+            ' The total covers all ten port counters and is only recomputed and saved while
             ' CheckBox2 is checked.
-            textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text)
+            textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
 
@@ -87,7 +87,7 @@ Partial Public Class Form1_10_Port
         If CDbl(ii) = 6 Then TextBox30.Text = Int(TextBox30.Text) + 1 : TextBox31.Text = result
 
         If CheckBox2.Checked = True Then
-            textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text)
+            textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
 
@@ -121,7 +121,7 @@ Partial Public Class Form1_10_Port
         If CDbl(ii) = 7 Then TextBox27.Text = Int(TextBox27.Text) + 1 : TextBox28.Text = result
 
         If CheckBox2.Checked = True Then
-            textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text)
+            textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
     End Sub
@@ -295,7 +295,7 @@ es_gab_einen_fehler:
             Dim spraci() As String = Split(sprachname, ".") 'Dateiname
             sprachname = spraci(0)
         Else
-            sprachname = "english"
+            sprachname = "english1"
         End If
 
         lang = Microsoft.VisualBasic.Left(sprachname, Len(sprachname) - 1)

@@ -226,14 +226,14 @@ fehler:
         Exit Function
 
     End Function
-    Private Sub MenuItem29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem29.Click
         ' Timer2 is paused while the modal dialog is open and resumed once it closes.
         Timer2.Enabled = False
         Dim a As New image_lesen
         a.ShowDialog()
         Timer2.Enabled = True
     End Sub
-    Private Sub MenuItem30_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem30_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem30.Click
         Timer2.Enabled = False
         Dim a As New analyzer_img_viewer
         a.ShowDialog()

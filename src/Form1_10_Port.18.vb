@@ -9,60 +9,62 @@ Partial Public Class Form1_10_Port
     ''' bereit ist (sprachdatei(18)), bekommt seinen Kopier-Thread.
     ''' </summary>
     Private Sub kopie_sp1()
-        If port_bereit(1, laufwerk1.Text) Then calc1 = New datacopy1 : kopie_sp(calc1, 1, laufwerk1.Text, PictureBox5)
+        If port_bereit(laufwerk1.Text, status(1)) Then calc1 = New datacopy1 : kopie_sp(calc1, 1, laufwerk1.Text, PictureBox5, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
     Private Sub kopie_sp2()
-        If port_bereit(2, TextBox5.Text) Then calc2 = New datacopy2 : kopie_sp(calc2, 2, TextBox5.Text, PictureBox9)
+        If port_bereit(TextBox5.Text, status(2)) Then calc2 = New datacopy2 : kopie_sp(calc2, 2, TextBox5.Text, PictureBox9, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
     Private Sub kopie_sp3()
-        If port_bereit(3, TextBox8.Text) Then calc3 = New datacopy3 : kopie_sp(calc3, 3, TextBox8.Text, PictureBox10)
+        If port_bereit(TextBox8.Text, status(3)) Then calc3 = New datacopy3 : kopie_sp(calc3, 3, TextBox8.Text, PictureBox10, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
     Private Sub kopie_sp4()
-        If port_bereit(4, TextBox11.Text) Then calc4 = New datacopy4 : kopie_sp(calc4, 4, TextBox11.Text, PictureBox11)
+        If port_bereit(TextBox11.Text, status(4)) Then calc4 = New datacopy4 : kopie_sp(calc4, 4, TextBox11.Text, PictureBox11, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
     Private Sub kopie_sp5()
-        If port_bereit(5, TextBox35.Text) Then calc5 = New datacopy5 : kopie_sp(calc5, 5, TextBox35.Text, PictureBox12)
+        If port_bereit(TextBox35.Text, status(5)) Then calc5 = New datacopy5 : kopie_sp(calc5, 5, TextBox35.Text, PictureBox12, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
     Private Sub kopie_sp6()
-        If port_bereit(6, TextBox32.Text) Then calc6 = New datacopy6 : kopie_sp(calc6, 6, TextBox32.Text, PictureBox13)
+        If port_bereit(TextBox32.Text, status(6)) Then calc6 = New datacopy6 : kopie_sp(calc6, 6, TextBox32.Text, PictureBox13, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
     Private Sub kopie_sp7()
-        If port_bereit(7, TextBox29.Text) Then calc7 = New datacopy7 : kopie_sp(calc7, 7, TextBox29.Text, PictureBox14)
+        If port_bereit(TextBox29.Text, status(7)) Then calc7 = New datacopy7 : kopie_sp(calc7, 7, TextBox29.Text, PictureBox14, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
     Private Sub kopie_sp8()
-        If port_bereit(8, TextBox25.Text) Then calc8 = New datacopy8 : kopie_sp(calc8, 8, TextBox25.Text, PictureBox3)
+        If port_bereit(TextBox25.Text, status(8)) Then calc8 = New datacopy8 : kopie_sp(calc8, 8, TextBox25.Text, PictureBox3, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
     Private Sub kopie_sp9()
-        If port_bereit(9, TextBox21.Text) Then calc9 = New datacopy9 : kopie_sp(calc9, 9, TextBox21.Text, PictureBox2)
+        If port_bereit(TextBox21.Text, status(9)) Then calc9 = New datacopy9 : kopie_sp(calc9, 9, TextBox21.Text, PictureBox2, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
     Private Sub kopie_sp10()
-        If port_bereit(10, TextBox18.Text) Then calc10 = New datacopy10 : kopie_sp(calc10, 10, TextBox18.Text, PictureBox1)
-    End Sub
-
-    Private Function port_bereit(ByVal n As Integer, ByVal pfad As String) As Boolean
-        Return pfad <> "" And Directory.Exists(pfad) And status(n) = sprachdatei(18)
-    End Function
-
-    Private Sub kopie_sp(ByVal calc As Object, ByVal n As Integer, ByVal pfad As String, ByVal bild As PictureBox)
-        status(n) = sprachdatei(24)
-        Vstatus(n) = "0"
-        portstatus(n) = 1
-        copytime(n) = timer()
-        bild.Visible = True
-        calc.stick_ = CStr(n)
-        calc.laufwerk_ = IIf(pfad.EndsWith("\"), pfad, pfad & "\")
-        calc.quellpfad_ = quellpfad
-        calc.dir1_ = New DirectoryInfo(quellpfad)
-        calc.lösch = IIf(CheckBox3.Checked, 1, 0)
-        calc.verivy = CheckBox1.Checked
-        calc.ph_drive_2 = Val(physical_drive(n))
-        Dim t As New Thread(Sub() calc.p1())
-        t.Start()
+        If port_bereit(TextBox18.Text, status(10)) Then calc10 = New datacopy10 : kopie_sp(calc10, 10, TextBox18.Text, PictureBox1, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
     End Sub
 
     Private Sub img_copy_fortschrittsüberwachung()
         img_prog = New IMG_Write_Progress
         img_prog.starten(quellpfad, 10)
+    End Sub
+
+    ''' <summary>
+    ''' Schreibfortschritt eines Image-Masters (img_prog): die auf den Port geschriebenen Bytes in
+    ''' seinem Balken, wie refresh_22 ihn füllt.
+    ''' </summary>
+    Private Sub img_prog_IMG_Progress_Response(ByVal obj As Object, ByVal Port As String, ByVal sector_ist As Double, ByVal Bytes_soll As Double, ByVal sectorprobytes As Long, ByVal sector_verivy_ist As Double) Handles img_prog.IMG_Progress_Response
+        On Error Resume Next
+        Dim balken() As ProgressBar = {Nothing, progress_1, Progress_2, Progress_3, Progress_4, Progress_5, Progress_6, Progress_7, ProgressBar10, ProgressBar9, ProgressBar5}
+        If Bytes_soll > 2147483640 Then
+            balken(Port).Maximum = Bytes_soll / 1024
+            balken(Port).Value = sector_ist * sectorprobytes / 1024
+        Else
+            balken(Port).Maximum = Bytes_soll
+            balken(Port).Value = sector_ist * sectorprobytes
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Ein Kopier-Thread meldet, dass er prüft (sprachdatei(53)).
+    ''' </summary>
+    Private Sub calc_verify_done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calc1.verify_done_1, calc2.verify_done_1, calc3.verify_done_1, calc4.verify_done_1, calc5.verify_done_1, calc6.verify_done_1, calc7.verify_done_1, calc8.verify_done_1, calc9.verify_done_1, calc10.verify_done_1
+        status(ii) = result
     End Sub
 
     ''' <summary>

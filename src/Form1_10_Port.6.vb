@@ -295,9 +295,10 @@ Partial Public Class Form1_10_Port
             counter_write()
         Else
             ' With CheckBox2 set, nothing is copied here. The run is handed on through kopie_start
-            ' = "start" and kopie_start_nr = 0.
+            ' = "start" and kopie_start_nr = 0; kopiertimer starts one port per tick.
             kopie_start = "start"
             kopie_start_nr = 0
+            kopiertimer.Enabled = True
             counter_write()
         End If
 

@@ -137,7 +137,7 @@ Partial Public Class Form1_10_Port
             Else
                 ' Elapsed seconds are shown as m:ss with minutes uncapped. For example, 125 gives
                 ' "2:05" and 3725 gives "62:05".
-                Dim bb As Long = (timer - copytime(7)) / 1000
+                Dim bb As Long = (timer - copytime(8)) / 1000
                 Label33.Text = Fix(bb / 60) & ":" & Format(bb - Fix(bb / 60) * 60, "00")
             End If
         End If
@@ -178,7 +178,7 @@ Partial Public Class Form1_10_Port
                 aa = rate / 1000
                 Label16.Text = Format(Val(textbox14.Text) / aa, "0.000") + " " + Label18.Text + "\s"
             Else
-                Dim bb As Long = (timer - copytime(7)) / 1000
+                Dim bb As Long = (timer - copytime(9)) / 1000
                 Label16.Text = Fix(bb / 60) & ":" & Format(bb - Fix(bb / 60) * 60, "00")
             End If
         End If
@@ -213,7 +213,7 @@ Partial Public Class Form1_10_Port
                 Dim aa As Long = rate / 1000
                 Label12.Text = Format(Val(textbox14.Text) / aa, "0.000") + " " + Label18.Text + "\s"
             Else
-                Dim bb As Long = (timer - copytime(7)) / 1000
+                Dim bb As Long = (timer - copytime(10)) / 1000
                 Label12.Text = Fix(bb / 60) & ":" & Format(bb - Fix(bb / 60) * 60, "00")
             End If
         End If

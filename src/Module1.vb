@@ -356,4 +356,31 @@ ErrHandle:
         t.Start()
     End Sub
 
+    ''' <summary>
+    ''' Paralleles Kopieren: ein Port bekommt seinen Kopier-Thread, wenn sein Stick da ist und er
+    ''' bereit ist (sprachdatei(18)).
+    ''' </summary>
+    Public Function port_bereit(ByVal pfad As String, ByVal status As String) As Boolean
+        Return pfad <> "" And System.IO.Directory.Exists(pfad) And status = sprachdatei(18)
+    End Function
+
+    ''' <summary>
+    ''' Startet den Kopier-Thread (datacopyN.p1) eines Ports mit seinen Eingaben.
+    ''' </summary>
+    Public Sub kopie_sp(ByVal calc As Object, ByVal n As Integer, ByVal pfad As String, ByVal bild As System.Windows.Forms.PictureBox, ByVal quellpfad As String, ByVal status() As String, ByVal lösch As Boolean, ByVal verivy As Boolean)
+        status(n) = sprachdatei(24)
+        portstatus(n) = 1
+        copytime(n) = timer()
+        bild.Visible = True
+        calc.stick_ = CStr(n)
+        calc.laufwerk_ = IIf(pfad.EndsWith("\"), pfad, pfad & "\")
+        calc.quellpfad_ = quellpfad
+        calc.dir1_ = New System.IO.DirectoryInfo(quellpfad)
+        calc.lösch = IIf(lösch, 1, 0)
+        calc.verivy = verivy
+        calc.ph_drive_2 = Val(physical_drive(n))
+        Dim t As New System.Threading.Thread(Sub() calc.p1())
+        t.Start()
+    End Sub
+
 End Module

@@ -313,4 +313,20 @@ Partial Public Class analyzer
 
 #End Region
 
+    ''' <summary>
+    ''' Der Analyzer arbeitet auf dem Laufwerk an Port 1 (anylycer_drive) mit dem Flashtest test1.
+    ''' </summary>
+    Private Sub analyzer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        analycer_drive = anylycer_drive
+        test1 = New Flashtest_schreibenlesen
+    End Sub
+
+    Private Sub analyzer_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        Timer1.Enabled = False
+        img_fortschritt.Enabled = False
+        port_control.Enabled = False
+        Drivetrennung.Enabled = False
+        test1 = Nothing
+    End Sub
+
 End Class

@@ -54,6 +54,8 @@ Public Class analyzer_img_viewer
     Private analycer_drive As String
 
     Public WithEvents RAWimage1 As RAWmode_Port1
+    Dim mythread As System.Threading.Thread
+    Private Declare Function GetWriteProgress Lib "oem_usb_support.dll" (ByVal Port As Int32) As Int32
 
     Const IOCTL_DISK_GET_DRIVE_GEOMETRY As Int32 = 458752
 
@@ -985,6 +987,56 @@ L0:
         img_schreiben_status = 1
     End Sub
 
+    ''' <summary>
+    ''' Read RAW IMG: liest das Volume des Laufwerks an Port 1 mit RAWimage1.IMG_lesen in test.img.
+    ''' </summary>
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
+        img_stop = 0
+        RAWimage1 = New RAWmode_Port1
+        RAWimage1.quelle = analycer_drive
+        RAWimage1.ziel = "test.img"
+        mythread = New System.Threading.Thread(AddressOf RAWimage1.IMG_lesen)
+        mythread.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Write RAW IMG: schreibt test.img mit RAWimage1.img_schreiben auf das Volume an Port 1;
+    ''' IMG_schreiben zeigt den Fortschritt.
+    ''' </summary>
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
+        RAWimage1 = New RAWmode_Port1
+        RAWimage1.quelle = "test.img"
+        RAWimage1.ziel = analycer_drive
+        RAWimage1.port = "1"
+        mythread = New System.Threading.Thread(AddressOf RAWimage1.img_schreiben)
+        mythread.Start()
+        IMG_schreiben.Enabled = True
+    End Sub
+
+    Private Sub IMG_schreiben_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IMG_schreiben.Tick
+        ' Die auf Port 1 geschriebenen Bytes, bis img_schreiben fertig ist.
+        If mythread.IsAlive = True Then
+            TextBox9.Text = CLng(GetWriteProgress(1)) * p_bytesprosektor
+        Else
+            IMG_schreiben.Enabled = False
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Verify start: vergleicht die Volumes an Port 1 und Port 2 mit RAWimage1.DirektVerify;
+    ''' jeder Unterschied kommt über refresh_4 in ListBox5, cancel (Button15) setzt threadstop.
+    ''' </summary>
+    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
+        ListBox5.Items.Clear()
+        Label25.Text = "--"
+        threadstop = False
+        RAWimage1 = New RAWmode_Port1
+        RAWimage1.quelle1 = analycer_drive
+        RAWimage1.quelle2 = Form1_10_Port.TextBox5.Text
+        mythread = New System.Threading.Thread(AddressOf RAWimage1.DirektVerify)
+        mythread.Start()
+    End Sub
+
     Private Sub Button3_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
 
     End Sub
@@ -1355,11 +1407,9 @@ L0:
 
                 For anzahl_sektoren = 0 To geometry_bytesektoren - 1
 
-                    ' Zero bytes become spaces both in the text searched and in the dump shown
-                    ' after a hit. A hit therefore lists 32 where the sector holds 0, and spaces
-                    ' in the search text also match zero bytes.
-                    If sektorenarray(anzahl_sektoren) = 0 Then sektorenarray(anzahl_sektoren) = 32
-                    testzeile = testzeile & Chr(sektorenarray(anzahl_sektoren))
+                    ' Zero bytes become spaces in the text searched, so spaces in the search text
+                    ' also match zero bytes; the dump after a hit shows the sector as read.
+                    If sektorenarray(anzahl_sektoren) = 0 Then testzeile = testzeile & Chr(32) Else testzeile = testzeile & Chr(sektorenarray(anzahl_sektoren))
                     Application.DoEvents()
 
                 Next
@@ -1579,8 +1629,8 @@ L0:
         Dim sektorenarray As Byte()
 
 
-        ' The loop has no exit of its own before sector 99,999,999. Reaching the drive end shows
-        ' up only as an error raised to L0, which prints a byte size from the sector reached.
+        ' The first sector that cannot be read (or reads 0 bytes) ends the loop at L0, which
+        ' prints a byte size from the sector reached.
         ' Example: an error at sector 8,000,000 with 512-byte sectors reports 7,999,999 × 512 =
         ' 4,095,999,488.
         For anzahl_sektoren = startsektor To 99999999
@@ -1597,6 +1647,7 @@ L0:
             zielseektorbyte = SetFilePointer(quellhandle, anzahl_sektoren * geometry_bytesektoren, 0, 0)
 
             retval = ReadFile(quellhandle, sektorenarray, bytes_pro_sektor, bytesread, IntPtr.Zero)
+            If retval = False Or bytesread = 0 Then GoTo L0
 
         Next
         DismountVolume(quellhandle)

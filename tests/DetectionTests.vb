@@ -1,0 +1,83 @@
+Imports System.Drawing
+Imports USB_Copy
+
+''' <summary>
+''' Issue 7: Laufwerkserkennung (Timer2 → status_2 → laufwerke_vergeben), drive.ini und der Wechsel
+''' zum 10-Port-Fenster. drive.ini liegt im aktuellen Verzeichnis: jeder Test hat sein eigenes.
+''' </summary>
+Public Class DetectionTests
+    Implements IDisposable
+
+    Private ReadOnly altesVerzeichnis As String = Environment.CurrentDirectory
+    Private ReadOnly alt() As Object = {Module1.driveini, Module1.hub_abfrage, Module1.HUB_Version}
+    Private ReadOnly blau As Integer = Color.FromArgb(0, 0, 255).ToArgb()
+
+    Public Sub New()
+        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "usbcopy-" & Guid.NewGuid().ToString("N"))).FullName
+        ' was Form1_Load vor der Erkennung setzt
+        Module1.driveini = "0"
+        Module1.hub_abfrage = 1
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.CurrentDirectory = altesVerzeichnis
+        Environment.SetEnvironmentVariable("USBCOPY_HUB", Nothing)
+        Module1.driveini = alt(0) : Module1.hub_abfrage = alt(1) : Module1.HUB_Version = alt(2)
+    End Sub
+
+    Private Shared Function Ports(ByVal f As Form1) As String()
+        Return {f.laufwerk1.Text, f.TextBox5.Text, f.TextBox8.Text, f.TextBox11.Text, f.TextBox35.Text, f.TextBox32.Text, f.TextBox29.Text}
+    End Function
+
+    <Fact>
+    Public Sub DriveIni_belegt_die_Ports_und_faerbt_vorhandene_Sticks_blau()
+        File.WriteAllText("drive.ini", "STICK1=E:\" & vbCrLf & "STICK2=F:\" & vbCrLf & "STICK4=H:\" & vbCrLf)
+        NeueSticks("EFG")
+        Using f As New Form1
+            SpracheLaden(f, "english1.dat")
+            Rufe(f, "status_2")
+            Assert.Equal({"E:\", "F:\", "", "H:\", "", "", ""}, Ports(f))
+            Assert.Equal(blau, f.Button17.BackColor.ToArgb())
+            Assert.Equal(blau, f.Button18.BackColor.ToArgb())
+            Assert.NotEqual(blau, f.Button20.BackColor.ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Erkennung_laeuft_von_selbst_und_belegt_die_Ports_nach_der_Porttabelle()
+        NeueSticks("EFG")
+        Using f As New Form1
+            SpracheLaden(f, "english1.dat")
+            Assert.True(Warten(Function() f.TextBox8.Text <> ""))
+            Assert.Equal({"E:\", "F:\", "G:\", "", "", "", ""}, Ports(f))
+            Assert.Equal("Hub Version D V3-1", f.Label48.Text)
+            Assert.Equal("5", Module1.physical_drive(2)) ' der zweite Stick (F:) zählt einmal
+            Assert.Equal(blau, f.Button19.BackColor.ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub V2plus_Hub_uebergibt_an_das_10_Port_Fenster()
+        Environment.SetEnvironmentVariable("USBCOPY_HUB", "10")
+        NeueSticks("EFGN")
+        Using f As New Form1
+            SpracheLaden(f, "english1.dat")
+            ' das Standardfenster, das copybox_10port zeigt; sein Load (Lizenzprüfung) läuft im Test nicht
+            Dim f10 As Form1_10_Port = USB_Copy.My.MyProject.Forms.Form1_10_Port
+            RemoveHandler f10.Load, DirectCast([Delegate].CreateDelegate(GetType(EventHandler), f10, "Form1_10_Port_Load"), EventHandler)
+            Try
+                Rufe(f, "status_2")
+                Assert.True(f10.Visible)
+                Assert.False(f.Timer2.Enabled Or f.Timer3.Enabled)
+                Module1.hub_abfrage = 1 ' wie Form1_10_Port_Load
+                Assert.True(Warten(Function() f10.TextBox18.Text <> ""))
+                Assert.Equal({"E:\", "F:\", "G:\", "N:\"}, {f10.laufwerk1.Text, f10.TextBox5.Text, f10.TextBox8.Text, f10.TextBox18.Text})
+                Assert.Equal("Hub ORI-2.0", f10.Label48.Text)
+            Finally
+                f10.Hide()
+                USB_Copy.My.MyProject.Forms.Form1_10_Port = Nothing
+            End Try
+        End Using
+    End Sub
+
+End Class
