@@ -345,6 +345,7 @@ Partial Class Form1
         Me.GroupBox1.Controls.Add(Me.TextBox13)
         Me.GroupBox1.Controls.Add(Me.textbox14)
         Me.GroupBox1.Controls.Add(Me.Label18)
+        Me.GroupBox1.Controls.Add(Me.Label17)
         Me.GroupBox1.Location = New System.Drawing.Point(8, 6)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(412, 130)
@@ -416,7 +417,7 @@ Partial Class Form1
         '
         'textbox14
         '
-        Me.textbox14.Location = New System.Drawing.Point(152, 86)
+        Me.textbox14.Location = New System.Drawing.Point(246, 86)
         Me.textbox14.Name = "textbox14"
         Me.textbox14.Size = New System.Drawing.Size(80, 16)
         Me.textbox14.TabIndex = 9
@@ -424,7 +425,7 @@ Partial Class Form1
         '
         'Label18
         '
-        Me.Label18.Location = New System.Drawing.Point(236, 86)
+        Me.Label18.Location = New System.Drawing.Point(330, 86)
         Me.Label18.Name = "Label18"
         Me.Label18.Size = New System.Drawing.Size(44, 16)
         Me.Label18.TabIndex = 10
@@ -473,7 +474,6 @@ Partial Class Form1
         '
         Me.GroupBox3.Controls.Add(Me.Label26)
         Me.GroupBox3.Controls.Add(Me.Label48)
-        Me.GroupBox3.Controls.Add(Me.Label17)
         Me.GroupBox3.Controls.Add(Me.textbox15)
         Me.GroupBox3.Controls.Add(Me.Button3)
         Me.GroupBox3.Location = New System.Drawing.Point(642, 6)
@@ -500,15 +500,15 @@ Partial Class Form1
         '
         'Label17
         '
-        Me.Label17.Location = New System.Drawing.Point(8, 62)
+        Me.Label17.Location = New System.Drawing.Point(152, 86)
         Me.Label17.Name = "Label17"
         Me.Label17.Size = New System.Drawing.Size(90, 16)
         Me.Label17.TabIndex = 18
-        Me.Label17.Text = "Gesamt:"
+        Me.Label17.Text = "Datenmenge:"
         '
         'textbox15
         '
-        Me.textbox15.Location = New System.Drawing.Point(100, 62)
+        Me.textbox15.Location = New System.Drawing.Point(8, 62)
         Me.textbox15.Name = "textbox15"
         Me.textbox15.Size = New System.Drawing.Size(100, 16)
         Me.textbox15.TabIndex = 19
