@@ -266,7 +266,7 @@ Partial Public Class Form1
         End If
         status(1) = status_
         If MenuItem24.Checked = True Then
-            Label27.Text = Format((copydata(CInt(2)) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label27.Text = Format((copydata(1) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(1) = (timer - Val(rate)) / 1000
             Dim hh As Long = Fix(copytime_(1) / 3600)
@@ -282,10 +282,9 @@ Partial Public Class Form1
         copydata3(1) = Val(soll)
     End Sub
     ''' <summary>
-    ''' Has no Handles clause, so it runs only when attached with AddHandler or called directly. It
-    ''' updates the same bar and label as calc2's handler.
+    ''' Image-verify progress of calcV2. It updates the same bar and label as calc2's handler.
     ''' </summary>
-    Public Sub calcv2_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer)
+    Public Sub calcv2_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV2.img_verify_response1
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -318,10 +317,9 @@ Partial Public Class Form1
         copydata3(port) = Val(soll)
     End Sub
     ''' <summary>
-    ''' Same as calc3's handler but with no Handles clause, so it runs only when attached or called
-    ''' directly.
+    ''' Same as calc3's handler, for the image-verify progress of calcV3.
     ''' </summary>
-    Public Sub calcv3_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer)
+    Public Sub calcv3_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV3.img_verify_response1
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -338,7 +336,7 @@ Partial Public Class Form1
         End If
         status(port) = status_
         If MenuItem24.Checked = True Then
-            Label29.Text = Format((copydata(CInt(2)) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label29.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(port) = (timer - Val(rate)) / 1000
             Dim hh As Long = Fix(copytime_(port) / 3600)
@@ -354,10 +352,9 @@ Partial Public Class Form1
         copydata3(port) = Val(soll)
     End Sub
     ''' <summary>
-    ''' Same as calc4's handler but with no Handles clause, so it runs only when attached or called
-    ''' directly.
+    ''' Same as calc4's handler, for the image-verify progress of calcV4.
     ''' </summary>
-    Public Sub calcv4_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer)
+    Public Sub calcv4_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV4.img_verify_response1
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -374,13 +371,118 @@ Partial Public Class Form1
         End If
         status(port) = status_
         If MenuItem24.Checked = True Then
-            Label42.Text = Format((copydata(CInt(2)) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label42.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(port) = (timer - Val(rate)) / 1000
             Dim hh As Long = Fix(copytime_(port) / 3600)
             Dim mm As Long = Fix((copytime_(port) - hh * 3600) / 60)
             Dim ss As Long = Fix(copytime_(port) - (hh * 3600) - (mm * 60))
             Label42.Text = Format(hh, "00") & ":" & Format(mm, "00") & ":" & Format(ss, "00")
+
+        End If
+        If Val(ist) = 0 And copydata2(port) = 1 Then
+            copydata(port) = copydata(port) + copydata3(port)
+        End If
+        copydata2(port) = 1
+        copydata3(port) = Val(soll)
+    End Sub
+    ''' <summary>
+    ''' Same steps as calcv4_img_verify_response1, for calcV5 with ProgressBar8 and Label43.
+    ''' </summary>
+    Public Sub calcv5_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV5.img_verify_response1
+        On Error Resume Next
+        If soll > 2147483640 Then
+
+            ProgressBar8.Maximum = (soll / 1024)
+
+            ProgressBar8.Value = (ist / 1024)
+
+        Else
+
+            ProgressBar8.Maximum = (soll)
+
+            ProgressBar8.Value = (ist)
+
+        End If
+        status(port) = status_
+        If MenuItem24.Checked = True Then
+            Label43.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+        Else
+            copytime_(port) = (timer - Val(rate)) / 1000
+            Dim hh As Long = Fix(copytime_(port) / 3600)
+            Dim mm As Long = Fix((copytime_(port) - hh * 3600) / 60)
+            Dim ss As Long = Fix(copytime_(port) - (hh * 3600) - (mm * 60))
+            Label43.Text = Format(hh, "00") & ":" & Format(mm, "00") & ":" & Format(ss, "00")
+
+        End If
+        If Val(ist) = 0 And copydata2(port) = 1 Then
+            copydata(port) = copydata(port) + copydata3(port)
+        End If
+        copydata2(port) = 1
+        copydata3(port) = Val(soll)
+    End Sub
+    ''' <summary>
+    ''' The same for calcV6 with ProgressBar7 and Label44.
+    ''' </summary>
+    Public Sub calcv6_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV6.img_verify_response1
+        On Error Resume Next
+        If soll > 2147483640 Then
+
+            ProgressBar7.Maximum = (soll / 1024)
+
+            ProgressBar7.Value = (ist / 1024)
+
+        Else
+
+            ProgressBar7.Maximum = (soll)
+
+            ProgressBar7.Value = (ist)
+
+        End If
+        status(port) = status_
+        If MenuItem24.Checked = True Then
+            Label44.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+        Else
+            copytime_(port) = (timer - Val(rate)) / 1000
+            Dim hh As Long = Fix(copytime_(port) / 3600)
+            Dim mm As Long = Fix((copytime_(port) - hh * 3600) / 60)
+            Dim ss As Long = Fix(copytime_(port) - (hh * 3600) - (mm * 60))
+            Label44.Text = Format(hh, "00") & ":" & Format(mm, "00") & ":" & Format(ss, "00")
+
+        End If
+        If Val(ist) = 0 And copydata2(port) = 1 Then
+            copydata(port) = copydata(port) + copydata3(port)
+        End If
+        copydata2(port) = 1
+        copydata3(port) = Val(soll)
+    End Sub
+    ''' <summary>
+    ''' The same for calcV7 with ProgressBar6 and Label45.
+    ''' </summary>
+    Public Sub calcv7_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV7.img_verify_response1
+        On Error Resume Next
+        If soll > 2147483640 Then
+
+            ProgressBar6.Maximum = (soll / 1024)
+
+            ProgressBar6.Value = (ist / 1024)
+
+        Else
+
+            ProgressBar6.Maximum = (soll)
+
+            ProgressBar6.Value = (ist)
+
+        End If
+        status(port) = status_
+        If MenuItem24.Checked = True Then
+            Label45.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+        Else
+            copytime_(port) = (timer - Val(rate)) / 1000
+            Dim hh As Long = Fix(copytime_(port) / 3600)
+            Dim mm As Long = Fix((copytime_(port) - hh * 3600) / 60)
+            Dim ss As Long = Fix(copytime_(port) - (hh * 3600) - (mm * 60))
+            Label45.Text = Format(hh, "00") & ":" & Format(mm, "00") & ":" & Format(ss, "00")
 
         End If
         If Val(ist) = 0 And copydata2(port) = 1 Then

@@ -8,9 +8,11 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Manuelle Prüfung: "alle" startet einen Verify-Thread für jeden Port mit Stick, sonst nur
-    ''' für den Port in port.
+    ''' für den Port in port. kopiertimer wacht wie beim parallelen Kopieren, bis kein Port mehr
+    ''' arbeitet (dann Button15 und Button4 wieder frei).
     ''' </summary>
     Private Sub prüfen2(ByVal auswahl As String, ByVal meldung As String, ByVal port As String)
+        kopiertimer.Enabled = True
         If prüfport(1, auswahl, port, laufwerk1.Text) Then calcV1 = New datavery1 : verify_start(calcV1, 1, laufwerk1.Text, PictureBox5, quellpfad)
         If prüfport(2, auswahl, port, TextBox5.Text) Then calcV2 = New datavery2 : verify_start(calcV2, 2, TextBox5.Text, PictureBox9, quellpfad)
         If prüfport(3, auswahl, port, TextBox8.Text) Then calcV3 = New datavery3 : verify_start(calcV3, 3, TextBox8.Text, PictureBox10, quellpfad)
@@ -34,10 +36,12 @@ Partial Public Class Form1
             Button15.ForeColor = Color.FromArgb(0, 70, 160)
             Button15.BackColor = Color.FromArgb(255, 255, 0)
             Button15.Text = "Stop"
+            Button4.Enabled = False
         Else
             Button15.ForeColor = Color.FromArgb(255, 255, 255)
             Button15.BackColor = Color.FromArgb(0, 70, 160)
             Button15.Text = sprachdatei(22) & "  <F12>"
+            Button4.Enabled = True
         End If
         If kopie_start = "start" Then
             If kopie_start_nr = 0 Then kopie_sp1()

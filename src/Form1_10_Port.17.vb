@@ -217,7 +217,7 @@ Partial Public Class Form1_10_Port
     ''' <summary>
     ''' Same steps as the calc6 handler, for ProgressBar2 and Label28.
     ''' </summary>
-    Public Sub calcv2_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer)
+    Public Sub calcv2_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV2.img_verify_response1
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -249,7 +249,7 @@ Partial Public Class Form1_10_Port
     ''' <summary>
     ''' Same steps as the calc6 handler, for ProgressBar3 and Label29.
     ''' </summary>
-    Public Sub calcv3_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer)
+    Public Sub calcv3_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV3.img_verify_response1
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -281,7 +281,7 @@ Partial Public Class Form1_10_Port
     ''' <summary>
     ''' Same steps as the calc6 handler, for ProgressBar4 and Label42.
     ''' </summary>
-    Public Sub calcv4_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer)
+    Public Sub calcv4_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV4.img_verify_response1
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -312,7 +312,7 @@ Partial Public Class Form1_10_Port
     ''' <summary>
     ''' Same steps as the calc6 handler, for ProgressBar8 and Label43.
     ''' </summary>
-    Public Sub calcv5_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer)
+    Public Sub calcv5_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV5.img_verify_response1
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -339,6 +339,170 @@ Partial Public Class Form1_10_Port
         copydata2(port) = 1
         copydata3(port) = Val(soll)
 
+    End Sub
+    ''' <summary>
+    ''' Same steps as the calc6 handler, for ProgressBar7 and Label44.
+    ''' </summary>
+    Public Sub calcv6_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV6.img_verify_response1
+        On Error Resume Next
+
+        If soll > 2147483640 Then
+            ProgressBar7.Maximum = (soll / 1024)
+            ProgressBar7.Value = (ist / 1024)
+        Else
+            ProgressBar7.Maximum = soll
+            ProgressBar7.Value = ist
+        End If
+        status(port) = status_
+        If Me.MenuItem24.Checked = True Then
+            Label44.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
+        Else
+            copytime_(port) = (timer() - Val(rate)) / 1000
+            Dim hh, mm, ss As Long
+
+            hh = Fix(copytime_(port) / 3600)
+            mm = Fix((copytime_(port) - (hh * 3600)) / 60)
+            ss = Fix(copytime_(port) - (hh * 3600) - (mm * 60))
+
+            Label44.Text = Format(hh, "00") & ":" & Format(mm, "00") & ":" & Format(ss, "00")
+        End If
+        If Val(ist) = 0 And copydata2(port) = 1 Then copydata(port) += copydata3(port)
+        copydata2(port) = 1
+        copydata3(port) = Val(soll)
+
+    End Sub
+    ''' <summary>
+    ''' Same steps as the calc6 handler, for ProgressBar6 and Label45.
+    ''' </summary>
+    Public Sub calcv7_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV7.img_verify_response1
+        On Error Resume Next
+
+        If soll > 2147483640 Then
+            ProgressBar6.Maximum = (soll / 1024)
+            ProgressBar6.Value = (ist / 1024)
+        Else
+            ProgressBar6.Maximum = soll
+            ProgressBar6.Value = ist
+        End If
+        status(port) = status_
+        If Me.MenuItem24.Checked = True Then
+            Label45.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
+        Else
+            copytime_(port) = (timer() - Val(rate)) / 1000
+            Dim hh, mm, ss As Long
+
+            hh = Fix(copytime_(port) / 3600)
+            mm = Fix((copytime_(port) - (hh * 3600)) / 60)
+            ss = Fix(copytime_(port) - (hh * 3600) - (mm * 60))
+
+            Label45.Text = Format(hh, "00") & ":" & Format(mm, "00") & ":" & Format(ss, "00")
+        End If
+        If Val(ist) = 0 And copydata2(port) = 1 Then copydata(port) += copydata3(port)
+        copydata2(port) = 1
+        copydata3(port) = Val(soll)
+
+    End Sub
+    ''' <summary>
+    ''' Same steps as the calc6 handler, for ProgressBar13 and Label33.
+    ''' </summary>
+    Public Sub calcv8_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV8.img_verify_response1
+        On Error Resume Next
+
+        If soll > 2147483640 Then
+            ProgressBar13.Maximum = (soll / 1024)
+            ProgressBar13.Value = (ist / 1024)
+        Else
+            ProgressBar13.Maximum = soll
+            ProgressBar13.Value = ist
+        End If
+        status(port) = status_
+        If Me.MenuItem24.Checked = True Then
+            Label33.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
+        Else
+            copytime_(port) = (timer() - Val(rate)) / 1000
+            Dim hh, mm, ss As Long
+
+            hh = Fix(copytime_(port) / 3600)
+            mm = Fix((copytime_(port) - (hh * 3600)) / 60)
+            ss = Fix(copytime_(port) - (hh * 3600) - (mm * 60))
+
+            Label33.Text = Format(hh, "00") & ":" & Format(mm, "00") & ":" & Format(ss, "00")
+        End If
+        If Val(ist) = 0 And copydata2(port) = 1 Then copydata(port) += copydata3(port)
+        copydata2(port) = 1
+        copydata3(port) = Val(soll)
+
+    End Sub
+    ''' <summary>
+    ''' Same steps as the calc6 handler, for ProgressBar12 and Label16.
+    ''' </summary>
+    Public Sub calcv9_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV9.img_verify_response1
+        On Error Resume Next
+
+        If soll > 2147483640 Then
+            ProgressBar12.Maximum = (soll / 1024)
+            ProgressBar12.Value = (ist / 1024)
+        Else
+            ProgressBar12.Maximum = soll
+            ProgressBar12.Value = ist
+        End If
+        status(port) = status_
+        If Me.MenuItem24.Checked = True Then
+            Label16.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
+        Else
+            copytime_(port) = (timer() - Val(rate)) / 1000
+            Dim hh, mm, ss As Long
+
+            hh = Fix(copytime_(port) / 3600)
+            mm = Fix((copytime_(port) - (hh * 3600)) / 60)
+            ss = Fix(copytime_(port) - (hh * 3600) - (mm * 60))
+
+            Label16.Text = Format(hh, "00") & ":" & Format(mm, "00") & ":" & Format(ss, "00")
+        End If
+        If Val(ist) = 0 And copydata2(port) = 1 Then copydata(port) += copydata3(port)
+        copydata2(port) = 1
+        copydata3(port) = Val(soll)
+
+    End Sub
+    ''' <summary>
+    ''' Same steps as the calc6 handler, for ProgressBar11 and Label12.
+    ''' </summary>
+    Public Sub calcv10_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV10.img_verify_response1
+        On Error Resume Next
+
+        If soll > 2147483640 Then
+            ProgressBar11.Maximum = (soll / 1024)
+            ProgressBar11.Value = (ist / 1024)
+        Else
+            ProgressBar11.Maximum = soll
+            ProgressBar11.Value = ist
+        End If
+        status(port) = status_
+        If Me.MenuItem24.Checked = True Then
+            Label12.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
+        Else
+            copytime_(port) = (timer() - Val(rate)) / 1000
+            Dim hh, mm, ss As Long
+
+            hh = Fix(copytime_(port) / 3600)
+            mm = Fix((copytime_(port) - (hh * 3600)) / 60)
+            ss = Fix(copytime_(port) - (hh * 3600) - (mm * 60))
+
+            Label12.Text = Format(hh, "00") & ":" & Format(mm, "00") & ":" & Format(ss, "00")
+        End If
+        If Val(ist) = 0 And copydata2(port) = 1 Then copydata(port) += copydata3(port)
+        copydata2(port) = 1
+        copydata3(port) = Val(soll)
+
+    End Sub
+
+    ''' <summary>
+    ''' calcV1 reports the start and end of its image verify (checking, stopped, error, ok) as the
+    ''' status of port 1.
+    ''' </summary>
+    Private Sub calcV1_refresh_1(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calcV1.refresh_1
+        On Error Resume Next
+        status(1) = status_
     End Sub
 #End Region
 

@@ -69,9 +69,11 @@ Partial Public Class Form1_10_Port
 
     ''' <summary>
     ''' Manuelle Prüfung: "alle" startet einen Verify-Thread für jeden Port mit Stick, sonst nur
-    ''' für den Port in port.
+    ''' für den Port in port. kopiertimer wacht wie beim parallelen Kopieren, bis kein Port mehr
+    ''' arbeitet (dann Button15 und Button4 wieder frei).
     ''' </summary>
     Private Sub prüfen2(ByVal auswahl As String, ByVal meldung As String, ByVal port As String)
+        kopiertimer.Enabled = True
         If prüfport(1, auswahl, port, laufwerk1.Text) Then calcV1 = New datavery1 : verify_start(calcV1, 1, laufwerk1.Text, PictureBox5, quellpfad)
         If prüfport(2, auswahl, port, TextBox5.Text) Then calcV2 = New datavery2 : verify_start(calcV2, 2, TextBox5.Text, PictureBox9, quellpfad)
         If prüfport(3, auswahl, port, TextBox8.Text) Then calcV3 = New datavery3 : verify_start(calcV3, 3, TextBox8.Text, PictureBox10, quellpfad)

@@ -469,7 +469,7 @@ Tryout2:
                         ' Progress is raised only after the clock has moved past the start time.
                         ' ist is the number of bytes matched so far and soll is the expected
                         ' total.
-                        If z2 - z0 <> 0 Then RaiseEvent img_verify_response1(Form1, port, aaa, src, sprachdatei(53), z0)
+                        If z2 - z0 <> 0 Then RaiseEvent img_verify_response1(Me, port, aaa, src, sprachdatei(53), z0)
                     End If
                 End If
             Else
@@ -514,7 +514,7 @@ Tryout2:
                     Else
                         'ok
                         aaa = aaa + laenge
-                        If z2 - z0 <> 0 Then RaiseEvent img_verify_response1(Form1, port, aaa, src, sprachdatei(53), z0)
+                        If z2 - z0 <> 0 Then RaiseEvent img_verify_response1(Me, port, aaa, src, sprachdatei(53), z0)
                     End If
                 End If
             Else

@@ -440,7 +440,7 @@ fehler:
                 ' millisecond has passed since the start.
                 If Buffer2 - Buffer = 0 Then
                 Else
-                    RaiseEvent img_verify_response1(Form1, port, datensumme, Buffersize, sprachdatei(53), Buffer)
+                    RaiseEvent img_verify_response1(Me, port, datensumme, Buffersize, sprachdatei(53), Buffer)
                 End If
 
             Else
@@ -486,7 +486,7 @@ fehler:
                 datensumme = datensumme + written
                 If Buffer2 - Buffer = 0 Then
                 Else
-                    RaiseEvent img_verify_response1(Form1, port, datensumme, Buffersize, sprachdatei(53), Buffer)
+                    RaiseEvent img_verify_response1(Me, port, datensumme, Buffersize, sprachdatei(53), Buffer)
                 End If
             Else
                 LOGprint("Port " & port & " - Verify Error :  can not be read last sector")

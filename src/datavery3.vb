@@ -415,7 +415,7 @@ err1:
                 If (wert - stime2) <> 0 Then
                     ' ist is the byte count compared so far, soll the expected image size. The
                     ' last argument carries the start time in milliseconds, not a rate.
-                    RaiseEvent img_verify_response1(Form1, port, datenabgleich, img_file_length, Module1.sprachdatei(53), CLng(stime2))
+                    RaiseEvent img_verify_response1(Me, port, datenabgleich, img_file_length, Module1.sprachdatei(53), CLng(stime2))
                 End If
 
             Else
@@ -469,7 +469,7 @@ err1:
 
 
                 If (wert - stime2) <> 0 Then
-                    RaiseEvent img_verify_response1(Form1, port, datenabgleich, img_file_length, Module1.sprachdatei(53), CLng(stime2))
+                    RaiseEvent img_verify_response1(Me, port, datenabgleich, img_file_length, Module1.sprachdatei(53), CLng(stime2))
 
                 End If
             Else

@@ -523,12 +523,11 @@ err1_:
 
                 recordcount = recordcount + ReadTotal
                 ' Progress is raised only once a non-zero elapsed time has been measured.
-                ' Listeners receive Form1 as the sender, not this object.
                 If (etime1 - stime1) = 0 Then
 
                 Else
 
-                    RaiseEvent img_verify_response1(Form1, port, recordcount, Geometrysize, sprachdatei(53), etime1 - stime1)
+                    RaiseEvent img_verify_response1(Me, port, recordcount, Geometrysize, sprachdatei(53), stime1)
 
 
                 End If
@@ -607,7 +606,7 @@ err1_:
 
                 Else
 
-                    RaiseEvent img_verify_response1(Form1, port, recordcount, Geometrysize, sprachdatei(53), etime1 - stime1)
+                    RaiseEvent img_verify_response1(Me, port, recordcount, Geometrysize, sprachdatei(53), stime1)
 
 
                 End If
@@ -664,7 +663,7 @@ err_:
             Exit Function
         End If
 
-        For i = 0 To samplenumber + 1
+        For i = 0 To array01.Length - 1
             If Not array01(i) = array02(i) Then
                 vergleichen = False
                 Exit Function

@@ -467,7 +467,7 @@ handleLock:
                 count = count + rdDataSize
 
                 ' Progress is raised only when the millisecond clock has moved since timer_alt.
-                If timer_neu - timer_alt <> 0 Then RaiseEvent img_verify_response1(Form1, port, count, verifysize, sprachdatei(53), timer_alt)
+                If timer_neu - timer_alt <> 0 Then RaiseEvent img_verify_response1(Me, port, count, verifysize, sprachdatei(53), timer_alt)
             Else
                 LOGprint("Port " & port & " - IMG verify Error :  can not be read all Data : numblck: " & (geometry_zlinder - ctr) & "/" & geometry_sekttorencylinder)
                 fehler_ = "04"
@@ -515,7 +515,7 @@ handleLock:
 
                 'Verify
                 count = count + rdDataSize
-                If timer_neu - timer_alt <> 0 Then RaiseEvent img_verify_response1(Form1, port, count, verifysize, sprachdatei(53), timer_alt)
+                If timer_neu - timer_alt <> 0 Then RaiseEvent img_verify_response1(Me, port, count, verifysize, sprachdatei(53), timer_alt)
 
             Else
                 LOGprint("Port " & port & " - Verify Error :  can not be read last sector")

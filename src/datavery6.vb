@@ -377,7 +377,7 @@ err1:
                         ' timer has millisecond resolution, so progress events are skipped when no
                         ' time has passed since adre_wahr.
                         If adre_tat - adre_wahr <> 0 Then
-                            RaiseEvent img_verify_response1(Form1, port, progress, ziel_sektor2, Module1.sprachdatei(53), (adre_wahr))
+                            RaiseEvent img_verify_response1(Me, port, progress, ziel_sektor2, Module1.sprachdatei(53), (adre_wahr))
                         End If
                     End If
                 End If
@@ -419,7 +419,7 @@ err1:
                     Else 'ok
                         progress += wahr
                         If adre_tat - adre_wahr <> 0 Then
-                            RaiseEvent img_verify_response1(Form1, port, progress, ziel_sektor2, Module1.sprachdatei(53), (adre_wahr))
+                            RaiseEvent img_verify_response1(Me, port, progress, ziel_sektor2, Module1.sprachdatei(53), (adre_wahr))
                         End If
                     End If
                 End If

@@ -393,7 +393,7 @@ OPEN_EXISTING, 0, 0)
                 zähler = zähler + nrByteRead
                 ' Progress is raised only when the millisecond clock has moved since zeitstart.
                 If zeitende - zeitstart <> 0 Then
-                    RaiseEvent img_verify_response1(Form1, port, zähler, nrByteWrite, sprachdatei(53), CLng(zeitstart))
+                    RaiseEvent img_verify_response1(Me, port, zähler, nrByteWrite, sprachdatei(53), CLng(zeitstart))
                 End If
             Else
                 LOGprint("Port " & port & " - IMG verify Error :  can not be read all Data : numblck: " & geometry_zlinder - fd3 & "/" & geometry_sekttorencylinder)
@@ -435,7 +435,7 @@ OPEN_EXISTING, 0, 0)
                 End If
                 zähler = zähler + nrByteRead
                 If zeitende - zeitstart <> 0 Then
-                    RaiseEvent img_verify_response1(Form1, port, zähler, nrByteWrite, sprachdatei(53), CLng(zeitstart))
+                    RaiseEvent img_verify_response1(Me, port, zähler, nrByteWrite, sprachdatei(53), CLng(zeitstart))
                 End If
             Else
                 LOGprint("Port " & port & " - Verify Error :  can not be read last sector")

@@ -527,7 +527,7 @@ wait:
 
                 ' Progress is raised only once some milliseconds have passed since the start time.
                 If end_time_verify - start_time_verify <> 0 Then
-                    RaiseEvent img_verify_response1(My.Forms.Form1, port, ausgeschriebene_bytes, zylinder_size, sprachdatei(53), start_time_verify)
+                    RaiseEvent img_verify_response1(Me, port, ausgeschriebene_bytes, zylinder_size, sprachdatei(53), start_time_verify)
 
                 End If
 
@@ -598,7 +598,7 @@ wait:
                 ausgeschriebene_bytes = ausgeschriebene_bytes + sollnumbytes
 
                 If end_time_verify - start_time_verify <> 0 Then
-                    RaiseEvent img_verify_response1(My.Forms.Form1, port, ausgeschriebene_bytes, zylinder_size, sprachdatei(53), start_time_verify)
+                    RaiseEvent img_verify_response1(Me, port, ausgeschriebene_bytes, zylinder_size, sprachdatei(53), start_time_verify)
 
                 End If
             Else

@@ -67,8 +67,8 @@ Public Class datavery1
         End If
         Exit Sub
 fe:
-        ' On a runtime error, the error text is reported instead of a language string.
-        RaiseEvent done_very(Me, Err.Description, ii)
+        ' A runtime error is reported with text 25.
+        RaiseEvent done_very(Me, sprachdatei(25), ii)
 
     End Sub
 
@@ -438,10 +438,10 @@ fe:
                         Exit Sub
                     Else
                         groesse_gesamt = groesse_gesamt + quelllen
-                        ' The progress event is raised only after some milliseconds have passed,
-                        ' so its rate argument is never 0.
+                        ' The progress event is raised only after some milliseconds have passed.
+                        ' Its rate argument is the start time, as the handlers take it.
                         If ti2 - ti <> 0 Then
-                            RaiseEvent img_verify_response1(Form1, port, groesse_gesamt, quelllen_ges, sprachdatei(53), ti2 - ti)
+                            RaiseEvent img_verify_response1(Me, port, groesse_gesamt, quelllen_ges, sprachdatei(53), ti)
                         End If
                     End If
                 End If
@@ -498,7 +498,7 @@ fe:
                     Else
                         groesse_gesamt = groesse_gesamt + quelllen
                         If ti2 - ti <> 0 Then
-                            RaiseEvent img_verify_response1(Form1, port, groesse_gesamt, quelllen_ges, sprachdatei(53), ti2 - ti)
+                            RaiseEvent img_verify_response1(Me, port, groesse_gesamt, quelllen_ges, sprachdatei(53), ti)
                         End If
                     End If
                 End If

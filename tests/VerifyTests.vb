@@ -1,0 +1,132 @@
+Imports USB_Copy
+Imports System.Linq
+
+''' <summary>
+''' Issue 6: die manuelle Prüfung (Button4 → manuelles_prüfen → prüfen2) vergleicht jeden Stick über
+''' seinen Verify-Worker dataveryN mit dem Master, in beiden Fenstern.
+''' </summary>
+Public Class VerifyTests
+
+    ' Laufwerksfeld und Dateibalken von Port 1..10 (Form1 hat die ersten sieben).
+    Private Shared ReadOnly Laufwerke() As String = {"laufwerk1", "TextBox5", "TextBox8", "TextBox11", "TextBox35", "TextBox32", "TextBox29", "TextBox25", "TextBox21", "TextBox18"}
+    Private Shared ReadOnly Balken() As String = {"ProgressBar1", "ProgressBar2", "ProgressBar3", "ProgressBar4", "ProgressBar8", "ProgressBar7", "ProgressBar6", "ProgressBar13", "ProgressBar12", "ProgressBar11"}
+
+    <Fact>
+    Public Sub Form1_Ordnermaster_guter_Stick_ok_geaenderter_und_unvollstaendiger_fehlerhaft()
+        Using f As New Form1
+            Ordnermaster(f, 7)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Form1_10_Port_Ordnermaster_guter_Stick_ok_geaenderter_und_unvollstaendiger_fehlerhaft()
+        Using f As New Form1_10_Port
+            Ordnermaster(f, 10)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Form1_Imagemaster_ein_abweichender_Block_fehlerhaft()
+        Using f As New Form1
+            Imagemaster(f, 7)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Form1_10_Port_Imagemaster_ein_abweichender_Block_fehlerhaft()
+        Using f As New Form1_10_Port
+            Imagemaster(f, 10)
+        End Using
+    End Sub
+
+    ''' <summary>Ports 1, 4 und der letzte: gut, eine Datei geändert, eine Datei fehlt.</summary>
+    Private Shared Sub Ordnermaster(ByVal f As Form, ByVal letzter As Integer)
+        Dim m As String = Master(f)
+        File.WriteAllText(Path.Combine(m, "a.txt"), "eins")
+        Directory.CreateDirectory(Path.Combine(m, "sub"))
+        File.WriteAllText(Path.Combine(m, "sub", "b.txt"), "zwei")
+        Dim ports() As Integer = {1, 4, letzter}
+        Dim sticks As String = NeueSticks(Buchstaben(ports))
+        For Each p As Integer In ports
+            Dim s As String = Path.Combine(sticks, Chr(68 + p))
+            Directory.CreateDirectory(Path.Combine(s, "sub"))
+            File.WriteAllText(Path.Combine(s, "a.txt"), "eins")
+            File.WriteAllText(Path.Combine(s, "sub", "b.txt"), "zwei")
+        Next
+        File.WriteAllText(Path.Combine(sticks, "H", "sub", "b.txt"), "zwie")
+        File.Delete(Path.Combine(sticks, Chr(68 + letzter), "a.txt"))
+
+        Dim status() As String = Pruefen(f, ports)
+        Assert.Equal({sprachdatei(26), sprachdatei(33), sprachdatei(33)}, {status(1), status(4), status(letzter)})
+        For Each p As Integer In ports
+            Assert.True(CType(Control(f, Balken(p - 1)), ProgressBar).Value > 0, "Balken von Port " & p)
+        Next
+    End Sub
+
+    ''' <summary>Alle Ports mit dem Image des Masters, Port 4 weicht in einem Block um ein Byte ab.</summary>
+    Private Shared Sub Imagemaster(ByVal f As Form, ByVal anzahl As Integer)
+        ' Kopf: Zylinder, Spuren je Zylinder, Sektoren je Spur, Bytes je Sektor (je 10 Ziffernbytes),
+        ' dann 3 Zylinder zu 4096 Bytes und ein Rest von 1000 Bytes.
+        Dim kopf(99) As Byte, daten(3 * 4096 + 999) As Byte
+        Dim werte() As Integer = {3, 1, 8, 512}
+        For i As Integer = 0 To 3
+            For j As Integer = 0 To 9
+                kopf(i * 10 + j) = CByte(Val(werte(i).ToString("0000000000").Chars(j)))
+            Next
+        Next
+        For i As Integer = 0 To daten.Length - 1
+            daten(i) = CByte((i * 7) Mod 251)
+        Next
+        File.WriteAllBytes(Path.Combine(Master(f), "ucb.img"), kopf.Concat(daten).ToArray())
+        Dim ports() As Integer = Enumerable.Range(1, anzahl).ToArray()
+        Dim sticks As String = NeueSticks(Buchstaben(ports))
+        For Each p As Integer In ports
+            File.WriteAllBytes(Path.Combine(sticks, Chr(68 + p) & ".img"), daten)
+        Next
+        daten(4096 + 300) = CByte(daten(4096 + 300) Xor 1)
+        File.WriteAllBytes(Path.Combine(sticks, "H.img"), daten)
+
+        Dim status() As String = Pruefen(f, ports)
+        For Each p As Integer In ports
+            Assert.Equal(If(p = 4, sprachdatei(33), sprachdatei(26)), status(p))
+        Next
+    End Sub
+
+    ''' <summary>Ein leerer Master unter contentpfad\masterdaten\m\, wie Form1_Load quellpfad bildet.</summary>
+    Private Shared Function Master(ByVal f As Form) As String
+        SpracheLaden(f, "german1.dat")
+        contentpfad = Path.Combine(Path.GetTempPath(), "usbcopy-" & Guid.NewGuid().ToString("N"))
+        masterpfad = "m\"
+        f.GetType().GetField("quellpfad").SetValue(Nothing, contentpfad & "\masterdaten\" & masterpfad)
+        Return Directory.CreateDirectory(Path.Combine(contentpfad, "masterdaten", "m")).FullName
+    End Function
+
+    Private Shared Function Buchstaben(ByVal ports() As Integer) As String
+        Return String.Concat(ports.Select(Function(p) Chr(68 + p)))
+    End Function
+
+    Private Shared Function Control(ByVal f As Form, ByVal name As String) As Control
+        Return f.Controls.Find(name, True)(0)
+    End Function
+
+    ''' <summary>
+    ''' Stick von Port n ist Laufwerk D+n ("E:\" an Port 1). Startet die Prüfung wie Button4 und wartet,
+    ''' bis Button4 wieder frei ist und jeder Port sein Ergebnis hat. Timer2 und Timer3 (Erkennung und
+    ''' Anzeige) ruhen, sonst setzt Timer3 die Balken am Ende zurück.
+    ''' </summary>
+    Private Shared Function Pruefen(ByVal f As Form, ByVal ports() As Integer) As String()
+        For Each p As Integer In ports
+            Control(f, Laufwerke(p - 1)).Text = Chr(68 + p) & ":\"
+        Next
+        For Each t As String In {"_Timer2", "_Timer3"}
+            CType(f.GetType().GetField(t, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f), Timer).Enabled = False
+        Next
+        Dim button4 As Control = Control(f, "Button4")
+        button4.Enabled = False
+        Rufe(f, "manuelles_prüfen")
+        Dim status() As String = Feld(Of String())(f, "status")
+        Assert.True(Warten(Function() button4.Enabled And ports.All(Function(p) status(p) <> sprachdatei(18))), "Button4 wieder frei")
+        Return status
+    End Function
+
+End Class
