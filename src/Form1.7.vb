@@ -336,6 +336,7 @@ Partial Public Class Form1
     ''' and text box, not which handler ran.
     ''' </summary>
     Public Sub calcv1_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV1.done_very
+        SyncLock anzeige_sperre
         PictureBox5.Visible = False
         portstatus(ii) = "0"
 
@@ -406,6 +407,7 @@ Partial Public Class Form1
         status_abfrage()
 
 
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -413,6 +415,7 @@ Partial Public Class Form1
     ''' PictureBox5.
     ''' </summary>
     Public Sub calcv2_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV2.done_very
+        SyncLock anzeige_sperre
         PictureBox9.Visible = False
         portstatus(ii) = "0"
 
@@ -476,6 +479,7 @@ Partial Public Class Form1
         status_abfrage()
 
 
+        End SyncLock
     End Sub
 
 End Class

@@ -39,6 +39,7 @@ Partial Public Class Form1_10_Port
     ''' these steps with a different picture box.
     ''' </summary>
     Sub calcv6_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV6.done_very
+        SyncLock anzeige_sperre
         PictureBox13.Visible = False
         ' ii is converted to a number to index the array.
         portstatus(ii) = "0"
@@ -93,11 +94,13 @@ Partial Public Class Form1_10_Port
         ' Comes last so it sees the port, status and flag already updated for this slot.
         status_abfrage()
 
+        End SyncLock
     End Sub
     ''' <summary>
     ''' Same steps for calcV7, hiding PictureBox14.
     ''' </summary>
     Sub calcv7_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV7.done_very
+        SyncLock anzeige_sperre
         PictureBox14.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then status(ii) = result
@@ -137,11 +140,13 @@ Partial Public Class Form1_10_Port
         End If
         status_abfrage()
 
+        End SyncLock
     End Sub
     ''' <summary>
     ''' Same steps for calcV8, hiding PictureBox3.
     ''' </summary>
     Sub calcv8_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV8.done_very
+        SyncLock anzeige_sperre
         PictureBox3.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then status(ii) = result
@@ -181,11 +186,13 @@ Partial Public Class Form1_10_Port
         End If
         status_abfrage()
 
+        End SyncLock
     End Sub
     ''' <summary>
     ''' Same steps for calcV9, hiding PictureBox2.
     ''' </summary>
     Sub calcv9_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV9.done_very
+        SyncLock anzeige_sperre
         PictureBox2.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then status(ii) = result
@@ -225,11 +232,13 @@ Partial Public Class Form1_10_Port
         End If
         status_abfrage()
 
+        End SyncLock
     End Sub
     ''' <summary>
     ''' Same steps for calcV10, hiding PictureBox1.
     ''' </summary>
     Sub calcv10_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV10.done_very
+        SyncLock anzeige_sperre
         PictureBox1.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then status(ii) = result
@@ -268,6 +277,7 @@ Partial Public Class Form1_10_Port
         End If
         status_abfrage()
 
+        End SyncLock
     End Sub
 
 #End Region

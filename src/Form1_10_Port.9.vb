@@ -13,6 +13,7 @@ Partial Public Class Form1_10_Port
     ''' makes those conversions throw.
     ''' </summary>
     Public Sub calcv1_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV1.done_very
+        SyncLock anzeige_sperre
         PictureBox5.Visible = False
         ' The port is marked "0" in portstatus before anything else, so the code that runs
         ' afterwards sees it as no longer busy.
@@ -68,6 +69,7 @@ Partial Public Class Form1_10_Port
 
         ' Runs last, after the port state, the result text and the counter have all been updated.
         status_abfrage()
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -75,6 +77,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox9).
     ''' </summary>
     Public Sub calcv2_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV2.done_very
+        SyncLock anzeige_sperre
         PictureBox9.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -116,6 +119,7 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -123,6 +127,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox10).
     ''' </summary>
     Public Sub calcv3_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV3.done_very
+        SyncLock anzeige_sperre
         PictureBox10.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -164,6 +169,7 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -171,6 +177,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox11).
     ''' </summary>
     Public Sub calcv4_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV4.done_very
+        SyncLock anzeige_sperre
         PictureBox11.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -212,6 +219,7 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -219,6 +227,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox12).
     ''' </summary>
     Public Sub calcv5_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV5.done_very
+        SyncLock anzeige_sperre
         PictureBox12.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -260,6 +269,7 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
+        End SyncLock
     End Sub
 
 End Class

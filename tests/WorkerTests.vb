@@ -68,10 +68,12 @@ Public Class WorkerTests
         Rufe(f, "img_copy_fortschrittsüberwachung")
         ' Ein Tick startet einen Port; die Ticks folgen hier gleich aufeinander, damit kopiertimer
         ' die Ports arbeiten sieht und nach dem Lauf (Form1_10_Port) resp.txt schreibt.
-        For i As Integer = 1 To 10
+        For i As Integer = 1 To 11
             Rufe(f, "kopiertimer_Tick", f, EventArgs.Empty)
         Next
-        Assert.True(Warten(Function() kopie_start = "off" AndAlso portstatus.All(Function(p) p = 0), 60))
+        ' Der elfte Tick folgt dem Start des letzten Ports sofort und sieht ihn arbeiten; der Tick nach
+        ' dem Lauf schreibt dann resp.txt.
+        Assert.True(Warten(Function() kopie_start = "off" AndAlso portstatus.All(Function(p) p = 0) AndAlso ports.All(Function(n) status(n) = sprachdatei(26) OrElse status(n) = sprachdatei(25)), 60))
         Rufe(f, "kopiertimer_Tick", f, EventArgs.Empty)
         Return status
     End Function
