@@ -142,7 +142,6 @@ Fehler:
         ' Any failing statement is skipped. If a counter box holds non-numeric text, Int fails,
         ' that count stays as it was, and the rest of the handler still runs.
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(1) = 0
         Me.PictureBox5.Visible = False
 
@@ -200,7 +199,6 @@ Fehler:
 
         End If
 
-        End SyncLock
     End Sub
 
     ''' <summary>
@@ -208,7 +206,6 @@ Fehler:
     ''' </summary>
     Private Sub calc2_done_2(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer, ByVal f_meldung As String, ByVal lic_meldung1 As String) Handles calc2.done_2
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(2) = 0
         Me.PictureBox9.Visible = False
 
@@ -249,7 +246,6 @@ Fehler:
             counter_write()
 
         End If
-        End SyncLock
     End Sub
 
     ''' <summary>
@@ -257,7 +253,6 @@ Fehler:
     ''' </summary>
     Private Sub calc3_done_3(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc3.done_3
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(3) = 0
         Me.PictureBox10.Visible = False
 
@@ -299,14 +294,12 @@ Fehler:
             counter_write()
 
         End If
-        End SyncLock
     End Sub
     ''' <summary>
     ''' Same steps as calc1_done_1 for port 4, counted in TextBox9 and timed from copytime(4).
     ''' </summary>
     Private Sub calc4_done_4(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc4.done_4
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(4) = 0
         Me.PictureBox11.Visible = False
 
@@ -347,7 +340,6 @@ Fehler:
             counter_write()
 
         End If
-        End SyncLock
     End Sub
 
     ''' <summary>
@@ -355,7 +347,6 @@ Fehler:
     ''' </summary>
     Private Sub calc5_done_5(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc5.done_5
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(5) = 0
         Me.PictureBox12.Visible = False
 
@@ -396,7 +387,6 @@ Fehler:
             counter_write()
 
         End If
-        End SyncLock
     End Sub
 
     ''' <summary>
@@ -404,7 +394,6 @@ Fehler:
     ''' </summary>
     Private Sub calc6_done_6(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc6.done_6
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(6) = 0
         Me.PictureBox13.Visible = False
 
@@ -445,7 +434,6 @@ Fehler:
             counter_write()
 
         End If
-        End SyncLock
     End Sub
 
 End Class

@@ -36,7 +36,6 @@ Partial Public Class Form1
         ' Any failing statement is skipped, so the remaining display and counter updates still
         ' run.
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(7) = 0
         PictureBox14.Visible = False ' Button verbergen
 
@@ -87,7 +86,6 @@ Partial Public Class Form1
             textbox15.Text = CType(Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text), String)
             counter_write()
         End If
-        End SyncLock
     End Sub
 
     Public Function getHash(ByVal input2 As String) As String 'Hash

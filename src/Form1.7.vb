@@ -336,7 +336,7 @@ Partial Public Class Form1
     ''' and text box, not which handler ran.
     ''' </summary>
     Public Sub calcv1_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV1.done_very
-        SyncLock anzeige_sperre
+        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
         PictureBox5.Visible = False
         portstatus(ii) = "0"
 
@@ -407,7 +407,7 @@ Partial Public Class Form1
         status_abfrage()
 
 
-        End SyncLock
+        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -415,7 +415,7 @@ Partial Public Class Form1
     ''' PictureBox5.
     ''' </summary>
     Public Sub calcv2_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV2.done_very
-        SyncLock anzeige_sperre
+        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
         PictureBox9.Visible = False
         portstatus(ii) = "0"
 
@@ -479,7 +479,7 @@ Partial Public Class Form1
         status_abfrage()
 
 
-        End SyncLock
+        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
 End Class

@@ -311,7 +311,6 @@ fehler:
     Private Sub calc1_done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String _
            , ByVal rate As Integer, ByVal f_meldung As String, ByVal lic_meldung1 As String) Handles calc1.done_1
         On Error Resume Next
-        SyncLock anzeige_sperre
 
         Dim zeit As Long
         portstatus(1) = 0
@@ -360,7 +359,6 @@ fehler:
 
         End If
 
-        End SyncLock
     End Sub
 
     ''' <summary>
@@ -369,7 +367,6 @@ fehler:
     Private Sub calc2_done_2(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer _
                              , ByVal f_meldung As String, ByVal lic_meldung1 As String) Handles calc2.done_2
         On Error Resume Next
-        SyncLock anzeige_sperre
         Dim zeit As Long
 
         portstatus(2) = 0
@@ -406,7 +403,6 @@ fehler:
             textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
-        End SyncLock
     End Sub
 
     ''' <summary>
@@ -415,7 +411,6 @@ fehler:
     Private Sub calc3_done_3(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc3.done_3
 
         On Error Resume Next
-        SyncLock anzeige_sperre
         Dim zeit As Long
 
         portstatus(3) = 0
@@ -450,7 +445,6 @@ fehler:
             textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
-        End SyncLock
     End Sub
 
     ''' <summary>
@@ -459,7 +453,6 @@ fehler:
     Private Sub calc4_done_4(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc4.done_4
 
         On Error Resume Next
-        SyncLock anzeige_sperre
 
         Dim zeit As Long
 
@@ -496,7 +489,6 @@ fehler:
             textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
-        End SyncLock
     End Sub
 
 End Class

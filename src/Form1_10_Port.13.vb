@@ -15,7 +15,6 @@ Partial Public Class Form1_10_Port
         ' A failing step, such as Int on non-numeric counter text, is skipped and the rest of the
         ' handler still runs.
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(5) = 0
         PictureBox12.Visible = False
 
@@ -58,12 +57,10 @@ Partial Public Class Form1_10_Port
             counter_write()
         End If
 
-        End SyncLock
     End Sub
 
     Private Sub calc6_done_6(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc6.done_6
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(6) = 0
         PictureBox13.Visible = False
         If Vstatus(CInt(ii)) = "0" Then status(CInt(ii)) = result
@@ -94,12 +91,10 @@ Partial Public Class Form1_10_Port
             counter_write()
         End If
 
-        End SyncLock
     End Sub
 
     Private Sub calc7_done_7(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc7.done_7
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(7) = 0
         PictureBox14.Visible = False
         If Vstatus(CInt(ii)) = "0" Then status(CInt(ii)) = result
@@ -129,7 +124,6 @@ Partial Public Class Form1_10_Port
             textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
-        End SyncLock
     End Sub
 
     ''' <summary>

@@ -112,7 +112,6 @@ Partial Public Class Form1_10_Port
         ' Any runtime error, such as Int on non-numeric text, skips to the next statement, so the
         ' rest of the handler still runs.
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(8) = 0
         Ürate(ii) = 0
         PictureBox3.Visible = False
@@ -152,14 +151,12 @@ Partial Public Class Form1_10_Port
             textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
-        End SyncLock
     End Sub
     Sub calc8_verivy_11(ByVal obj As Object, ByVal port As String, ByVal meldung As String) Handles calc8.verivy_11
         prüfen2("0", meldung, port)
     End Sub
     Private Sub calc9_done_9(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc9.done_9
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(9) = 0
         Ürate(ii) = 0
         PictureBox2.Visible = False
@@ -193,14 +190,12 @@ Partial Public Class Form1_10_Port
             textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
-        End SyncLock
     End Sub
     Sub calc9_verivy_11(ByVal obj As Object, ByVal port As String, ByVal meldung As String) Handles calc9.verivy_11
         prüfen2("0", meldung, port)
     End Sub
     Private Sub calc10_done_10(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc10.done_10
         On Error Resume Next
-        SyncLock anzeige_sperre
         portstatus(10) = 0
         Ürate(ii) = 0
         PictureBox1.Visible = False
@@ -230,7 +225,6 @@ Partial Public Class Form1_10_Port
             textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
             counter_write()
         End If
-        End SyncLock
     End Sub
     Sub calc10_verivy_11(ByVal obj As Object, ByVal port As String, ByVal meldung As String) Handles calc10.verivy_11
         prüfen2("0", meldung, port)

@@ -13,7 +13,7 @@ Partial Public Class Form1_10_Port
     ''' makes those conversions throw.
     ''' </summary>
     Public Sub calcv1_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV1.done_very
-        SyncLock anzeige_sperre
+        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
         PictureBox5.Visible = False
         ' The port is marked "0" in portstatus before anything else, so the code that runs
         ' afterwards sees it as no longer busy.
@@ -69,7 +69,7 @@ Partial Public Class Form1_10_Port
 
         ' Runs last, after the port state, the result text and the counter have all been updated.
         status_abfrage()
-        End SyncLock
+        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -77,7 +77,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox9).
     ''' </summary>
     Public Sub calcv2_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV2.done_very
-        SyncLock anzeige_sperre
+        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
         PictureBox9.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -119,7 +119,7 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
-        End SyncLock
+        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -127,7 +127,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox10).
     ''' </summary>
     Public Sub calcv3_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV3.done_very
-        SyncLock anzeige_sperre
+        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
         PictureBox10.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -169,7 +169,7 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
-        End SyncLock
+        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -177,7 +177,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox11).
     ''' </summary>
     Public Sub calcv4_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV4.done_very
-        SyncLock anzeige_sperre
+        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
         PictureBox11.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -219,7 +219,7 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
-        End SyncLock
+        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -227,7 +227,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox12).
     ''' </summary>
     Public Sub calcv5_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV5.done_very
-        SyncLock anzeige_sperre
+        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
         PictureBox12.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -269,7 +269,7 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
-        End SyncLock
+        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
 End Class

@@ -61,8 +61,7 @@ Module Module1
     ''' An upper bound of 10 gives 11 elements, indices 0 to 10.
     ''' </summary>
     Public portstatus(10) As Integer
-    ' Die Fertig-Meldungen der Port-Threads schreiben in dieselben Anzeigen: eine nach der anderen.
-    Public anzeige_sperre As New Object
+    Public anzeige_sperre As New Object ' status_abfrage der Fenster, aus mehreren Threads gerufen
     Public sprachdatei(100) As String
     Public F_kennung(10) As String
     Public reg_kennung(10) As String
