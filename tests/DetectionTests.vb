@@ -17,6 +17,9 @@ Public Class DetectionTests
         ' was Form1_Load vor der Erkennung setzt
         Module1.driveini = "0"
         Module1.hub_abfrage = 1
+        Module1.Produktionsstatus = "standby"
+        Module1.HUB_Version = ""
+        Array.Clear(Module1.portstatus, 0, Module1.portstatus.Length)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -48,7 +51,11 @@ Public Class DetectionTests
         NeueSticks("EFG")
         Using f As New Form1
             SpracheLaden(f, "english1.dat")
-            Assert.True(Warten(Function() f.TextBox8.Text <> ""))
+            ' Timer3 läuft vom Start an und schaltet Timer2 ein, dessen Tick die Erkennung macht.
+            Assert.True(f.Timer3.Enabled)
+            Rufe(f, "Timer3_Tick", f, EventArgs.Empty)
+            Assert.True(f.Timer2.Enabled)
+            Rufe(f, "Timer2_Tick", f, EventArgs.Empty)
             Assert.Equal({"E:\", "F:\", "G:\", "", "", "", ""}, Ports(f))
             Assert.Equal("Hub Version D V3-1", f.Label48.Text)
             Assert.Equal("5", Module1.physical_drive(2)) ' der zweite Stick (F:) zählt einmal
