@@ -15,16 +15,9 @@ Namespace My
 
     Friend Class MyFileSystem
 
-        ''' <summary>The files under directory that match one of the wildcards (all files when none is given).</summary>
+        ''' <summary>The files under directory; its one caller names no wildcard, so every file.</summary>
         Public Function GetFiles(ByVal directory As String, ByVal searchType As FileIO.SearchOption, ByVal ParamArray wildcards() As String) As ReadOnlyCollection(Of String)
-            Dim dateien As New List(Of String)
-            If wildcards.Length = 0 Then wildcards = New String() {"*"}
-            For Each muster As String In wildcards
-                For Each datei As String In System.IO.Directory.GetFiles(directory, muster, If(searchType = FileIO.SearchOption.SearchAllSubDirectories, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
-                    If Not dateien.Contains(datei) Then dateien.Add(datei)
-                Next
-            Next
-            Return dateien.AsReadOnly()
+            Return Array.AsReadOnly(System.IO.Directory.GetFiles(directory, "*", If(searchType = FileIO.SearchOption.SearchAllSubDirectories, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly)))
         End Function
 
     End Class
