@@ -139,6 +139,7 @@ Fehler:
     ''' on success, and updates the port's count and its time or speed label.
     ''' </summary>
     Private Sub calc1_done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer, ByVal f_meldung As String, ByVal lic_meldung1 As String) Handles calc1.done_1
+        If InvokeRequired Then Invoke(New datacopy1.done_1EventHandler(AddressOf calc1_done_1), obj, result, ii, rate, f_meldung, lic_meldung1) : Exit Sub
         ' Any failing statement is skipped. If a counter box holds non-numeric text, Int fails,
         ' that count stays as it was, and the rest of the handler still runs.
         On Error Resume Next
@@ -205,6 +206,7 @@ Fehler:
     ''' Same steps as calc1_done_1 for port 2, counted in TextBox3 and timed from copytime(2).
     ''' </summary>
     Private Sub calc2_done_2(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer, ByVal f_meldung As String, ByVal lic_meldung1 As String) Handles calc2.done_2
+        If InvokeRequired Then Invoke(New datacopy2.done_2EventHandler(AddressOf calc2_done_2), obj, result, ii, rate, f_meldung, lic_meldung1) : Exit Sub
         On Error Resume Next
         portstatus(2) = 0
         Me.PictureBox9.Visible = False
@@ -252,6 +254,7 @@ Fehler:
     ''' Same steps as calc1_done_1 for port 3, counted in TextBox6 and timed from copytime(3).
     ''' </summary>
     Private Sub calc3_done_3(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc3.done_3
+        If InvokeRequired Then Invoke(New datacopy3.done_3EventHandler(AddressOf calc3_done_3), obj, result, ii, rate) : Exit Sub
         On Error Resume Next
         portstatus(3) = 0
         Me.PictureBox10.Visible = False
@@ -299,6 +302,7 @@ Fehler:
     ''' Same steps as calc1_done_1 for port 4, counted in TextBox9 and timed from copytime(4).
     ''' </summary>
     Private Sub calc4_done_4(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc4.done_4
+        If InvokeRequired Then Invoke(New datacopy4.done_4EventHandler(AddressOf calc4_done_4), obj, result, ii, rate) : Exit Sub
         On Error Resume Next
         portstatus(4) = 0
         Me.PictureBox11.Visible = False
@@ -346,6 +350,7 @@ Fehler:
     ''' Same steps as calc1_done_1 for port 5, counted in TextBox33 and timed from copytime(5).
     ''' </summary>
     Private Sub calc5_done_5(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc5.done_5
+        If InvokeRequired Then Invoke(New datacopy5.done_5EventHandler(AddressOf calc5_done_5), obj, result, ii, rate) : Exit Sub
         On Error Resume Next
         portstatus(5) = 0
         Me.PictureBox12.Visible = False
@@ -393,6 +398,7 @@ Fehler:
     ''' Same steps as calc1_done_1 for port 6, counted in TextBox30 and timed from copytime(6).
     ''' </summary>
     Private Sub calc6_done_6(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc6.done_6
+        If InvokeRequired Then Invoke(New datacopy6.done_6EventHandler(AddressOf calc6_done_6), obj, result, ii, rate) : Exit Sub
         On Error Resume Next
         portstatus(6) = 0
         Me.PictureBox13.Visible = False

@@ -33,6 +33,7 @@ Partial Public Class Form1
 
     'fertig ********************************************************************************************************************************************************************************
     Private Sub calc7_done_7(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc7.done_7
+        If InvokeRequired Then Invoke(New datacopy7.done_7EventHandler(AddressOf calc7_done_7), obj, result, ii, rate) : Exit Sub
         ' Any failing statement is skipped, so the remaining display and counter updates still
         ' run.
         On Error Resume Next

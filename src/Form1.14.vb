@@ -12,6 +12,7 @@ Partial Public Class Form1
     ''' adds the size of the finished one to the port's byte total.
     ''' </summary>
     Public Sub calc2_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc2.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy2.img_verify_response1EventHandler(AddressOf calc2_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         ' A failing statement is skipped and the rest still runs. A port string that is not a
         ' number, or a Value outside the bar's range, leaves only that one update undone.
         On Error Resume Next
@@ -67,6 +68,7 @@ Partial Public Class Form1
     ''' Same steps for ProgressBar3 and Label29.
     ''' </summary>
     Public Sub calc3_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc3.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy3.img_verify_response1EventHandler(AddressOf calc3_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -104,6 +106,7 @@ Partial Public Class Form1
     ''' Same steps for ProgressBar4 and Label42.
     ''' </summary>
     Public Sub calc4_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc4.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy4.img_verify_response1EventHandler(AddressOf calc4_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -141,6 +144,7 @@ Partial Public Class Form1
     ''' numbers.
     ''' </summary>
     Public Sub calc5_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc5.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy5.img_verify_response1EventHandler(AddressOf calc5_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -177,6 +181,7 @@ Partial Public Class Form1
     ''' Handler 6 drives ProgressBar7 and Label44.
     ''' </summary>
     Public Sub calc6_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc6.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy6.img_verify_response1EventHandler(AddressOf calc6_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -213,6 +218,7 @@ Partial Public Class Form1
     ''' Handler 7 drives ProgressBar6 and Label45.
     ''' </summary>
     Public Sub calc7_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc7.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy7.img_verify_response1EventHandler(AddressOf calc7_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -250,6 +256,7 @@ Partial Public Class Form1
     ''' port is passed, and takes rate as a Long.
     ''' </summary>
     Private Sub calcV1_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Long) Handles calcV1.img_verify_response1, calc1.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery1.img_verify_response1EventHandler(AddressOf calcV1_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -285,6 +292,7 @@ Partial Public Class Form1
     ''' Image-verify progress of calcV2. It updates the same bar and label as calc2's handler.
     ''' </summary>
     Public Sub calcv2_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV2.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery2.img_verify_response1EventHandler(AddressOf calcv2_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -320,6 +328,7 @@ Partial Public Class Form1
     ''' Same as calc3's handler, for the image-verify progress of calcV3.
     ''' </summary>
     Public Sub calcv3_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV3.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery3.img_verify_response1EventHandler(AddressOf calcv3_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -355,6 +364,7 @@ Partial Public Class Form1
     ''' Same as calc4's handler, for the image-verify progress of calcV4.
     ''' </summary>
     Public Sub calcv4_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV4.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery4.img_verify_response1EventHandler(AddressOf calcv4_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -390,6 +400,7 @@ Partial Public Class Form1
     ''' Same steps as calcv4_img_verify_response1, for calcV5 with ProgressBar8 and Label43.
     ''' </summary>
     Public Sub calcv5_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV5.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery5.img_verify_response1EventHandler(AddressOf calcv5_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -425,6 +436,7 @@ Partial Public Class Form1
     ''' The same for calcV6 with ProgressBar7 and Label44.
     ''' </summary>
     Public Sub calcv6_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV6.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery6.img_verify_response1EventHandler(AddressOf calcv6_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 
@@ -460,6 +472,7 @@ Partial Public Class Form1
     ''' The same for calcV7 with ProgressBar6 and Label45.
     ''' </summary>
     Public Sub calcv7_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calcV7.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery7.img_verify_response1EventHandler(AddressOf calcv7_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
 

@@ -84,6 +84,7 @@ fehler:
     ''' Ein Kopier-Thread meldet, dass er prüft (sprachdatei(53)).
     ''' </summary>
     Private Sub calc_verify_done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calc1.verify_done_1, calc2.verify_done_1, calc3.verify_done_1, calc4.verify_done_1, calc5.verify_done_1, calc6.verify_done_1, calc7.verify_done_1
+        If InvokeRequired Then Invoke(New datacopy1.verify_done_1EventHandler(AddressOf calc_verify_done_1), obj, result, ii) : Exit Sub
         status(ii) = result
     End Sub
 

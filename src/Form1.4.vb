@@ -133,8 +133,6 @@ Fehler:
     ''' laufwerk1, and drives 2 to 7 from TextBox5, 8, 11, 35, 32 and 29.
     ''' </summary>
     Private Sub status_abfrage()
-        ' Die Port-Threads rufen dies aus ihren Fertig-Meldungen gleichzeitig auf: eine nach der anderen.
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
         Dim state As Boolean
         state = System.IO.Directory.Exists(laufwerk1.Text)
         If state = True Then
@@ -304,7 +302,6 @@ Fehler:
         End If
         TextBox28.Text = status(7)
         TextBox28.Refresh()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>

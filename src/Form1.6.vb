@@ -593,6 +593,7 @@ welt:
     End Sub
 
     Public Sub calc1_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc1.refresh_22
+        If InvokeRequired Then Invoke(New datacopy1.refresh_22EventHandler(AddressOf calc1_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         ' ProgressBar values are Integer, so a total above about 2 GB is scaled to KiB for both
         ' Maximum and Value. For example, 4294967296 bytes becomes 4194304. Smaller totals stay in

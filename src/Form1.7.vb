@@ -17,6 +17,7 @@ Partial Public Class Form1
     ''' bar, label and array slot.
     ''' </summary>
     Public Sub calc2_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc2.refresh_22
+        If InvokeRequired Then Invoke(New datacopy2.refresh_22EventHandler(AddressOf calc2_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         ' Any failing line, such as a Value outside the bar's range, is skipped and the next line
         ' runs, so a label can keep its previous text.
         On Error Resume Next
@@ -72,6 +73,7 @@ Partial Public Class Form1
     ''' slot 3.
     ''' </summary>
     Public Sub calc3_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc3.refresh_22
+        If InvokeRequired Then Invoke(New datacopy3.refresh_22EventHandler(AddressOf calc3_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_3.Maximum = wertmax / 1024
@@ -106,6 +108,7 @@ Partial Public Class Form1
     ''' slot 4.
     ''' </summary>
     Public Sub calc4_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc4.refresh_22
+        If InvokeRequired Then Invoke(New datacopy4.refresh_22EventHandler(AddressOf calc4_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_4.Maximum = wertmax / 1024
@@ -141,6 +144,7 @@ Partial Public Class Form1
     ''' slot 5.
     ''' </summary>
     Public Sub calc5_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc5.refresh_22
+        If InvokeRequired Then Invoke(New datacopy5.refresh_22EventHandler(AddressOf calc5_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_5.Maximum = wertmax / 1024
@@ -176,6 +180,7 @@ Partial Public Class Form1
     ''' slot 6.
     ''' </summary>
     Public Sub calc6_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc6.refresh_22
+        If InvokeRequired Then Invoke(New datacopy6.refresh_22EventHandler(AddressOf calc6_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_6.Maximum = wertmax / 1024
@@ -212,6 +217,7 @@ Partial Public Class Form1
     ''' slot 7.
     ''' </summary>
     Public Sub calc7_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc7.refresh_22
+        If InvokeRequired Then Invoke(New datacopy7.refresh_22EventHandler(AddressOf calc7_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_7.Maximum = wertmax / 1024
@@ -247,6 +253,7 @@ Partial Public Class Form1
     ''' Maximum, because this handler has no error trap.
     ''' </summary>
     Public Sub calc1_refresh_1(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc1.refresh_1
+        If InvokeRequired Then Invoke(New datacopy1.refresh_1EventHandler(AddressOf calc1_refresh_1), obj, zähler_, dateiname, ii, status_) : Exit Sub
 
         ProgressBar1.Value = zähler_
         status(1) = status_
@@ -254,6 +261,7 @@ Partial Public Class Form1
     End Sub
 
     Public Sub calc2_refresh_2(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc2.refresh_2
+        If InvokeRequired Then Invoke(New datacopy2.refresh_2EventHandler(AddressOf calc2_refresh_2), obj, zähler_, dateiname, ii, status_) : Exit Sub
 
         ProgressBar2.Value = zähler_
         status(2) = status_
@@ -261,6 +269,7 @@ Partial Public Class Form1
     End Sub
 
     Public Sub calc3_refresh_3(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc3.refresh_3
+        If InvokeRequired Then Invoke(New datacopy3.refresh_3EventHandler(AddressOf calc3_refresh_3), obj, zähler_, dateiname, ii, status_) : Exit Sub
 
         ProgressBar3.Value = zähler_
         status(3) = status_
@@ -268,6 +277,7 @@ Partial Public Class Form1
     End Sub
 
     Public Sub calc4_refresh_4(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc4.refresh_4
+        If InvokeRequired Then Invoke(New datacopy4.refresh_4EventHandler(AddressOf calc4_refresh_4), obj, zähler_, dateiname, ii, status_) : Exit Sub
 
         ProgressBar4.Value = zähler_
         status(4) = status_
@@ -278,6 +288,7 @@ Partial Public Class Form1
     ''' Drive 5 uses ProgressBar8, and drives 6 and 7 below use ProgressBar7 and ProgressBar6.
     ''' </summary>
     Public Sub calc5_refresh_5(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc5.refresh_5
+        If InvokeRequired Then Invoke(New datacopy5.refresh_5EventHandler(AddressOf calc5_refresh_5), obj, zähler_, dateiname, ii, status_) : Exit Sub
 
         ProgressBar8.Value = zähler_
         status(5) = status_
@@ -285,6 +296,7 @@ Partial Public Class Form1
     End Sub
 
     Public Sub calc6_refresh_6(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc6.refresh_6
+        If InvokeRequired Then Invoke(New datacopy6.refresh_6EventHandler(AddressOf calc6_refresh_6), obj, zähler_, dateiname, ii, status_) : Exit Sub
 
         ProgressBar7.Value = zähler_
         status(6) = status_
@@ -292,6 +304,7 @@ Partial Public Class Form1
     End Sub
 
     Public Sub calc7_refresh_7(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc7.refresh_7
+        If InvokeRequired Then Invoke(New datacopy7.refresh_7EventHandler(AddressOf calc7_refresh_7), obj, zähler_, dateiname, ii, status_) : Exit Sub
 
         ProgressBar6.Value = zähler_
         status(7) = status_
@@ -303,31 +316,38 @@ Partial Public Class Form1
     ''' last sets the bar.
     ''' </summary>
     Public Sub calcv1_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV1.done1
+        If InvokeRequired Then Invoke(New datavery1.done1EventHandler(AddressOf calcv1_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar1.Value = wert
     End Sub
 
     Public Sub calcv2_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV2.done1
+        If InvokeRequired Then Invoke(New datavery2.done1EventHandler(AddressOf calcv2_done1), obj, wert, dateiname, port) : Exit Sub
 
         ProgressBar2.Value = wert
     End Sub
 
     Public Sub calcv3_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV3.done1
+        If InvokeRequired Then Invoke(New datavery3.done1EventHandler(AddressOf calcv3_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar3.Value = wert
     End Sub
 
     Public Sub calcv4_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV4.done1
+        If InvokeRequired Then Invoke(New datavery4.done1EventHandler(AddressOf calcv4_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar4.Value = wert
     End Sub
 
     Public Sub calcv5_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV5.done1
+        If InvokeRequired Then Invoke(New datavery5.done1EventHandler(AddressOf calcv5_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar8.Value = wert
     End Sub
 
     Public Sub calcv6_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV6.done1
+        If InvokeRequired Then Invoke(New datavery6.done1EventHandler(AddressOf calcv6_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar7.Value = wert
     End Sub
 
     Public Sub calcv7_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV7.done1
+        If InvokeRequired Then Invoke(New datavery7.done1EventHandler(AddressOf calcv7_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar6.Value = wert
     End Sub
 
@@ -336,7 +356,7 @@ Partial Public Class Form1
     ''' and text box, not which handler ran.
     ''' </summary>
     Public Sub calcv1_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV1.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery1.done_veryEventHandler(AddressOf calcv1_done_very), obj, result, ii) : Exit Sub
         PictureBox5.Visible = False
         portstatus(ii) = "0"
 
@@ -407,7 +427,6 @@ Partial Public Class Form1
         status_abfrage()
 
 
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -415,7 +434,7 @@ Partial Public Class Form1
     ''' PictureBox5.
     ''' </summary>
     Public Sub calcv2_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV2.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery2.done_veryEventHandler(AddressOf calcv2_done_very), obj, result, ii) : Exit Sub
         PictureBox9.Visible = False
         portstatus(ii) = "0"
 
@@ -479,7 +498,6 @@ Partial Public Class Form1
         status_abfrage()
 
 
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
 End Class

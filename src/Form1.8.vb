@@ -17,7 +17,7 @@ Partial Public Class Form1
     ''' comparisons and array indexes convert it at run time; text that is not a number throws.
     ''' </summary>
     Public Sub calcv3_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV3.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery3.done_veryEventHandler(AddressOf calcv3_done_very), obj, result, ii) : Exit Sub
         PictureBox10.Visible = False
 
         ' The port is marked as "0" before the result is shown, and before status_abfrage runs at
@@ -109,14 +109,13 @@ Partial Public Class Form1
         End If
         ' Called last, after the port, flags, fields and status for this drive are all updated.
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
     ''' Same steps as calcv3_done_very, for calcV4. It hides PictureBox11.
     ''' </summary>
     Public Sub calcv4_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV4.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery4.done_veryEventHandler(AddressOf calcv4_done_very), obj, result, ii) : Exit Sub
         PictureBox11.Visible = False
         portstatus(ii) = "0"
         Dim farbe As Color
@@ -193,14 +192,13 @@ Partial Public Class Form1
             counter_write()
         End If
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
     ''' Same steps as calcv3_done_very, for calcV5. It hides PictureBox12.
     ''' </summary>
     Public Sub calcv5_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV5.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery5.done_veryEventHandler(AddressOf calcv5_done_very), obj, result, ii) : Exit Sub
         PictureBox12.Visible = False
         portstatus(ii) = "0"
         Dim farbe As Color
@@ -277,14 +275,13 @@ Partial Public Class Form1
             counter_write()
         End If
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
     ''' Same steps as calcv3_done_very, for calcV6. It hides PictureBox13.
     ''' </summary>
     Public Sub calcv6_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV6.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery6.done_veryEventHandler(AddressOf calcv6_done_very), obj, result, ii) : Exit Sub
         PictureBox13.Visible = False
         portstatus(ii) = "0"
         Dim farbe As Color
@@ -362,14 +359,13 @@ Partial Public Class Form1
             counter_write()
         End If
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
     ''' Same steps as calcv3_done_very, for calcV7. It hides PictureBox14.
     ''' </summary>
     Public Sub calcv7_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV7.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery7.done_veryEventHandler(AddressOf calcv7_done_very), obj, result, ii) : Exit Sub
         PictureBox14.Visible = False
         portstatus(ii) = "0"
         Dim farbe As Color
@@ -447,7 +443,6 @@ Partial Public Class Form1
             counter_write()
         End If
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>

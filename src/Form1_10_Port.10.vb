@@ -39,7 +39,7 @@ Partial Public Class Form1_10_Port
     ''' these steps with a different picture box.
     ''' </summary>
     Sub calcv6_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV6.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery6.done_veryEventHandler(AddressOf calcv6_done_very), obj, result, ii) : Exit Sub
         PictureBox13.Visible = False
         ' ii is converted to a number to index the array.
         portstatus(ii) = "0"
@@ -94,13 +94,12 @@ Partial Public Class Form1_10_Port
         ' Comes last so it sees the port, status and flag already updated for this slot.
         status_abfrage()
 
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
     ''' <summary>
     ''' Same steps for calcV7, hiding PictureBox14.
     ''' </summary>
     Sub calcv7_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV7.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery7.done_veryEventHandler(AddressOf calcv7_done_very), obj, result, ii) : Exit Sub
         PictureBox14.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then status(ii) = result
@@ -140,13 +139,12 @@ Partial Public Class Form1_10_Port
         End If
         status_abfrage()
 
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
     ''' <summary>
     ''' Same steps for calcV8, hiding PictureBox3.
     ''' </summary>
     Sub calcv8_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV8.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery8.done_veryEventHandler(AddressOf calcv8_done_very), obj, result, ii) : Exit Sub
         PictureBox3.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then status(ii) = result
@@ -186,13 +184,12 @@ Partial Public Class Form1_10_Port
         End If
         status_abfrage()
 
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
     ''' <summary>
     ''' Same steps for calcV9, hiding PictureBox2.
     ''' </summary>
     Sub calcv9_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV9.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery9.done_veryEventHandler(AddressOf calcv9_done_very), obj, result, ii) : Exit Sub
         PictureBox2.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then status(ii) = result
@@ -232,13 +229,12 @@ Partial Public Class Form1_10_Port
         End If
         status_abfrage()
 
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
     ''' <summary>
     ''' Same steps for calcV10, hiding PictureBox1.
     ''' </summary>
     Sub calcv10_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV10.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery10.done_veryEventHandler(AddressOf calcv10_done_very), obj, result, ii) : Exit Sub
         PictureBox1.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then status(ii) = result
@@ -277,7 +273,6 @@ Partial Public Class Form1_10_Port
         End If
         status_abfrage()
 
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
 #End Region

@@ -310,6 +310,7 @@ fehler:
     ''' </summary>
     Private Sub calc1_done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String _
            , ByVal rate As Integer, ByVal f_meldung As String, ByVal lic_meldung1 As String) Handles calc1.done_1
+        If InvokeRequired Then Invoke(New datacopy1.done_1EventHandler(AddressOf calc1_done_1), obj, result, ii, rate, f_meldung, lic_meldung1) : Exit Sub
         On Error Resume Next
 
         Dim zeit As Long
@@ -366,6 +367,7 @@ fehler:
     ''' </summary>
     Private Sub calc2_done_2(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer _
                              , ByVal f_meldung As String, ByVal lic_meldung1 As String) Handles calc2.done_2
+        If InvokeRequired Then Invoke(New datacopy2.done_2EventHandler(AddressOf calc2_done_2), obj, result, ii, rate, f_meldung, lic_meldung1) : Exit Sub
         On Error Resume Next
         Dim zeit As Long
 
@@ -409,6 +411,7 @@ fehler:
     ''' Port 3 counterpart, using TextBox6/TextBox7, Button7 and Label29.
     ''' </summary>
     Private Sub calc3_done_3(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc3.done_3
+        If InvokeRequired Then Invoke(New datacopy3.done_3EventHandler(AddressOf calc3_done_3), obj, result, ii, rate) : Exit Sub
 
         On Error Resume Next
         Dim zeit As Long
@@ -451,6 +454,7 @@ fehler:
     ''' Port 4 counterpart, using TextBox9/TextBox10, Button9 and Label42.
     ''' </summary>
     Private Sub calc4_done_4(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc4.done_4
+        If InvokeRequired Then Invoke(New datacopy4.done_4EventHandler(AddressOf calc4_done_4), obj, result, ii, rate) : Exit Sub
 
         On Error Resume Next
 

@@ -12,6 +12,7 @@ Partial Public Class Form1_10_Port
     ''' status and Vstatus. Counters change only when ii is 5.
     ''' </summary>
     Private Sub calc5_done_5(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc5.done_5
+        If InvokeRequired Then Invoke(New datacopy5.done_5EventHandler(AddressOf calc5_done_5), obj, result, ii, rate) : Exit Sub
         ' A failing step, such as Int on non-numeric counter text, is skipped and the rest of the
         ' handler still runs.
         On Error Resume Next
@@ -60,6 +61,7 @@ Partial Public Class Form1_10_Port
     End Sub
 
     Private Sub calc6_done_6(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc6.done_6
+        If InvokeRequired Then Invoke(New datacopy6.done_6EventHandler(AddressOf calc6_done_6), obj, result, ii, rate) : Exit Sub
         On Error Resume Next
         portstatus(6) = 0
         PictureBox13.Visible = False
@@ -94,6 +96,7 @@ Partial Public Class Form1_10_Port
     End Sub
 
     Private Sub calc7_done_7(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc7.done_7
+        If InvokeRequired Then Invoke(New datacopy7.done_7EventHandler(AddressOf calc7_done_7), obj, result, ii, rate) : Exit Sub
         On Error Resume Next
         portstatus(7) = 0
         PictureBox14.Visible = False

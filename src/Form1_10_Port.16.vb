@@ -270,6 +270,7 @@ fehler:
         End If
     End Sub
     Public Sub calc1_img_verify_response1(ByVal obj As System.Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc1.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy1.img_verify_response1EventHandler(AddressOf calc1_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         ' ProgressBar.Maximum and Value are Integer, so sizes above this are shown in KiB. For
         ' example, 8589934592 bytes become a maximum of 8388608.
@@ -306,6 +307,7 @@ fehler:
 
     End Sub
     Public Sub calc2_img_verify_response1(ByVal obj As System.Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc2.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy2.img_verify_response1EventHandler(AddressOf calc2_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
             ProgressBar2.Maximum = soll / 1024
@@ -337,6 +339,7 @@ fehler:
 
     End Sub
     Public Sub calc3_img_verify_response1(ByVal obj As System.Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc3.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy3.img_verify_response1EventHandler(AddressOf calc3_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
             ProgressBar3.Maximum = soll / 1024
@@ -367,6 +370,7 @@ fehler:
 
     End Sub
     Public Sub calc4_img_verify_response1(ByVal obj As System.Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc4.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy4.img_verify_response1EventHandler(AddressOf calc4_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
             ProgressBar4.Maximum = soll / 1024
@@ -397,6 +401,7 @@ fehler:
 
     End Sub
     Public Sub calc5_img_verify_response1(ByVal obj As System.Object, ByVal port As String, ByVal ist As Long, ByVal soll As Long, ByVal status_ As String, ByVal rate As Integer) Handles calc5.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy5.img_verify_response1EventHandler(AddressOf calc5_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
         If soll > 2147483640 Then
             ProgressBar8.Maximum = soll / 1024

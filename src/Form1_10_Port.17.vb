@@ -12,6 +12,7 @@ Partial Public Class Form1_10_Port
     ''' integer index.
     ''' </summary>
     Public Sub calc6_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calc6.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy6.img_verify_response1EventHandler(AddressOf calc6_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         ' Any failing line is skipped and execution goes on with the next one. If setting Value
         ' throws, for example with ist above Maximum, the label and the totals below are still
         ' updated.
@@ -62,6 +63,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar6 and Label45.
     ''' </summary>
     Public Sub calc7_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calc7.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy7.img_verify_response1EventHandler(AddressOf calc7_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -92,6 +94,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar13 and Label33.
     ''' </summary>
     Public Sub calc8_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calc8.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy8.img_verify_response1EventHandler(AddressOf calc8_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -122,6 +125,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar12 and Label16.
     ''' </summary>
     Public Sub calc9_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calc9.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy9.img_verify_response1EventHandler(AddressOf calc9_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -152,6 +156,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar11 and Label12.
     ''' </summary>
     Public Sub calc10_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calc10.img_verify_response1
+        If InvokeRequired Then Invoke(New datacopy10.img_verify_response1EventHandler(AddressOf calc10_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -183,6 +188,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar1 and Label27.
     ''' </summary>
     Private Sub calcV1_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Long) Handles calcV1.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery1.img_verify_response1EventHandler(AddressOf calcV1_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -218,6 +224,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar2 and Label28.
     ''' </summary>
     Public Sub calcv2_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV2.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery2.img_verify_response1EventHandler(AddressOf calcv2_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -250,6 +257,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar3 and Label29.
     ''' </summary>
     Public Sub calcv3_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV3.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery3.img_verify_response1EventHandler(AddressOf calcv3_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -282,6 +290,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar4 and Label42.
     ''' </summary>
     Public Sub calcv4_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV4.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery4.img_verify_response1EventHandler(AddressOf calcv4_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -313,6 +322,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar8 and Label43.
     ''' </summary>
     Public Sub calcv5_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV5.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery5.img_verify_response1EventHandler(AddressOf calcv5_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -344,6 +354,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar7 and Label44.
     ''' </summary>
     Public Sub calcv6_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV6.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery6.img_verify_response1EventHandler(AddressOf calcv6_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -375,6 +386,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar6 and Label45.
     ''' </summary>
     Public Sub calcv7_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV7.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery7.img_verify_response1EventHandler(AddressOf calcv7_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -406,6 +418,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar13 and Label33.
     ''' </summary>
     Public Sub calcv8_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV8.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery8.img_verify_response1EventHandler(AddressOf calcv8_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -437,6 +450,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar12 and Label16.
     ''' </summary>
     Public Sub calcv9_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV9.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery9.img_verify_response1EventHandler(AddressOf calcv9_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -468,6 +482,7 @@ Partial Public Class Form1_10_Port
     ''' Same steps as the calc6 handler, for ProgressBar11 and Label12.
     ''' </summary>
     Public Sub calcv10_img_verify_response1(ByVal obj As Object, ByVal port As String, ByVal ist As Int64, ByVal soll As Int64, ByVal status_ As String, ByVal rate As Integer) Handles calcV10.img_verify_response1
+        If InvokeRequired Then Invoke(New datavery10.img_verify_response1EventHandler(AddressOf calcv10_img_verify_response1), obj, port, ist, soll, status_, rate) : Exit Sub
         On Error Resume Next
 
         If soll > 2147483640 Then
@@ -501,6 +516,7 @@ Partial Public Class Form1_10_Port
     ''' status of port 1.
     ''' </summary>
     Private Sub calcV1_refresh_1(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calcV1.refresh_1
+        If InvokeRequired Then Invoke(New datavery1.refresh_1EventHandler(AddressOf calcV1_refresh_1), obj, zähler_, dateiname, ii, status_) : Exit Sub
         On Error Resume Next
         status(1) = status_
     End Sub

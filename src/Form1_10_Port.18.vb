@@ -49,6 +49,7 @@ Partial Public Class Form1_10_Port
     ''' seinem Balken, wie refresh_22 ihn füllt.
     ''' </summary>
     Private Sub img_prog_IMG_Progress_Response(ByVal obj As Object, ByVal Port As String, ByVal sector_ist As Double, ByVal Bytes_soll As Double, ByVal sectorprobytes As Long, ByVal sector_verivy_ist As Double) Handles img_prog.IMG_Progress_Response
+        If InvokeRequired Then Invoke(New IMG_Write_Progress.IMG_Progress_ResponseEventHandler(AddressOf img_prog_IMG_Progress_Response), obj, Port, sector_ist, Bytes_soll, sectorprobytes, sector_verivy_ist) : Exit Sub
         On Error Resume Next
         Dim balken() As ProgressBar = {Nothing, progress_1, Progress_2, Progress_3, Progress_4, Progress_5, Progress_6, Progress_7, ProgressBar10, ProgressBar9, ProgressBar5}
         If Bytes_soll > 2147483640 Then
@@ -64,6 +65,7 @@ Partial Public Class Form1_10_Port
     ''' Ein Kopier-Thread meldet, dass er prüft (sprachdatei(53)).
     ''' </summary>
     Private Sub calc_verify_done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calc1.verify_done_1, calc2.verify_done_1, calc3.verify_done_1, calc4.verify_done_1, calc5.verify_done_1, calc6.verify_done_1, calc7.verify_done_1, calc8.verify_done_1, calc9.verify_done_1, calc10.verify_done_1
+        If InvokeRequired Then Invoke(New datacopy1.verify_done_1EventHandler(AddressOf calc_verify_done_1), obj, result, ii) : Exit Sub
         status(ii) = result
     End Sub
 

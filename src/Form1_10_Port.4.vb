@@ -255,8 +255,6 @@ Partial Public Class Form1_10_Port
     ''' progress bar drops to 0. The status box is rewritten on every call.
     ''' </summary>
     Private Sub status_abfrage()
-        ' Die Port-Threads rufen dies aus ihren Fertig-Meldungen gleichzeitig auf: eine nach der anderen.
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
         Dim farbe As Color
         If Directory.Exists(laufwerk1.Text) = True Then
 
@@ -471,7 +469,6 @@ Partial Public Class Form1_10_Port
         TextBox17.Refresh()
 
 
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
     Private Sub status_2()
 

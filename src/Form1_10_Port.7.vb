@@ -109,6 +109,7 @@ Partial Public Class Form1_10_Port
         prüfen2("0", meldung, port)
     End Sub
     Private Sub calc8_done_8(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc8.done_8
+        If InvokeRequired Then Invoke(New datacopy8.done_8EventHandler(AddressOf calc8_done_8), obj, result, ii, rate) : Exit Sub
         ' Any runtime error, such as Int on non-numeric text, skips to the next statement, so the
         ' rest of the handler still runs.
         On Error Resume Next
@@ -156,6 +157,7 @@ Partial Public Class Form1_10_Port
         prüfen2("0", meldung, port)
     End Sub
     Private Sub calc9_done_9(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc9.done_9
+        If InvokeRequired Then Invoke(New datacopy9.done_9EventHandler(AddressOf calc9_done_9), obj, result, ii, rate) : Exit Sub
         On Error Resume Next
         portstatus(9) = 0
         Ürate(ii) = 0
@@ -195,6 +197,7 @@ Partial Public Class Form1_10_Port
         prüfen2("0", meldung, port)
     End Sub
     Private Sub calc10_done_10(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer) Handles calc10.done_10
+        If InvokeRequired Then Invoke(New datacopy10.done_10EventHandler(AddressOf calc10_done_10), obj, result, ii, rate) : Exit Sub
         On Error Resume Next
         portstatus(10) = 0
         Ürate(ii) = 0
@@ -231,6 +234,7 @@ Partial Public Class Form1_10_Port
     End Sub
 
     Sub calc1_refresh_22(ByVal obj As System.Object, ByVal wert As System.String, ByVal wertmax As System.String, ByVal rate As Integer) Handles calc1.refresh_22
+        If InvokeRequired Then Invoke(New datacopy1.refresh_22EventHandler(AddressOf calc1_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         ' ProgressBar.Maximum and Value are Integer, so totals above Int32.MaxValue are scaled
         ' down by 1024 to fit. For example, 4294967296 bytes gives a maximum of 4194304. Value is
@@ -260,6 +264,7 @@ Partial Public Class Form1_10_Port
         copydata3(1) = Val(wertmax)
     End Sub
     Sub calc2_refresh_22(ByVal obj As System.Object, ByVal wert As System.String, ByVal wertmax As System.String, ByVal rate As Integer) Handles calc2.refresh_22
+        If InvokeRequired Then Invoke(New datacopy2.refresh_22EventHandler(AddressOf calc2_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_2.Maximum = wertmax / 1024

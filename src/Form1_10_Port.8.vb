@@ -12,6 +12,7 @@ Partial Public Class Form1_10_Port
     ''' repeat these steps for ports 4 to 10, each with its own array index and controls.
     ''' </summary>
     Sub calc3_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc3.refresh_22
+        If InvokeRequired Then Invoke(New datacopy3.refresh_22EventHandler(AddressOf calc3_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         ' Any statement that raises an error is skipped and the handler goes on with the next one.
         ' For example, a Value outside the bar's range leaves the bar as it was but the speed and
         ' time label still update.
@@ -61,6 +62,7 @@ Partial Public Class Form1_10_Port
 #End Region
 #Region "Copy_2"
     Sub calc4_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc4.refresh_22
+        If InvokeRequired Then Invoke(New datacopy4.refresh_22EventHandler(AddressOf calc4_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_4.Maximum = wertmax / 1024
@@ -89,6 +91,7 @@ Partial Public Class Form1_10_Port
 #End Region
 #Region "COPY_3"
     Sub calc5_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc5.refresh_22
+        If InvokeRequired Then Invoke(New datacopy5.refresh_22EventHandler(AddressOf calc5_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_5.Maximum = wertmax / 1024
@@ -118,6 +121,7 @@ Partial Public Class Form1_10_Port
 #End Region
 #Region "COPY_4"
     Sub calc6_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc6.refresh_22
+        If InvokeRequired Then Invoke(New datacopy6.refresh_22EventHandler(AddressOf calc6_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_6.Maximum = wertmax / 1024
@@ -147,6 +151,7 @@ Partial Public Class Form1_10_Port
 #End Region
 #Region "COPY_5"
     Sub calc7_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc7.refresh_22
+        If InvokeRequired Then Invoke(New datacopy7.refresh_22EventHandler(AddressOf calc7_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             Progress_7.Maximum = wertmax / 1024
@@ -177,6 +182,7 @@ Partial Public Class Form1_10_Port
 #End Region
 #Region "COPY_6"
     Sub calc8_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc8.refresh_22
+        If InvokeRequired Then Invoke(New datacopy8.refresh_22EventHandler(AddressOf calc8_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         ' From port 6 on, the bars are not named by port. Port 6 uses ProgressBar10, port 7 uses
         ' ProgressBar9 and port 8 uses ProgressBar5.
         On Error Resume Next
@@ -208,6 +214,7 @@ Partial Public Class Form1_10_Port
 #End Region
 #Region "COPY_7"
     Sub calc9_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc9.refresh_22
+        If InvokeRequired Then Invoke(New datacopy9.refresh_22EventHandler(AddressOf calc9_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             ProgressBar9.Maximum = wertmax / 1024
@@ -237,6 +244,7 @@ Partial Public Class Form1_10_Port
 #End Region
 #Region "COPY_8"
     Sub calc10_refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer) Handles calc10.refresh_22
+        If InvokeRequired Then Invoke(New datacopy10.refresh_22EventHandler(AddressOf calc10_refresh_22), obj, wert, wertmax, rate) : Exit Sub
         On Error Resume Next
         If wertmax > 2147483647 Then
             ProgressBar5.Maximum = wertmax / 1024
@@ -271,6 +279,7 @@ Partial Public Class Form1_10_Port
     ''' or falls outside the bar's range raises an error back to the caller.
     ''' </summary>
     Sub calc1_refresh_1(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc1.refresh_1
+        If InvokeRequired Then Invoke(New datacopy1.refresh_1EventHandler(AddressOf calc1_refresh_1), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ProgressBar1.Value = zähler_
 
         ' status is filled at indexes 1 to 10 by port number, so the array must have an upper
@@ -279,19 +288,23 @@ Partial Public Class Form1_10_Port
     End Sub
 
     Sub calc2_refresh_2(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc2.refresh_2
+        If InvokeRequired Then Invoke(New datacopy2.refresh_2EventHandler(AddressOf calc2_refresh_2), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ProgressBar2.Value = zähler_
         status(2) = status_
     End Sub
     Sub calc3_refresh_3(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc3.refresh_3
+        If InvokeRequired Then Invoke(New datacopy3.refresh_3EventHandler(AddressOf calc3_refresh_3), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ProgressBar3.Value = zähler_
 
         status(3) = status_
     End Sub
     Sub calc4_refresh_4(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc4.refresh_4
+        If InvokeRequired Then Invoke(New datacopy4.refresh_4EventHandler(AddressOf calc4_refresh_4), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ProgressBar4.Value = zähler_
         status(4) = status_
     End Sub
     Sub calc5_refresh_5(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc5.refresh_5
+        If InvokeRequired Then Invoke(New datacopy5.refresh_5EventHandler(AddressOf calc5_refresh_5), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ' Ports 5 to 10 use bars whose names do not follow the port number: 5 uses ProgressBar8, 6
         ' uses ProgressBar7, 7 uses ProgressBar6, 8 uses ProgressBar13, 9 uses ProgressBar12 and
         ' 10 uses ProgressBar11. The verify handlers below use the same pairing, so keep the two
@@ -300,22 +313,27 @@ Partial Public Class Form1_10_Port
         status(5) = status_
     End Sub
     Sub calc6_refresh_6(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc6.refresh_6
+        If InvokeRequired Then Invoke(New datacopy6.refresh_6EventHandler(AddressOf calc6_refresh_6), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ProgressBar7.Value = zähler_
         status(6) = status_
     End Sub
     Sub calc7_refresh_7(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc7.refresh_7
+        If InvokeRequired Then Invoke(New datacopy7.refresh_7EventHandler(AddressOf calc7_refresh_7), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ProgressBar6.Value = zähler_
         status(7) = status_
     End Sub
     Sub calc8_refresh_8(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc8.refresh_8
+        If InvokeRequired Then Invoke(New datacopy8.refresh_8EventHandler(AddressOf calc8_refresh_8), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ProgressBar13.Value = zähler_
         status(8) = status_
     End Sub
     Sub calc9_refresh_9(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc9.refresh_9
+        If InvokeRequired Then Invoke(New datacopy9.refresh_9EventHandler(AddressOf calc9_refresh_9), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ProgressBar12.Value = zähler_
         status(9) = status_
     End Sub
     Sub calc10_refresh_10(ByVal obj As Object, ByVal zähler_ As String, ByVal dateiname As String, ByVal ii As String, ByVal status_ As String) Handles calc10.refresh_10
+        If InvokeRequired Then Invoke(New datacopy10.refresh_10EventHandler(AddressOf calc10_refresh_10), obj, zähler_, dateiname, ii, status_) : Exit Sub
         ProgressBar11.Value = zähler_
         status(10) = status_
     End Sub
@@ -327,33 +345,43 @@ Partial Public Class Form1_10_Port
     ''' numeric and within the bar's range.
     ''' </summary>
     Sub calcv1_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV1.done1
+        If InvokeRequired Then Invoke(New datavery1.done1EventHandler(AddressOf calcv1_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar1.Value = wert
     End Sub
     Sub calcv2_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV2.done1
+        If InvokeRequired Then Invoke(New datavery2.done1EventHandler(AddressOf calcv2_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar2.Value = wert
     End Sub
     Sub calcv3_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV3.done1
+        If InvokeRequired Then Invoke(New datavery3.done1EventHandler(AddressOf calcv3_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar3.Value = wert
     End Sub
     Sub calcv4_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV4.done1
+        If InvokeRequired Then Invoke(New datavery4.done1EventHandler(AddressOf calcv4_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar4.Value = wert
     End Sub
     Sub calcv5_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV5.done1
+        If InvokeRequired Then Invoke(New datavery5.done1EventHandler(AddressOf calcv5_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar8.Value = wert
     End Sub
     Sub calcv6_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV6.done1
+        If InvokeRequired Then Invoke(New datavery6.done1EventHandler(AddressOf calcv6_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar7.Value = wert
     End Sub
     Sub calcv7_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV7.done1
+        If InvokeRequired Then Invoke(New datavery7.done1EventHandler(AddressOf calcv7_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar6.Value = wert
     End Sub
     Sub calcv8_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV8.done1
+        If InvokeRequired Then Invoke(New datavery8.done1EventHandler(AddressOf calcv8_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar13.Value = wert
     End Sub
     Sub calcv9_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV9.done1
+        If InvokeRequired Then Invoke(New datavery9.done1EventHandler(AddressOf calcv9_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar12.Value = wert
     End Sub
     Sub calcv10_done1(ByVal obj As Object, ByVal wert As String, ByVal dateiname As String, ByVal port As String) Handles calcV10.done1
+        If InvokeRequired Then Invoke(New datavery10.done1EventHandler(AddressOf calcv10_done1), obj, wert, dateiname, port) : Exit Sub
         ProgressBar11.Value = wert
     End Sub
 #End Region

@@ -13,7 +13,7 @@ Partial Public Class Form1_10_Port
     ''' makes those conversions throw.
     ''' </summary>
     Public Sub calcv1_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV1.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery1.done_veryEventHandler(AddressOf calcv1_done_very), obj, result, ii) : Exit Sub
         PictureBox5.Visible = False
         ' The port is marked "0" in portstatus before anything else, so the code that runs
         ' afterwards sees it as no longer busy.
@@ -69,7 +69,6 @@ Partial Public Class Form1_10_Port
 
         ' Runs last, after the port state, the result text and the counter have all been updated.
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -77,7 +76,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox9).
     ''' </summary>
     Public Sub calcv2_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV2.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery2.done_veryEventHandler(AddressOf calcv2_done_very), obj, result, ii) : Exit Sub
         PictureBox9.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -119,7 +118,6 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -127,7 +125,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox10).
     ''' </summary>
     Public Sub calcv3_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV3.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery3.done_veryEventHandler(AddressOf calcv3_done_very), obj, result, ii) : Exit Sub
         PictureBox10.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -169,7 +167,6 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -177,7 +174,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox11).
     ''' </summary>
     Public Sub calcv4_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV4.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery4.done_veryEventHandler(AddressOf calcv4_done_very), obj, result, ii) : Exit Sub
         PictureBox11.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -219,7 +216,6 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
     ''' <summary>
@@ -227,7 +223,7 @@ Partial Public Class Form1_10_Port
     ''' differs (PictureBox12).
     ''' </summary>
     Public Sub calcv5_done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calcV5.done_very
-        Dim gesperrt As Boolean = Threading.Monitor.TryEnter(anzeige_sperre, 2000)
+        If InvokeRequired Then Invoke(New datavery5.done_veryEventHandler(AddressOf calcv5_done_very), obj, result, ii) : Exit Sub
         PictureBox12.Visible = False
         portstatus(ii) = "0"
         If Vstatus(ii) = "0" Then
@@ -269,7 +265,6 @@ Partial Public Class Form1_10_Port
         End If
 
         status_abfrage()
-        If gesperrt Then Threading.Monitor.Exit(anzeige_sperre)
     End Sub
 
 End Class

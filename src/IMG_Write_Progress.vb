@@ -222,8 +222,8 @@ Public Class IMG_Write_Progress
             End If
 
             ' This is raised on every pass for every active port, whether or not its readings
-            ' changed. Handlers therefore get repeated values, and they run synchronously on this
-            ' loop's thread.
+            ' changed. Handlers therefore get repeated values; a window's handler hands the call to
+            ' its own thread and returns when that has run it.
             If fort1 = "1" Then RaiseEvent IMG_Progress_Response(Me, "1", result(1), bytes_max_, bytes_prosector_, result_v(1))
             If fort2 = "1" Then RaiseEvent IMG_Progress_Response(Me, "2", result(2), bytes_max_, bytes_prosector_, result_v(2))
             If fort3 = "1" Then RaiseEvent IMG_Progress_Response(Me, "3", result(3), bytes_max_, bytes_prosector_, result_v(3))
@@ -238,6 +238,8 @@ Public Class IMG_Write_Progress
             If result(1) = 0 And result(1) = 0 And result(2) = 0 And result(3) = 0 And result(4) = 0 And result(5) = 0 And result(6) = 0 And result(7) = 0 And result(8) = 0 And result(9) = 0 And result(10) = 0 And eventging = 1 Then
             End If
 
+            ' A pause between passes, so that the readings reach a window no faster than it draws them.
+            System.Threading.Thread.Sleep(100)
             looptime = timer()
         End While
     End Sub

@@ -61,7 +61,6 @@ Module Module1
     ''' An upper bound of 10 gives 11 elements, indices 0 to 10.
     ''' </summary>
     Public portstatus(10) As Integer
-    Public anzeige_sperre As New Object ' Prüfergebnisse und status_abfrage, aus mehreren Port-Threads gerufen
     Public sprachdatei(100) As String
     Public F_kennung(10) As String
     Public reg_kennung(10) As String

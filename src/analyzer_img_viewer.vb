@@ -964,6 +964,7 @@ L0:
         MsgBox("Error : " & Err.Description)
     End Sub
     Private Sub RAWimage1_refresh_1(ByVal obj As Object, ByVal ist As Long, ByVal soll As Long, ByVal speed As Double, ByVal status As String) Handles RAWimage1.refresh_1
+        If InvokeRequired Then Invoke(New RAWmode_Port1.refresh_1EventHandler(AddressOf RAWimage1_refresh_1), obj, ist, soll, speed, status) : Exit Sub
         TextBox9.Text = status
 
 
@@ -1564,6 +1565,7 @@ L0:
         MsgBox("Error : " & Err.Description)
     End Sub
     Private Sub RAWimage1_refresh_4(ByVal obj As Object, ByVal Sektor As Long, ByVal Wert_Port1 As String, ByVal Wert_Port2 As String, ByVal statustext As String, ByVal fehleranzahl As Long) Handles RAWimage1.refresh_4
+        If InvokeRequired Then Invoke(New RAWmode_Port1.refresh_4EventHandler(AddressOf RAWimage1_refresh_4), obj, Sektor, Wert_Port1, Wert_Port2, statustext, fehleranzahl) : Exit Sub
         ' Each event adds one line. Label25 shows the error count passed in; no count is kept
         ' here.
         ListBox5.Items.Add(Sektor & vbTab & Wert_Port1 & vbTab & Wert_Port2 & vbTab & statustext)

@@ -59,6 +59,7 @@ Public Class image_lesen
     End Sub
 
     Private Sub RAWimage1_refresh_1(ByVal obj As Object, ByVal ist As Int64, ByVal soll As Int64, ByVal speed As Double, ByVal status As String) Handles RAWimage1.refresh_1
+        If InvokeRequired Then Invoke(New RAWmode_Port1.refresh_1EventHandler(AddressOf RAWimage1_refresh_1), obj, ist, soll, speed, status) : Exit Sub
 
         On Error Resume Next
 

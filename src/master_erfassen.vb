@@ -652,6 +652,7 @@ fehler:
 
 
     Sub master_read_mastering_read_response(ByVal obj As Object, ByVal result As Boolean) Handles master_read.mastering_read_response
+        If InvokeRequired Then Invoke(New mastering_read.mastering_read_responseEventHandler(AddressOf master_read_mastering_read_response), obj, result) : Exit Sub
 
         On Error GoTo fehler
 
@@ -909,6 +910,7 @@ fehler:
     End Sub
 
     Private Sub RAWimage1_refresh_1(ByVal obj As Object, ByVal ist As Int64, ByVal soll As Int64, ByVal speed As Double, ByVal status As String) Handles RAWimage1.refresh_1
+        If InvokeRequired Then Invoke(New RAWmode_Port1.refresh_1EventHandler(AddressOf RAWimage1_refresh_1), obj, ist, soll, speed, status) : Exit Sub
 
         On Error Resume Next
         Dim sektor_rest As Double
@@ -989,6 +991,7 @@ fehler:
     ''' max and result are treated as KB here. max 2048 is shown as "2.000 MB".
     ''' </summary>
     Sub master_for_mastering_fortschritt_response(ByVal obj As Object, ByVal max As Long, ByVal result As Long) Handles master_for.mastering_fortschritt_response
+        If InvokeRequired Then Invoke(New mastering_fortschritt.mastering_fortschritt_responseEventHandler(AddressOf master_for_mastering_fortschritt_response), obj, max, result) : Exit Sub
         ProgressBar1.Maximum = max
         ProgressBar1.Value = result
         Label9.Text = Format(result / 1024, "0.000") & " \ " & Format(max / 1024, "0.000") & " MB"

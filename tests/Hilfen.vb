@@ -14,6 +14,18 @@ Public Module Hilfen
         Return m.Invoke(ziel, args)
     End Function
 
+    ''' <summary>
+    ''' Shows the window as the program does, with its Load (and with it the licence check) detached, so
+    ''' that it paints while the port threads run. Form1_Load turns the cross-thread check off; here it is
+    ''' on, so a handler that touches a control from a port thread fails the test instead of breaking
+    ''' Mono's painting now and then.
+    ''' </summary>
+    Public Sub Zeigen(ByVal fenster As Form)
+        RemoveHandler fenster.Load, DirectCast([Delegate].CreateDelegate(GetType(EventHandler), fenster, fenster.GetType().Name & "_Load"), EventHandler)
+        fenster.Show()
+        Control.CheckForIllegalCrossThreadCalls = True
+    End Sub
+
     Public Function Feld(Of T)(ByVal ziel As Object, ByVal name As String) As T
         Dim f As FieldInfo = ziel.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public)
         Return CType(f.GetValue(ziel), T)
@@ -56,7 +68,7 @@ Public Module Hilfen
         While Now < ende
             If bedingung() Then Return True
             Application.DoEvents()
-            Threading.Thread.Sleep(50)
+            Threading.Thread.Sleep(5)
         End While
         Return bedingung()
     End Function

@@ -115,6 +115,7 @@ Public Class VerifyTests
     ''' Anzeige) ruhen, sonst setzt Timer3 die Balken am Ende zurück.
     ''' </summary>
     Private Shared Function Pruefen(ByVal f As Form, ByVal ports() As Integer) As String()
+        Zeigen(f)
         For Each p As Integer In ports
             Control(f, Laufwerke(p - 1)).Text = Chr(68 + p) & ":\"
         Next

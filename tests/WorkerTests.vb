@@ -17,8 +17,9 @@ Public Class WorkerTests
     Private Shared ReadOnly Rot As Color = Color.FromArgb(255, 0, 0)
 
     Private Shared Function Fenster(ByVal zehn As Boolean) As Form
-        If zehn Then Return New Form1_10_Port
-        Return New Form1
+        Dim f As Form = If(zehn, New Form1_10_Port, CType(New Form1, Form))
+        Zeigen(f)
+        Return f
     End Function
 
     Private Shared Function Ports(ByVal f As Form) As Integer()
