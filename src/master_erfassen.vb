@@ -208,9 +208,7 @@ fehler:
 
         If mastering_auswahl = "image_k" Or mastering_auswahl = "image_v" Then
             ComboBox1.Items.Clear()
-            ' Alle Laufwerksbuchstaben A:\ bis Z:\: GetLogicalDrives liefert unter Mono Mount-Pfade statt
-            ' "E:\". GetDriveType wählt daraus wie zuvor die Wechselmedien.
-            Dim Laufwerke() As String = Split("A:\ B:\ C:\ D:\ E:\ F:\ G:\ H:\ I:\ J:\ K:\ L:\ M:\ N:\ O:\ P:\ Q:\ R:\ S:\ T:\ U:\ V:\ W:\ X:\ Y:\ Z:\")
+            Dim Laufwerke() As String = Environment.GetLogicalDrives()
             Dim laufwerk As String
             Dim Drv_title As Integer
             Drv_title = 0

@@ -19,6 +19,7 @@
 #include <dirent.h>
 #include <errno.h>
 #include <fcntl.h>
+#include <ftw.h>
 #include <limits.h>
 #include <pthread.h>
 #include <stdint.h>
@@ -531,18 +532,37 @@ int CheckFilesEqual(int port, const char *path1, const char *path2, int ext)
     return r;
 }
 
+/* clusters (of held_unit bytes) that the files below a folder take, each file in whole clusters */
+static __thread uint64_t held, held_unit;
+static int hold(const char *p, const struct stat *st, int type, struct FTW *ftw)
+{
+    (void)p; (void)ftw;
+    if (type == FTW_F) held += (st->st_size + held_unit - 1) / held_unit;
+    return 0;
+}
+
 /* like GetDiskFreeSpace for the stick with drive index drive (E = 4): sectors per cluster, bytes per
- * sector, free clusters and all clusters of the file system that holds its folder */
+ * sector, free clusters and all clusters. The cluster is that of the file system that holds the stick's
+ * folder; the stick's size is that of its raw volume X.img, and its free space that size less what its
+ * folder holds. Without X.img: the size and free space of that file system. */
 long Get_PDI(int drive, int32_t *sectors_per_cluster, int32_t *bytes_per_sector, int32_t *free_clusters,
              int32_t *clusters)
 {
-    char p[PATH_MAX];
+    char p[PATH_MAX], img[PATH_MAX];
     struct statvfs v;
+    struct stat st;
     if (drive < 0 || drive >= 26 || !stick_present('A' + drive) || !stick_file('A' + drive, "", p) ||
         statvfs(p, &v) != 0)
         return fail(ERROR_PATH_NOT_FOUND);
     uint64_t cluster = v.f_frsize >= SECTOR ? v.f_frsize : SECTOR;
     uint64_t free = (uint64_t)v.f_bavail * v.f_frsize / cluster, all = (uint64_t)v.f_blocks * v.f_frsize / cluster;
+    if (stick_file('A' + drive, ".img", img) && stat(img, &st) == 0) {
+        held = 0;
+        held_unit = cluster;
+        nftw(p, hold, 16, FTW_PHYS);
+        all = st.st_size / cluster;
+        free = all > held ? all - held : 0;
+    }
     *sectors_per_cluster = cluster / SECTOR;
     *bytes_per_sector = SECTOR;
     *free_clusters = free > INT32_MAX ? INT32_MAX : free;

@@ -14,6 +14,10 @@
  *     case; from the first component that has no such match on, the rest is kept as given (so a new
  *     file or folder keeps its own name, in the mapped parent folder).
  * A name that exists as given is passed on unchanged.
+ * Mono takes its drive list (Environment.GetLogicalDrives, DriveInfo) from /proc/self/mountinfo: opened
+ * here, that file reads as its real lines plus one line per present stick (a folder "$USBCOPY_DRIVES/X"),
+ * mounted at the drive root "X:\" (written X:\134, as mountinfo escapes '\'), file system vfat, from
+ * its raw volume X.img.
  *
  * Build: gcc -shared -fPIC -O2 -o stubs/bin/libwinpath.so stubs/winpath.c -ldl
  * Use:   LD_PRELOAD=stubs/bin/libwinpath.so USBCOPY_DRIVES=<drives folder> mono USB_Copy.exe
@@ -30,7 +34,9 @@
 #include <string.h>
 #include <sys/stat.h>
 #include <sys/statfs.h>
+#include <sys/mman.h>
 #include <sys/statvfs.h>
+#include <sys/sysmacros.h>
 #include <sys/time.h>
 #include <unistd.h>
 #include <utime.h>
@@ -143,6 +149,32 @@ static const char *map_at(int d, const char *path, char *buf)
 }
 static const char *map(const char *path, char *buf) { return map_at(AT_FDCWD, path, buf); }
 
+/* /proc/self/mountinfo with a line for each present stick, as a file of its own (fd), -1 for any other name */
+static int mountinfo(const char *p, int fl)
+{
+    const char *drives = getenv("USBCOPY_DRIVES");
+    char root[PATH_MAX], src[4 * PATH_MAX], buf[PATH_MAX], *s = src;
+    struct stat st;
+    ssize_t n;
+    int in, fd;
+    if (!p || strcmp(p, "/proc/self/mountinfo") != 0 || !drives || !*drives || !NEXT(realpath)(drives, root)
+        || (in = NEXT(open)(p, O_RDONLY | O_CLOEXEC)) < 0)
+        return -1;
+    if ((fd = memfd_create("mountinfo", (fl & O_CLOEXEC) ? MFD_CLOEXEC : 0)) < 0) { close(in); return -1; }
+    while ((n = read(in, buf, sizeof buf)) > 0) write(fd, buf, n);
+    close(in);
+    for (const char *c = root; *c; c++) /* the source, escaped as mountinfo does */
+        s += strchr(" \t\n\\", *c) ? sprintf(s, "\\%03o", *c) : sprintf(s, "%c", *c);
+    for (char l = 'A'; l <= 'Z'; l++) {
+        snprintf(buf, sizeof buf, "%s/%c", root, l);
+        if (NEXT(fstatat)(AT_FDCWD, buf, &st, 0) == 0 && S_ISDIR(st.st_mode))
+            dprintf(fd, "%d 1 %u:%u / %c:\\134 rw - vfat %s/%c.img rw\n", 9000 + l, major(st.st_dev),
+                    minor(st.st_dev), l, src, l);
+    }
+    lseek(fd, 0, SEEK_SET);
+    return fd;
+}
+
 /* wrappers: a path argument p (or p and q), mapped before the real call */
 #define WRAP(ret, fn, params, args) \
     ret fn params { char b_[PATH_MAX]; p = map(p, b_); return NEXT(fn) args; }
@@ -155,12 +187,15 @@ static const char *map(const char *path, char *buf) { return map_at(AT_FDCWD, pa
     mode_t m = 0; \
     if ((fl) & (O_CREAT | O_TMPFILE)) { va_list ap; va_start(ap, fl); m = va_arg(ap, mode_t); va_end(ap); }
 
-int open(const char *p, int fl, ...)   { OPEN_MODE(fl) char b_[PATH_MAX]; return NEXT(open)(map(p, b_), fl, m); }
-int open64(const char *p, int fl, ...) { OPEN_MODE(fl) char b_[PATH_MAX]; return NEXT(open64)(map(p, b_), fl, m); }
+#define MOUNTINFO int mi_ = mountinfo(p, fl); if (mi_ >= 0) return mi_;
+int open(const char *p, int fl, ...)
+{ OPEN_MODE(fl) MOUNTINFO char b_[PATH_MAX]; return NEXT(open)(map(p, b_), fl, m); }
+int open64(const char *p, int fl, ...)
+{ OPEN_MODE(fl) MOUNTINFO char b_[PATH_MAX]; return NEXT(open64)(map(p, b_), fl, m); }
 int openat(int d, const char *p, int fl, ...)
-{ OPEN_MODE(fl) char b_[PATH_MAX]; return NEXT(openat)(d, map_at(d, p, b_), fl, m); }
+{ OPEN_MODE(fl) MOUNTINFO char b_[PATH_MAX]; return NEXT(openat)(d, map_at(d, p, b_), fl, m); }
 int openat64(int d, const char *p, int fl, ...)
-{ OPEN_MODE(fl) char b_[PATH_MAX]; return NEXT(openat64)(d, map_at(d, p, b_), fl, m); }
+{ OPEN_MODE(fl) MOUNTINFO char b_[PATH_MAX]; return NEXT(openat64)(d, map_at(d, p, b_), fl, m); }
 WRAP(int, __open_2, (const char *p, int fl), (p, fl))
 WRAP(int, __open64_2, (const char *p, int fl), (p, fl))
 WRAP_AT(int, __openat_2, (int d, const char *p, int fl), (d, p, fl))
