@@ -7,14 +7,6 @@ Imports USB_Copy
 ''' </summary>
 Public Class StandInTests
 
-    ''' <summary>Freier Speicher des Ordners, wie ihn das System meldet (df).</summary>
-    Private Function DfFrei(ByVal ordner As String) As Long
-        Dim p As Process = Process.Start(New ProcessStartInfo("df", "-B1 --output=avail """ & ordner & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim zeilen() As String = p.StandardOutput.ReadToEnd().Trim().Split(ControlChars.Lf)
-        p.WaitForExit()
-        Return CLng(zeilen(zeilen.Length - 1).Trim())
-    End Function
-
     <Fact>
     Public Sub Programm_erreicht_die_Sticks_des_Laufwerksordners()
         Dim ordner As String = NeueSticks("EG")
@@ -22,12 +14,8 @@ Public Class StandInTests
         Call New Random(3).NextBytes(bild)
         File.WriteAllBytes(Path.Combine(ordner, "E.img"), bild)
 
-        ' Module1.freier_speicher -> Get_PDI: der freie Platz des Stick-Ordners (andere Prozesse
-        ' schreiben nebenher, daher zwischen zwei Messungen des Systems, mit 16 MiB Spiel)
-        Dim vorher As Long = DfFrei(Path.Combine(ordner, "E"))
-        Dim frei As Double = Module1.freier_speicher("E:\")
-        Dim nachher As Long = DfFrei(Path.Combine(ordner, "E"))
-        Assert.InRange(frei, Math.Min(vorher, nachher) - 16777216.0, Math.Max(vorher, nachher) + 16777216.0)
+        ' Module1.freier_speicher -> Get_PDI: the stick's own size (E.img) less what its empty folder holds
+        Assert.Equal(8192.0, Module1.freier_speicher("E:\"))
 
         ' CreateFile auf das Volume E: und ReadFile lesen E.img
         Dim h As Integer = Modul_anabmeldung.CreateFile("\\.\E:", &H80000000, 3, IntPtr.Zero, 3, 0, IntPtr.Zero)
