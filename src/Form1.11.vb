@@ -132,6 +132,7 @@ fehler:
     Private Sub MenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem13.Click '  Information masterdaten
         Dim masterdaten As New master_auswaehlen
         masterdaten.ShowDialog()
+        masterdaten.Dispose()
 
         zähler_reset()
         ' The totals are zeroed before the master folder is scanned, and the lines below read them
@@ -231,6 +232,7 @@ fehler:
     Private Sub MenuItem14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click 'Versions Info ***************************************
         Dim info1 As New info
         info1.ShowDialog()
+        info1.Dispose()
     End Sub
     Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem15.Click 'Manual
         Dim manual1 As String

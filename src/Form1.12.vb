@@ -14,6 +14,7 @@ Partial Public Class Form1
     Private Sub MenuItem26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem26.Click
         Dim f As New master_loeschen
         f.ShowDialog()
+        f.Dispose()
 
         ' If the selected master folder is gone after the dialog, Temp\ is used instead and
         ' created, so the folder walk below always has a directory.

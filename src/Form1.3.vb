@@ -531,6 +531,7 @@ fehler:
             Sprache_ = New sprache_wählen
             sprache1 = "english1.dat"
             Sprache_.ShowDialog()
+            Sprache_.Dispose()
             c = sprache1
 
         End If

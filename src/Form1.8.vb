@@ -495,6 +495,7 @@ Partial Public Class Form1
         ' ShowDialog blocks until the settings dialog closes, so the file is read only after any
         ' changes made there.
         schieber2.ShowDialog()
+        schieber2.Dispose()
 
         ' If the file is missing, the drive fields keep their earlier values.
         If System.IO.File.Exists(System.Windows.Forms.Application.StartupPath + "\copybox.ini") Then

@@ -15,6 +15,7 @@ Partial Public Class Form1
         Timer2.Enabled = False 'Timer anhalten
         Dim masterForm As New master_erfassen
         masterForm.ShowDialog() 'Masterdaten von der Festplatte dem Form zuordnen
+        masterForm.Dispose()
 
         Timer2.Enabled = True
         dateianzahl = 0

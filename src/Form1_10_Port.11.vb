@@ -30,6 +30,7 @@ Partial Public Class Form1_10_Port
         Dim f As Boolean
         Dim nr As Integer()
         konfig.ShowDialog()
+        konfig.Dispose()
 
         f = File.Exists(System.Windows.Forms.Application.StartupPath & "\copybox.ini")
         If f = True Then
@@ -116,6 +117,7 @@ Partial Public Class Form1_10_Port
 
         Dim master As New master_erfassen
         master.ShowDialog()
+        master.Dispose()
 
         Timer2.Enabled = True
         dateianzahl = 0

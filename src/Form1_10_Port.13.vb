@@ -174,6 +174,7 @@ es_gab_einen_fehler:
     Private Sub MenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem13.Click
         Dim dialog1 As New master_auswaehlen
         dialog1.ShowDialog()
+        dialog1.Dispose()
         zähler_reset()
         dateianzahl = 0
         dateispeicher = Nothing
@@ -279,6 +280,7 @@ es_gab_einen_fehler:
     Private Sub MenuItem14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
         Dim dialog3 As New info
         dialog3.ShowDialog()
+        dialog3.Dispose()
 
     End Sub
 

@@ -350,6 +350,7 @@ ErrorHandler:
         Dim dlg_master_loeschen As New master_loeschen
         Dim mmp_licenceprotector_check As String
         dlg_master_loeschen.ShowDialog()
+        dlg_master_loeschen.Dispose()
 
         ' The master folder may have been deleted in the dialog; fall back to "Temp\", creating it
         ' if needed.

@@ -231,12 +231,14 @@ fehler:
         Timer2.Enabled = False
         Dim a As New image_lesen
         a.ShowDialog()
+        a.Dispose()
         Timer2.Enabled = True
     End Sub
     Private Sub MenuItem30_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem30.Click
         Timer2.Enabled = False
         Dim a As New analyzer_img_viewer
         a.ShowDialog()
+        a.Dispose()
         Timer2.Enabled = True
 
     End Sub

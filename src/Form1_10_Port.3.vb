@@ -485,6 +485,7 @@ L2:
             printer_auswahl = New sprache_wählen()
             sprache1 = "english1.dat"
             printer_auswahl.ShowDialog()
+            printer_auswahl.Dispose()
             sprache = sprache1
 
         End If
