@@ -316,6 +316,8 @@ siError:
                 x3 += 1
             Loop '''''''''''''''CreateFile
 
+            While timer() = summeblock
+            End While
             aktuellerblock = CLng(Me.menge / (timer() - summeblock))
             RaiseEvent fortschritt(Me, 1, 1, aktuellerblock)
 

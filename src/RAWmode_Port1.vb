@@ -623,7 +623,7 @@ err_handler:
                     ' raise up to buffsize1 events per cylinder.
                     If BUFFER1(i) <> BUFFER2(i) Then
                         fehlercount = fehlercount + 1
-                        RaiseEvent refresh_4(Me, g_sektor * i, CStr(BUFFER1(i)), CStr(BUFFER2(i)), "Different Byte " & Chr(BUFFER1(i)) & " - " & Chr(BUFFER2(i)), fehlercount)
+                        RaiseEvent refresh_4(Me, ((g_sektor - 1) * buffsize1 + i) \ geometry_bytesektoren, CStr(BUFFER1(i)), CStr(BUFFER2(i)), "Different Byte " & Chr(BUFFER1(i)) & " - " & Chr(BUFFER2(i)), fehlercount)
                     End If
                     ' The stop flag is polled after every byte, so cancellation does not wait for
                     ' the end of a cylinder.
