@@ -74,16 +74,16 @@ Partial Public Class Form1_10_Port
     ''' </summary>
     Private Sub prüfen2(ByVal auswahl As String, ByVal meldung As String, ByVal port As String)
         kopiertimer.Enabled = True
-        If prüfport(1, auswahl, port, laufwerk1.Text) Then calcV1 = New datavery1 : verify_start(calcV1, 1, laufwerk1.Text, PictureBox5, quellpfad)
-        If prüfport(2, auswahl, port, TextBox5.Text) Then calcV2 = New datavery2 : verify_start(calcV2, 2, TextBox5.Text, PictureBox9, quellpfad)
-        If prüfport(3, auswahl, port, TextBox8.Text) Then calcV3 = New datavery3 : verify_start(calcV3, 3, TextBox8.Text, PictureBox10, quellpfad)
-        If prüfport(4, auswahl, port, TextBox11.Text) Then calcV4 = New datavery4 : verify_start(calcV4, 4, TextBox11.Text, PictureBox11, quellpfad)
-        If prüfport(5, auswahl, port, TextBox35.Text) Then calcV5 = New datavery5 : verify_start(calcV5, 5, TextBox35.Text, PictureBox12, quellpfad)
-        If prüfport(6, auswahl, port, TextBox32.Text) Then calcV6 = New datavery6 : verify_start(calcV6, 6, TextBox32.Text, PictureBox13, quellpfad)
-        If prüfport(7, auswahl, port, TextBox29.Text) Then calcV7 = New datavery7 : verify_start(calcV7, 7, TextBox29.Text, PictureBox14, quellpfad)
-        If prüfport(8, auswahl, port, TextBox25.Text) Then calcV8 = New datavery8 : verify_start(calcV8, 8, TextBox25.Text, PictureBox3, quellpfad)
-        If prüfport(9, auswahl, port, TextBox21.Text) Then calcV9 = New datavery9 : verify_start(calcV9, 9, TextBox21.Text, PictureBox2, quellpfad)
-        If prüfport(10, auswahl, port, TextBox18.Text) Then calcV10 = New datavery10 : verify_start(calcV10, 10, TextBox18.Text, PictureBox1, quellpfad)
+        If prüfport(1, auswahl, port, laufwerk1.Text) Then calcV1 = New datavery1 : verify_start(calcV1, 1, laufwerk1.Text, PictureBox5, quellpfad, status)
+        If prüfport(2, auswahl, port, TextBox5.Text) Then calcV2 = New datavery2 : verify_start(calcV2, 2, TextBox5.Text, PictureBox9, quellpfad, status)
+        If prüfport(3, auswahl, port, TextBox8.Text) Then calcV3 = New datavery3 : verify_start(calcV3, 3, TextBox8.Text, PictureBox10, quellpfad, status)
+        If prüfport(4, auswahl, port, TextBox11.Text) Then calcV4 = New datavery4 : verify_start(calcV4, 4, TextBox11.Text, PictureBox11, quellpfad, status)
+        If prüfport(5, auswahl, port, TextBox35.Text) Then calcV5 = New datavery5 : verify_start(calcV5, 5, TextBox35.Text, PictureBox12, quellpfad, status)
+        If prüfport(6, auswahl, port, TextBox32.Text) Then calcV6 = New datavery6 : verify_start(calcV6, 6, TextBox32.Text, PictureBox13, quellpfad, status)
+        If prüfport(7, auswahl, port, TextBox29.Text) Then calcV7 = New datavery7 : verify_start(calcV7, 7, TextBox29.Text, PictureBox14, quellpfad, status)
+        If prüfport(8, auswahl, port, TextBox25.Text) Then calcV8 = New datavery8 : verify_start(calcV8, 8, TextBox25.Text, PictureBox3, quellpfad, status)
+        If prüfport(9, auswahl, port, TextBox21.Text) Then calcV9 = New datavery9 : verify_start(calcV9, 9, TextBox21.Text, PictureBox2, quellpfad, status)
+        If prüfport(10, auswahl, port, TextBox18.Text) Then calcV10 = New datavery10 : verify_start(calcV10, 10, TextBox18.Text, PictureBox1, quellpfad, status)
     End Sub
 
 End Class

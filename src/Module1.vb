@@ -345,7 +345,8 @@ ErrHandle:
     ''' <summary>
     ''' Startet den Verify-Thread (dataveryN.p1) eines Ports mit seinen Eingaben.
     ''' </summary>
-    Public Sub verify_start(ByVal calcV As Object, ByVal n As Integer, ByVal pfad As String, ByVal bild As System.Windows.Forms.PictureBox, ByVal quellpfad As String)
+    Public Sub verify_start(ByVal calcV As Object, ByVal n As Integer, ByVal pfad As String, ByVal bild As System.Windows.Forms.PictureBox, ByVal quellpfad As String, ByVal status() As String)
+        status(n) = sprachdatei(53)
         portstatus(n) = 1
         bild.Visible = True
         calcV.stick_ = CStr(n)

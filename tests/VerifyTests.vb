@@ -125,7 +125,9 @@ Public Class VerifyTests
         button4.Enabled = False
         Rufe(f, "manuelles_prüfen")
         Dim status() As String = Feld(Of String())(f, "status")
-        Assert.True(Warten(Function() button4.Enabled And ports.All(Function(p) status(p) <> sprachdatei(18))), "Button4 wieder frei")
+        ' Each started port leaves "Ready" (18) at once and shows "Verifying..." (53) until its result.
+        Assert.DoesNotContain(sprachdatei(18), ports.Select(Function(p) status(p)))
+        Assert.True(Warten(Function() button4.Enabled And ports.All(Function(p) status(p) <> sprachdatei(53))), "Button4 wieder frei")
         Return status
     End Function
 
