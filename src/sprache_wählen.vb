@@ -7,6 +7,9 @@ Public Class sprache_wählen
         Else
             sprache1 = "english1.dat"
         End If
+        FileOpen(1, Application.StartupPath & "\language.dat", OpenMode.Output)
+        PrintLine(1, sprache1)
+        FileClose(1)
         Me.Close()
     End Sub
 

@@ -17,6 +17,20 @@ Public Class StartTests
             Assert.True(f.MenuItem10.Checked)
             Assert.Equal(Zeile("german1.dat", 1), f.MenuItem12.Text)
             Assert.NotEqual(Zeile("english1.dat", 1), Zeile("german1.dat", 1))
+
+            ' First start without language.dat: the dialog asks, English is chosen and kept.
+            File.Delete(Path.Combine(Application.StartupPath, "language.dat"))
+            Using t As New Timer With {.Interval = 200}
+                AddHandler t.Tick, Sub()
+                                       For Each d As Form In Application.OpenForms
+                                           If TypeOf d Is sprache_wählen Then t.Stop() : CType(d, sprache_wählen).Button1.PerformClick() : Exit For
+                                       Next
+                                   End Sub
+                t.Start()
+                Rufe(f, "sprachversion")
+            End Using
+            Assert.Equal("english1.dat", Zeile("language.dat", 1))
+            Assert.True(f.MenuItem11.Checked)
         End Using
     End Sub
 
