@@ -6,6 +6,9 @@ Partial Public Class Form1
     Private Sub MenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
         ' On any error the message is shown and sprache_visualisieren is skipped.
         On Error GoTo Fehler
+        If Label47.Text = sprachdatei(69) Then kopyformat = 69
+        If Label47.Text = sprachdatei(70) Then kopyformat = 70
+        If Label47.Text = sprachdatei(71) Then kopyformat = 71
 
         Dim i%, k$, datei_name$
         ' Starting at 1 puts line N of the file into sprachdatei(N), which is the numbering

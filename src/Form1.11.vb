@@ -232,6 +232,9 @@ fehler:
         Dim info1 As New info
         info1.ShowDialog()
     End Sub
+    Private Sub MenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
+
+    End Sub
     Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem15.Click 'Manual
         Dim manual1 As String
 

@@ -19,6 +19,8 @@ Partial Public Class Form1
         ' created, so the folder walk below always has a directory.
         If Not Directory.Exists(contentpfad & "\masterdaten\" & masterpfad) Then
             masterpfad = "Temp\"
+            VolumeName = ""
+            Label1.Text = ""
             If Not Directory.Exists(contentpfad & "\masterdaten\" & masterpfad) Then
                 Directory.CreateDirectory(contentpfad & "\masterdaten\" & masterpfad)
             End If

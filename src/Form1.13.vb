@@ -274,6 +274,7 @@ errhandling400:
         TextBox23.Text = "Daten werden ermittelt" & vbNewLine & "###################################"
         TextBox23.Refresh()
 
+        Physikal_Laufwerke()
         ' This list needs only an existing path. Unlike the licence check, it does not test for a
         ' removable drive.
         If System.IO.Directory.Exists(laufwerk1.Text) = True Then text1 = text1 & ld("1", laufwerk1.Text)

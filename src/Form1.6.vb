@@ -202,6 +202,7 @@ fehler:
             Call kopie_s7()
             Button15.BackColor = Color.FromArgb(0, 70, 160)
             Button15.ForeColor = Color.FromArgb(255, 255, 255)
+            Button15.Text = sprachdatei(22) & "  <F12>"
 
             ' The total is the sum of the seven pass counters. Each box must hold a number, or Int
             ' throws.

@@ -594,6 +594,9 @@ endedrvlic:
         Dim sprachdateiVorhanden As Boolean = False
 
         On Error GoTo ende
+        If Label47.Text = sprachdatei(69) Then kopyformat = 69
+        If Label47.Text = sprachdatei(70) Then kopyformat = 70
+        If Label47.Text = sprachdatei(71) Then kopyformat = 71
 
         i = 1
         If File.Exists(Application.StartupPath & "\" & sprachenname) Then

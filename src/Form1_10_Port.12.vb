@@ -152,6 +152,9 @@ fehler:
     Private Sub MenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem10.Click
         'deutsch
         On Error GoTo fehler
+        If Label47.Text = sprachdatei(69) Then kopyformat = 69
+        If Label47.Text = sprachdatei(70) Then kopyformat = 70
+        If Label47.Text = sprachdatei(71) Then kopyformat = 71
         Dim i As Integer = 1
         Dim inhalt As String
         Dim datei As String = "german1.dat"
@@ -191,6 +194,9 @@ fehler:
     Private Sub MenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
         'englisch
         On Error GoTo fehler
+        If Label47.Text = sprachdatei(69) Then kopyformat = 69
+        If Label47.Text = sprachdatei(70) Then kopyformat = 70
+        If Label47.Text = sprachdatei(71) Then kopyformat = 71
         Dim i As Integer = 1
         Dim inhalt As String
         Dim datei As String = "english1.dat"

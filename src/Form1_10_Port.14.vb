@@ -355,6 +355,8 @@ ErrorHandler:
         ' if needed.
         If Not (Directory.Exists(contentpfad & "\masterdaten\" & masterpfad)) Then
             masterpfad = "Temp\"
+            VolumeName = ""
+            Label1.Text = ""
             If Not (Directory.Exists(contentpfad & "\masterdaten\" & masterpfad)) Then
                 Directory.CreateDirectory(contentpfad & "\masterdaten\" & masterpfad)
             End If

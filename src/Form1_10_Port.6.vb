@@ -286,10 +286,11 @@ Partial Public Class Form1_10_Port
             ' the Stop colour.
             Button15.BackColor = Color.FromArgb(0, 70, 160)
             Button15.ForeColor = Color.FromArgb(255, 255, 255)
+            Button15.Text = sprachdatei(22) & "  <F12>"
 
             ' Each text box must hold a number, because Int() of non-numeric text raises a
             ' conversion error.
-            textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text)
+            textbox15.Text = Int(TextBox9.Text) + Int(TextBox6.Text) + Int(TextBox3.Text) + Int(TextBox1.Text) + Int(TextBox27.Text) + Int(TextBox30.Text) + Int(TextBox33.Text) + Int(TextBox22.Text) + Int(TextBox19.Text) + Int(TextBox16.Text)
 
 
             counter_write()
