@@ -235,6 +235,9 @@ fehler:
         info1.ShowDialog()
         info1.Dispose()
     End Sub
+    Private Sub MenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
+
+    End Sub
     Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem15.Click 'Manual
         Dim manual1 As String
 
