@@ -7,9 +7,9 @@ Partial Public Class Form1
     Public WithEvents img_prog As IMG_Write_Progress
 
     ''' <summary>
-    ''' Manuelle Prüfung: "alle" startet einen Verify-Thread für jeden Port mit Stick, sonst nur
-    ''' für den Port in port. kopiertimer wacht wie beim parallelen Kopieren, bis kein Port mehr
-    ''' arbeitet (dann Button15 und Button4 wieder frei).
+    ''' Manual verify: "alle" starts a verify thread for each port with a stick, otherwise only
+    ''' for the port in port. kopiertimer watches, as in the parallel copy, until no port is
+    ''' working any more (then Button15 and Button4 are free again).
     ''' </summary>
     Private Sub prüfen2(ByVal auswahl As String, ByVal meldung As String, ByVal port As String)
         kopiertimer.Enabled = True
@@ -23,8 +23,8 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Paralleles Kopieren (CheckBox2): copy_start setzt kopie_start = "start", dann startet jeder
-    ''' Tick einen Port; Button15 zeigt "Stop", solange ein Port arbeitet.
+    ''' Parallel copy (CheckBox2): copy_start sets kopie_start = "start", then each tick starts
+    ''' one port; Button15 shows "Stop" while a port is working.
     ''' </summary>
     Private Sub kopiertimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles kopiertimer.Tick
         On Error GoTo fehler
@@ -81,7 +81,7 @@ fehler:
     End Sub
 
     ''' <summary>
-    ''' Ein Kopier-Thread meldet, dass er prüft (sprachdatei(53)).
+    ''' A copy thread reports that it is verifying (sprachdatei(53)).
     ''' </summary>
     Private Sub calc_verify_done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calc1.verify_done_1, calc2.verify_done_1, calc3.verify_done_1, calc4.verify_done_1, calc5.verify_done_1, calc6.verify_done_1, calc7.verify_done_1
         If InvokeRequired Then Invoke(New datacopy1.verify_done_1EventHandler(AddressOf calc_verify_done_1), obj, result, ii) : Exit Sub
@@ -89,7 +89,7 @@ fehler:
     End Sub
 
     ''' <summary>
-    ''' Ein V2+ Hub wurde gefunden: das 10-Port-Fenster übernimmt, die eigene Erkennung endet.
+    ''' A V2+ hub was found: the 10-port window takes over, this window's detection ends.
     ''' </summary>
     Private Sub copybox_10port()
         Timer2.Enabled = False
@@ -99,7 +99,7 @@ fehler:
     End Sub
 
     ''' <summary>
-    ''' Laufwerksdaten eines Ports für die USB-Info.
+    ''' A port's drive data for the USB info.
     ''' </summary>
     Private Function ld(ByVal port As String, ByVal pfad As String) As String
         Return "Port " & port & ": " & pfad & " \ " & physical_drive(CInt(port)) & " \ " & freier_speicher(pfad) & " Bytes frei" & vbNewLine

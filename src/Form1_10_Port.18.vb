@@ -5,8 +5,8 @@ Partial Public Class Form1_10_Port
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Paralleles Kopieren: kopiertimer_Tick startet pro Tick einen Port. Ein Port mit Stick, der
-    ''' bereit ist (sprachdatei(18)), bekommt seinen Kopier-Thread.
+    ''' Parallel copy: kopiertimer_Tick starts one port per tick. A port with a stick that is
+    ''' ready (sprachdatei(18)) gets its copy thread.
     ''' </summary>
     Private Sub kopie_sp1()
         If port_bereit(laufwerk1.Text, status(1)) Then calc1 = New datacopy1 : kopie_sp(calc1, 1, laufwerk1.Text, PictureBox5, quellpfad, status, CheckBox3.Checked, CheckBox1.Checked)
@@ -45,8 +45,8 @@ Partial Public Class Form1_10_Port
     End Sub
 
     ''' <summary>
-    ''' Schreibfortschritt eines Image-Masters (img_prog): die auf den Port geschriebenen Bytes in
-    ''' seinem Balken, wie refresh_22 ihn füllt.
+    ''' Write progress of an image master (img_prog): the bytes written to the port, in its
+    ''' bar, as refresh_22 fills it.
     ''' </summary>
     Private Sub img_prog_IMG_Progress_Response(ByVal obj As Object, ByVal Port As String, ByVal sector_ist As Double, ByVal Bytes_soll As Double, ByVal sectorprobytes As Long, ByVal sector_verivy_ist As Double) Handles img_prog.IMG_Progress_Response
         If InvokeRequired Then Invoke(New IMG_Write_Progress.IMG_Progress_ResponseEventHandler(AddressOf img_prog_IMG_Progress_Response), obj, Port, sector_ist, Bytes_soll, sectorprobytes, sector_verivy_ist) : Exit Sub
@@ -62,7 +62,7 @@ Partial Public Class Form1_10_Port
     End Sub
 
     ''' <summary>
-    ''' Ein Kopier-Thread meldet, dass er prüft (sprachdatei(53)).
+    ''' A copy thread reports that it is verifying (sprachdatei(53)).
     ''' </summary>
     Private Sub calc_verify_done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String) Handles calc1.verify_done_1, calc2.verify_done_1, calc3.verify_done_1, calc4.verify_done_1, calc5.verify_done_1, calc6.verify_done_1, calc7.verify_done_1, calc8.verify_done_1, calc9.verify_done_1, calc10.verify_done_1
         If InvokeRequired Then Invoke(New datacopy1.verify_done_1EventHandler(AddressOf calc_verify_done_1), obj, result, ii) : Exit Sub
@@ -70,9 +70,9 @@ Partial Public Class Form1_10_Port
     End Sub
 
     ''' <summary>
-    ''' Manuelle Prüfung: "alle" startet einen Verify-Thread für jeden Port mit Stick, sonst nur
-    ''' für den Port in port. kopiertimer wacht wie beim parallelen Kopieren, bis kein Port mehr
-    ''' arbeitet (dann Button15 und Button4 wieder frei).
+    ''' Manual verify: "alle" starts a verify thread for each port with a stick, otherwise only
+    ''' for the port in port. kopiertimer watches, as in the parallel copy, until no port is
+    ''' working any more (then Button15 and Button4 are free again).
     ''' </summary>
     Private Sub prüfen2(ByVal auswahl As String, ByVal meldung As String, ByVal port As String)
         kopiertimer.Enabled = True

@@ -41,7 +41,7 @@ Public Class IMG_Write_Progress
     Private Declare Function GetWriteProgress Lib "oem_usb_support.dll" (ByVal Port As Int32) As Int32
 
     ''' <summary>
-    ''' Überwacht bei einem Image-Master (ucb.img) die Ports 1 bis ports in einem eigenen Thread.
+    ''' For an image master (ucb.img), watches ports 1 to ports on a thread of its own.
     ''' </summary>
     Public Sub starten(ByVal quellpfad As String, ByVal ports As Integer)
         If Not System.IO.File.Exists(quellpfad & "ucb.img") Then Exit Sub

@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ''' <summary>
-''' Geometrie eines Laufwerks, wie IOCTL_DISK_GET_DRIVE_GEOMETRY sie liefert (Win32-Layout).
+''' A drive's geometry as IOCTL_DISK_GET_DRIVE_GEOMETRY returns it (Win32 layout).
 ''' </summary>
 <StructLayout(LayoutKind.Sequential)> _
 Public Structure DISK_GEOMETRY
@@ -13,8 +13,8 @@ Public Structure DISK_GEOMETRY
 End Structure
 
 ''' <summary>
-''' An- und Abmelden der Laufwerke für den RAW-Zugriff: Handles über kernel32, Sperren,
-''' Abmelden und Freigeben des Volumes über DeviceIoControl.
+''' Attaching and detaching drives for RAW access: handles through kernel32, locking,
+''' dismounting and unlocking the volume through DeviceIoControl.
 ''' </summary>
 Module Modul_anabmeldung
 
@@ -44,7 +44,7 @@ Module Modul_anabmeldung
 
     Function timer() As Long
         Dim DT As DateTime = Now()
-        ' Millisekunden seit Mitternacht
+        ' Milliseconds since midnight
         Return (DT.Hour * 3600 + DT.Minute * 60 + DT.Second) * 1000 + DT.Millisecond
     End Function
 

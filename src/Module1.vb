@@ -334,15 +334,15 @@ ErrHandle:
 
 
     ''' <summary>
-    ''' Manuelle Prüfung (prüfen2): Port n wird geprüft, wenn alle oder genau er gewählt ist und
-    ''' sein Stick da ist.
+    ''' Manual verify (prüfen2): port n is verified when all ports or exactly this one are chosen
+    ''' and its stick is present.
     ''' </summary>
     Public Function prüfport(ByVal n As Integer, ByVal auswahl As String, ByVal port As String, ByVal pfad As String) As Boolean
         Return (auswahl = "alle" Or Val(port) = n) And pfad <> "" And System.IO.Directory.Exists(pfad)
     End Function
 
     ''' <summary>
-    ''' Startet den Verify-Thread (dataveryN.p1) eines Ports mit seinen Eingaben.
+    ''' Starts a port's verify thread (dataveryN.p1) with its inputs.
     ''' </summary>
     Public Sub verify_start(ByVal calcV As Object, ByVal n As Integer, ByVal pfad As String, ByVal bild As System.Windows.Forms.PictureBox, ByVal quellpfad As String, ByVal status() As String)
         status(n) = sprachdatei(53)
@@ -358,15 +358,15 @@ ErrHandle:
     End Sub
 
     ''' <summary>
-    ''' Paralleles Kopieren: ein Port bekommt seinen Kopier-Thread, wenn sein Stick da ist und er
-    ''' bereit ist (sprachdatei(18)).
+    ''' Parallel copy: a port gets its copy thread when its stick is present and it is
+    ''' ready (sprachdatei(18)).
     ''' </summary>
     Public Function port_bereit(ByVal pfad As String, ByVal status As String) As Boolean
         Return pfad <> "" And System.IO.Directory.Exists(pfad) And status = sprachdatei(18)
     End Function
 
     ''' <summary>
-    ''' Startet den Kopier-Thread (datacopyN.p1) eines Ports mit seinen Eingaben.
+    ''' Starts a port's copy thread (datacopyN.p1) with its inputs.
     ''' </summary>
     Public Sub kopie_sp(ByVal calc As Object, ByVal n As Integer, ByVal pfad As String, ByVal bild As System.Windows.Forms.PictureBox, ByVal quellpfad As String, ByVal status() As String, ByVal lösch As Boolean, ByVal verivy As Boolean)
         status(n) = sprachdatei(24)

@@ -314,7 +314,7 @@ Partial Public Class analyzer
 #End Region
 
     ''' <summary>
-    ''' Der Analyzer arbeitet auf dem Laufwerk an Port 1 (anylycer_drive) mit dem Flashtest test1.
+    ''' The analyzer works on the drive at port 1 (anylycer_drive) with the flash test test1.
     ''' </summary>
     Private Sub analyzer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         analycer_drive = anylycer_drive

@@ -989,7 +989,7 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' Read RAW IMG: liest das Volume des Laufwerks an Port 1 mit RAWimage1.IMG_lesen in test.img.
+    ''' Read RAW IMG: reads the volume of the drive at port 1 with RAWimage1.IMG_lesen into test.img.
     ''' </summary>
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         img_stop = 0
@@ -1001,8 +1001,8 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' Write RAW IMG: schreibt test.img mit RAWimage1.img_schreiben auf das Volume an Port 1;
-    ''' IMG_schreiben zeigt den Fortschritt.
+    ''' Write RAW IMG: writes test.img with RAWimage1.img_schreiben onto the volume at port 1;
+    ''' IMG_schreiben shows the progress.
     ''' </summary>
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         RAWimage1 = New RAWmode_Port1
@@ -1015,7 +1015,7 @@ L0:
     End Sub
 
     Private Sub IMG_schreiben_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IMG_schreiben.Tick
-        ' Die auf Port 1 geschriebenen Bytes, bis img_schreiben fertig ist.
+        ' The bytes written to port 1, until img_schreiben is done.
         If mythread.IsAlive = True Then
             TextBox9.Text = CLng(GetWriteProgress(1)) * p_bytesprosektor
         Else
@@ -1024,8 +1024,8 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' Verify start: vergleicht die Volumes an Port 1 und Port 2 mit RAWimage1.DirektVerify;
-    ''' jeder Unterschied kommt über refresh_4 in ListBox5, cancel (Button15) setzt threadstop.
+    ''' Verify start: compares the volumes at port 1 and port 2 with RAWimage1.DirektVerify;
+    ''' each difference comes through refresh_4 into ListBox5; cancel (Button15) sets threadstop.
     ''' </summary>
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         ListBox5.Items.Clear()

@@ -1,8 +1,8 @@
 Imports System.Threading
 
 ''' <summary>
-''' Dialog "Image lesen" (Form1_10_Port, MenuItem29): liest das Volume eines Sticks mit
-''' RAWmode_Port1.IMG_lesen in eine Imagedatei (100-Byte-Header, dann die Zylinder).
+''' The image_lesen dialog (Form1_10_Port, MenuItem29): reads a stick's volume with
+''' RAWmode_Port1.IMG_lesen into an image file (100-byte header, then the cylinders).
 ''' </summary>
 Public Class image_lesen
 
@@ -14,7 +14,7 @@ Public Class image_lesen
 
     Private Sub image_lesen_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer
-        ' Wechseldatenträger (GetDriveType = 2) von A:\ bis Z:\; der letzte gefundene ist vorgewählt.
+        ' Removable drives (GetDriveType = 2) from A:\ to Z:\; the last one found is preselected.
         For i = 65 To 90
             If GetDriveType(Chr(i) & ":\") = 2 Then
                 ComboBox1.Items.Add(Chr(i) & ":\")
@@ -33,7 +33,7 @@ Public Class image_lesen
         If ComboBox1.Text = "" Or TextBox1.Text = "" Then
             Exit Sub
         End If
-        ' Ein Abbruch (img_stop = -1) von früher darf diesen Lauf nicht beenden.
+        ' A cancel (img_stop = -1) from before must not end this run.
         img_stop = 0
         Button2.Enabled = False
         Button3.Enabled = True
@@ -46,7 +46,7 @@ Public Class image_lesen
     End Sub
 
     ''' <summary>
-    ''' img_stop = -1 beendet IMG_lesen nach dem laufenden Zylinder.
+    ''' img_stop = -1 ends IMG_lesen after the current cylinder.
     ''' </summary>
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         img_stop = -1
@@ -65,7 +65,7 @@ Public Class image_lesen
 
         Label3.Text = Format(ist / 1024 / 1024, "0.0") & " \ " & Format(soll / 1024 / 1024, "0.0") & " MB"
         If ist <= soll Then
-            ' ProgressBar rechnet mit Integer: über dem Int32-Bereich in Tausendsteln.
+            ' ProgressBar counts in Integer: above the Int32 range, in thousandths.
             If soll > 2147483645 Then
                 ProgressBar1.Maximum = soll / 1000
                 ProgressBar1.Value = ist / 1000
@@ -79,7 +79,7 @@ Public Class image_lesen
         End If
         Label5.Text = status
 
-        ' -2: fertig, abgebrochen oder Schreibfehler; -3: Lesefehler.
+        ' -2: finished, cancelled or write error; -3: read error.
         If speed = -2 Or speed = -3 Then
             Button2.Enabled = True
             Button3.Enabled = False

@@ -1,6 +1,6 @@
 Public Class info
 
-    ' Name und Version kommen aus der Assembly, wie versions_nr in Form1_Load.
+    ' Name and version come from the assembly, as versions_nr does in Form1_Load.
     Private Sub info_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = sprachdatei(4)
         Label1.Text = My.Application.Info.ProductName

@@ -2,12 +2,12 @@ Imports System.IO
 
 Public Class konfiguration
 
-    ' Die Schlüssel von copybox.ini in der Reihenfolge von TextBox1 bis TextBox19. Form1 liest
-    ' LAUFWERK 1 bis 7 und überspringt 8 bis 10, Form1_10_Port liest alle zehn.
+    ' The keys of copybox.ini in the order of TextBox1 to TextBox19. Form1 reads
+    ' LAUFWERK 1 to 7 and skips 8 to 10, Form1_10_Port reads all ten.
     Private schluessel() As String = {"MASTERPFAD", "PROG_ID", "CONTENTPFAD", "CONTENT", "FORMAT", "DEBUG", "ONLINE", "FV", "FF", _
         "LAUFWERK 1", "LAUFWERK 2", "LAUFWERK 3", "LAUFWERK 4", "LAUFWERK 5", "LAUFWERK 6", "LAUFWERK 7", "LAUFWERK 8", "LAUFWERK 9", "LAUFWERK 10"}
     Private felder() As TextBox
-    ' Alle Zeilen der Datei, damit Schlüssel ohne Feld beim Schreiben erhalten bleiben.
+    ' All lines of the file, so that keys without a box are kept when writing.
     Private zeilen As New List(Of String)
 
     Private Sub konfiguration_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -27,8 +27,8 @@ Public Class konfiguration
             Do While Not EOF(dateinr)
                 zeile = LineInput(dateinr)
                 zeilen.Add(zeile)
-                ' Wie beim Lesen in Form1: Schlüssel getrimmt und groß, Wert zwischen erstem und
-                ' zweitem "=", bei doppelten Schlüsseln gilt der letzte.
+                ' As Form1 reads it: key trimmed and upper case, value between the first and
+                ' second "="; with duplicate keys the last one counts.
                 teile = Split(zeile, "=")
                 For i = 0 To UBound(schluessel)
                     If UCase(Trim(teile(0))) = schluessel(i) And UBound(teile) > 0 Then felder(i).Text = Trim(teile(1))
@@ -38,8 +38,8 @@ Public Class konfiguration
         End If
     End Sub
 
-    ' OK schreibt copybox.ini neu: Zeilen mit einem gezeigten Schlüssel bekommen den Wert aus dem
-    ' Feld, alle anderen Zeilen bleiben, wie sie waren. Abbruch (Button2) schließt ohne zu schreiben.
+    ' OK writes copybox.ini anew: lines with a shown key get the value from the
+    ' box, all other lines stay as they were. Cancel (Button2) closes without writing.
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim dateinr As Integer
         Dim teile() As String
@@ -56,7 +56,7 @@ Public Class konfiguration
                 End If
             Next
         Next
-        ' Schlüssel, die noch nicht in der Datei stehen, kommen ans Ende, aber nur mit einem Wert.
+        ' Keys not yet in the file go at the end, but only with a value.
         For i = 0 To UBound(schluessel)
             If gefunden(i) = False And Trim(felder(i).Text) <> "" Then zeilen.Add(schluessel(i) & "=" & Trim(felder(i).Text))
         Next

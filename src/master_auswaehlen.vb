@@ -2,7 +2,7 @@ Imports System.IO
 
 Public Class master_auswaehlen
 
-    ' Listet die Master, also die Ordner unter contentpfad\Masterdaten. Der aktuelle ist vorgewählt.
+    ' Lists the masters, i.e. the folders under contentpfad\Masterdaten. The current one is preselected.
     Private Sub master_auswaehlen_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim ordner As DirectoryInfo
 
@@ -15,9 +15,9 @@ Public Class master_auswaehlen
         ListBox1.SelectedItem = Replace(masterpfad, "\", "")
     End Sub
 
-    ' OK setzt masterpfad auf "<Name>\" und VolumeName wie Form1_Load: erste Zeile von
-    ' ProjektPfad\7xCopyBox_info\<Name>.dat, sonst vierte Zeile von ucb.info, sonst leer.
-    ' Der Aufrufer liest danach masterpfad und zeigt VolumeName. Abbruch (Button2) ändert nichts.
+    ' OK sets masterpfad to "<name>\" and VolumeName as Form1_Load does: first line of
+    ' ProjektPfad\7xCopyBox_info\<name>.dat, else fourth line of ucb.info, else empty.
+    ' The caller then reads masterpfad and shows VolumeName. Cancel (Button2) changes nothing.
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim mastername As String
         Dim zeile As String

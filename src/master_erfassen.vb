@@ -830,16 +830,16 @@ fehler:
     End Sub
 
     ''' <summary>
-    ''' Leert einen vorhandenen Masterordner (Dateien und Unterordner).
+    ''' Empties an existing master folder (files and subfolders).
     ''' </summary>
     Sub master_löschen(ByVal pfad As String)
         dateilöschen(New DirectoryInfo(pfad), pfad)
     End Sub
 
     ''' <summary>
-    ''' Modus image_k: schreibt ucb.info (Zeile 4 = Volumename, wie Form1 sie liest) und liest das
-    ''' ganze Volume von drive2 mit RAWimage1.IMG_lesen auf mythread nach laufwerk (UCB.IMG).
-    ''' Kehrt sofort zurück; Fortschritt und Ende melden RAWimage1_refresh_1.
+    ''' Mode image_k: writes ucb.info (line 4 = volume name, as Form1 reads it) and reads the
+    ''' whole volume of drive2 with RAWimage1.IMG_lesen on mythread into laufwerk (UCB.IMG).
+    ''' Returns at once; RAWimage1_refresh_1 reports progress and end.
     ''' </summary>
     Private Sub image_copy_completely_neu()
         FileOpen(1, contentpfad & "\Masterdaten\" & masterpfad & "ucb.info", OpenMode.Output)
@@ -857,8 +857,8 @@ fehler:
     End Sub
 
     ''' <summary>
-    ''' Modus image_v: liest nur den belegten Bereich von masterpfad1 (Volume ohne die freien Cluster
-    ''' laut Get_PDI) mit master_read nach laufwerk; master_for meldet den Fortschritt. Kehrt sofort zurück.
+    ''' Mode image_v: reads only the used part of masterpfad1 (the volume less the free clusters
+    ''' per Get_PDI) with master_read into laufwerk; master_for reports the progress. Returns at once.
     ''' </summary>
     Private Sub image_copy_short()
         p_pdi = Get_PDI(Asc(masterpfad1) - 65, p_sektorenprocluster, p_bytesprosektor, p_freiecluster, p_maxcluster)

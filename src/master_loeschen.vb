@@ -2,7 +2,7 @@ Imports System.IO
 
 Public Class master_loeschen
 
-    ' Listet die Master, also die Ordner unter contentpfad\Masterdaten.
+    ' Lists the masters, i.e. the folders under contentpfad\Masterdaten.
     Private Sub master_loeschen_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim ordner As DirectoryInfo
 
@@ -14,9 +14,9 @@ Public Class master_loeschen
         Next
     End Sub
 
-    ' OK löscht den Ordner des gewählten Masters mit allem Inhalt. Schreibgeschützte Dateien und
-    ' Ordner werden vorher freigegeben. War es der aktuelle Master, nimmt der Aufrufer danach Temp\.
-    ' Abbruch (Button2) löscht nichts.
+    ' OK deletes the chosen master's folder with all its content. Read-only files and
+    ' folders are released first. If it was the current master, the caller then takes Temp\.
+    ' Cancel (Button2) deletes nothing.
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim ordner As DirectoryInfo
         Dim eintrag As FileSystemInfo

@@ -1,8 +1,8 @@
 ''' <summary>
-''' Liest einen Stick für den Modus "image_v" in die Imagedatei des Masters (master_erfassen):
-''' nur den belegten Bereich, das Volume ab Sektor 0 ohne die freien Bytes (frei), ohne Header.
-''' Setzen: quelle (Laufwerk, z.B. "E:\"), ziel (Imagedatei), frei (freie Bytes); dann lesen()
-''' auf einem Thread starten. Meldet einmal mastering_read_response(Me, ok).
+''' Reads a stick for mode "image_v" into the master's image file (master_erfassen):
+''' only the used part, the volume from sector 0 less the free bytes (frei), with no header.
+''' Set: quelle (drive, e.g. "E:\"), ziel (image file), frei (free bytes); then start lesen()
+''' on a thread. Reports mastering_read_response(Me, ok) once.
 ''' </summary>
 Public Class mastering_read
     Public Event mastering_read_response(ByVal obj As Object, ByVal result As Boolean)
@@ -16,7 +16,7 @@ Public Class mastering_read
     Public ziel As String
     Public frei As Long
     ''' <summary>
-    ''' Zu lesende Bytes, gesetzt sobald die Geometrie bekannt ist; fertig wird vor der Meldung gesetzt.
+    ''' Bytes to read, set as soon as the geometry is known; fertig is set before the report.
     ''' </summary>
     Public bytes_max As Long
     Public fertig As Boolean
@@ -30,7 +30,7 @@ Public Class mastering_read
 
         On Error GoTo fehler
 
-        ' Das Volume roh öffnen: "E:\" wird "\\.\E:".
+        ' Open the volume raw: "E:\" becomes "\\.\E:".
         Handle_Quelle = CreateFile("\\.\" & Left(quelle, 2), GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
         If Handle_Quelle = -1 Then GoTo fehler
 
@@ -40,7 +40,7 @@ Public Class mastering_read
 
         Using fs As New IO.FileStream(ziel, IO.FileMode.Create)
             Do While gelesen < bytes_max
-                ' Ein Lesevorgang mit 0 Bytes heißt: Ende des Volumes.
+                ' A read of 0 bytes means: end of the volume.
                 ReadFile(Handle_Quelle, BUFFER, Math.Min(BUFFER.Length, bytes_max - gelesen), BytesRead, IntPtr.Zero)
                 If BytesRead <= 0 Then Exit Do
                 fs.Write(BUFFER, 0, BytesRead)
@@ -60,8 +60,8 @@ fehler:
 End Class
 
 ''' <summary>
-''' Meldet den Fortschritt des Einlesens (KByte gelesen von KByte gesamt) an master_erfassen:
-''' beobachtet die wachsende Imagedatei von leser alle 500 ms, bis leser fertig ist.
+''' Reports the reading's progress (KB read of KB total) to master_erfassen:
+''' watches leser's growing image file every 500 ms until leser is done.
 ''' </summary>
 Public Class mastering_fortschritt
     Public Event mastering_fortschritt_response(ByVal obj As Object, ByVal max As Long, ByVal result As Long)

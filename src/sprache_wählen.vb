@@ -1,6 +1,6 @@
 Public Class sprache_wählen
 
-    ' OK setzt sprache1 auf die gewählte Sprachdatei. sprachversion liest danach sprache1.
+    ' OK sets sprache1 to the chosen language file. sprachversion then reads sprache1.
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If RadioButton1.Checked = True Then
             sprache1 = "german1.dat"

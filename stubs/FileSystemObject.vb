@@ -12,14 +12,14 @@ Imports System.Runtime.InteropServices
 <ProgId("Scripting.FileSystemObject")>
 Public Class FileSystemObject
 
-    ''' <summary>"E:" wird "E:\", ein Pfad mit Laufwerksbuchstaben bleibt, jeder andere wird absolut.</summary>
+    ''' <summary>"E:" becomes "E:\", a path with a drive letter stays, any other becomes absolute.</summary>
     Public Function GetAbsolutePathName(ByVal pfad As String) As String
         If pfad Like "[A-Za-z]:" Then Return pfad & "\"
         If pfad Like "[A-Za-z]:*" Then Return pfad
         Return Path.GetFullPath(pfad)
     End Function
 
-    ''' <summary>"E:\Ordner" gibt "E:", "/tmp/x" gibt "/", ein Pfad ohne Wurzel "".</summary>
+    ''' <summary>"E:\folder" gives "E:", "/tmp/x" gives "/", a path without a root "".</summary>
     Public Function GetDriveName(ByVal pfad As String) As String
         If pfad Like "[A-Za-z]:*" Then Return Strings.Left(pfad, 2)
         Return Path.GetPathRoot(pfad)

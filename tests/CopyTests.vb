@@ -3,12 +3,12 @@ Imports System.Linq
 Imports USB_Copy
 
 ''' <summary>
-''' Issue 4: Kopierlauf im UI-Thread (CheckBox2 aus), Zähler und Statusanzeige, in beiden Fenstern.
-''' Sticks an Port 1, 2 und 5 (E:, F:, I:), Port 3 zeigt auf G: ohne Stick.
+''' Issue 4: copy run on the UI thread (CheckBox2 off), counters and status display, in both windows.
+''' Sticks at ports 1, 2 and 5 (E:, F:, I:); port 3 points to G: with no stick.
 ''' </summary>
 Public Class CopyTests
 
-    ' Pfadfeld, Statusfeld, Zählerfeld und Statusknopf der Ports 1..7 (in beiden Fenstern gleich).
+    ' Path box, state box, counter box and status button of ports 1..7 (the same in both windows).
     Private Shared ReadOnly Pfad() As String = {"", "laufwerk1", "TextBox5", "TextBox8", "TextBox11", "TextBox35", "TextBox32", "TextBox29"}
     Private Shared ReadOnly Zustand() As String = {"", "TextBox2", "TextBox4", "TextBox7", "TextBox10", "TextBox34", "TextBox31", "TextBox28"}
     Private Shared ReadOnly Anzahl() As String = {"", "TextBox1", "TextBox3", "TextBox6", "TextBox9", "TextBox33", "TextBox30", "TextBox27"}
@@ -19,8 +19,8 @@ Public Class CopyTests
     End Function
 
     ''' <summary>
-    ''' Baut das Fenster wie Form1_Load (Sprache, Zähler, Master unter contentpfad\Masterdaten\m1\),
-    ''' die Portfelder wie drive.ini, und läuft wie copy_start nach startstick (kopie_s1..kopie_sN).
+    ''' Builds the window as Form1_Load does (language, counters, master under contentpfad\Masterdaten\m1\),
+    ''' the port boxes as drive.ini does, and runs as copy_start does after startstick (kopie_s1..kopie_sN).
     ''' </summary>
     Private Shared Function Lauf(ByVal f As Form, ByVal ports As Integer, ByVal prüfen As Boolean, ByVal vorher As Action(Of String)) As String
         SpracheLaden(f, "german1.dat")
@@ -79,10 +79,10 @@ Public Class CopyTests
             IstPort(f, 1, 26, Color.FromArgb(0, 255, 0), "1")
             IstPort(f, 2, 26, Color.FromArgb(0, 255, 0), "1")
             IstPort(f, 5, 26, Color.FromArgb(0, 255, 0), "1")
-            ' Port 3 ohne Stick: kopie_s3 schreibt kurz "Kein Stick" (54), der Zustand bleibt "Bereit" (18).
+            ' Port 3 without a stick: kopie_s3 briefly writes "No stick" (54); the state stays "Ready" (18).
             IstPort(f, 3, 18, Color.FromArgb(244, 240, 225), "0")
 
-            ' Timer1 schreibt Summe und counter.dat, Timer3 spiegelt die Ports und meldet standby.
+            ' Timer1 writes the total and counter.dat, Timer3 mirrors the ports and reports standby.
             Dim zähler As String = Path.Combine(Application.StartupPath, "counter.dat")
             Assert.True(Warten(Function() K(f, "textbox15").Text = "3" AndAlso K(f, "Label26").Text = "standby", 10))
             Dim felder() As String = File.ReadAllLines(zähler)(0).Split(";"c)
@@ -104,7 +104,7 @@ Public Class CopyTests
     <InlineData(10)>
     Public Sub Verify_Fehler_markiert_Port_rot_und_zaehlt_ihn_nicht(ByVal ports As Integer)
         Using f As Form = Fenster(ports), schliesser As New Timer With {.Interval = 200}
-            ' verifying meldet den Fehler mit MsgBox: der Timer schließt sie.
+            ' verifying reports the error with MsgBox: the timer closes it.
             Dim meldungen As Integer = 0
             AddHandler schliesser.Tick, Sub()
                                             For Each m As Form In Application.OpenForms.Cast(Of Form).ToList()
@@ -112,7 +112,7 @@ Public Class CopyTests
                                             Next
                                         End Sub
             schliesser.Start()
-            ' Port 2 steht auf "verify" (53): die kopierte Datei auf dem Stick wird jetzt verändert.
+            ' Port 2 shows "Verifying..." (53): the copied file on the stick is changed now.
             Lauf(f, ports, True, Sub(sticks)
                                      If K(f, Zustand(2)).Text = sprachdatei(53) Then File.AppendAllText(Path.Combine(sticks, "F", "sub", "b.txt"), "!")
                                  End Sub)

@@ -2,8 +2,8 @@ Imports System.Drawing
 Imports USB_Copy
 
 ''' <summary>
-''' Issue 7: Laufwerkserkennung (Timer2 → status_2 → laufwerke_vergeben), drive.ini und der Wechsel
-''' zum 10-Port-Fenster. drive.ini liegt im aktuellen Verzeichnis: jeder Test hat sein eigenes.
+''' Issue 7: drive detection (Timer2 → status_2 → laufwerke_vergeben), drive.ini and the switch
+''' to the 10-port window. drive.ini lies in the current directory: each test has its own.
 ''' </summary>
 Public Class DetectionTests
     Implements IDisposable
@@ -14,7 +14,7 @@ Public Class DetectionTests
 
     Public Sub New()
         Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "usbcopy-" & Guid.NewGuid().ToString("N"))).FullName
-        ' was Form1_Load vor der Erkennung setzt
+        ' what Form1_Load sets before the detection
         Module1.driveini = "0"
         Module1.hub_abfrage = 1
         Module1.Produktionsstatus = "standby"
@@ -51,14 +51,14 @@ Public Class DetectionTests
         NeueSticks("EFG")
         Using f As New Form1
             SpracheLaden(f, "english1.dat")
-            ' Timer3 läuft vom Start an und schaltet Timer2 ein, dessen Tick die Erkennung macht.
+            ' Timer3 runs from the start and turns on Timer2, whose tick does the detection.
             Assert.True(f.Timer3.Enabled)
             Rufe(f, "Timer3_Tick", f, EventArgs.Empty)
             Assert.True(f.Timer2.Enabled)
             Rufe(f, "Timer2_Tick", f, EventArgs.Empty)
             Assert.Equal({"E:\", "F:\", "G:\", "", "", "", ""}, Ports(f))
             Assert.Equal("Hub Version D V3-1", f.Label48.Text)
-            Assert.Equal("5", Module1.physical_drive(2)) ' der zweite Stick (F:) zählt einmal
+            Assert.Equal("5", Module1.physical_drive(2)) ' the second stick (F:) is counted once
             Assert.Equal(blau, f.Button19.BackColor.ToArgb())
         End Using
     End Sub
@@ -69,14 +69,14 @@ Public Class DetectionTests
         NeueSticks("EFGN")
         Using f As New Form1
             SpracheLaden(f, "english1.dat")
-            ' das Standardfenster, das copybox_10port zeigt; sein Load (Lizenzprüfung) läuft im Test nicht
+            ' the default instance that copybox_10port shows; its Load (licence check) does not run in the test
             Dim f10 As Form1_10_Port = USB_Copy.My.MyProject.Forms.Form1_10_Port
             RemoveHandler f10.Load, DirectCast([Delegate].CreateDelegate(GetType(EventHandler), f10, "Form1_10_Port_Load"), EventHandler)
             Try
                 Rufe(f, "status_2")
                 Assert.True(f10.Visible)
                 Assert.False(f.Timer2.Enabled Or f.Timer3.Enabled)
-                Module1.hub_abfrage = 1 ' wie Form1_10_Port_Load
+                Module1.hub_abfrage = 1 ' as Form1_10_Port_Load does
                 Assert.True(Warten(Function() f10.TextBox18.Text <> ""))
                 Assert.Equal({"E:\", "F:\", "G:\", "N:\"}, {f10.laufwerk1.Text, f10.TextBox5.Text, f10.TextBox8.Text, f10.TextBox18.Text})
                 Assert.Equal("Hub ORI-2.0", f10.Label48.Text)

@@ -1,11 +1,11 @@
 Imports System.Reflection
 
-' Die Tests teilen die Felder von Module1, die Dateien neben dem Programm und USBCOPY_DRIVES.
+' The tests share Module1's fields, the files beside the program and USBCOPY_DRIVES.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Was die Tests hinter der Lizenzprüfung brauchen: private Routinen der Fenster aufrufen und
-''' Felder lesen, die Sprache laden, ohne Form_Load (und damit startstick) auszuführen.
+''' What the tests behind the licence check need: call the windows' private routines and
+''' read fields, load the language, without running Form_Load (and with it startstick).
 ''' </summary>
 Public Module Hilfen
 
@@ -32,8 +32,8 @@ Public Module Hilfen
     End Function
 
     ''' <summary>
-    ''' Das Programm liest seine Dateien neben der gestarteten exe (Application.StartupPath), unter
-    ''' dotnet test ist das der Testhost: die mitgelieferten Sprachdateien kommen dorthin.
+    ''' The program reads its files beside the started exe (Application.StartupPath); under
+    ''' dotnet test that is the test host, so the shipped language files go there.
     ''' </summary>
     Public Sub DateienBereitstellen()
         For Each datei As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dat")
@@ -41,7 +41,7 @@ Public Module Hilfen
         Next
     End Sub
 
-    ''' <summary>Schreibt language.dat neben das Programm und lädt die Sprache in das Fenster.</summary>
+    ''' <summary>Writes language.dat beside the program and loads the language into the window.</summary>
     Public Sub SpracheLaden(ByVal fenster As Form, ByVal datei As String)
         DateienBereitstellen()
         File.WriteAllText(Path.Combine(Application.StartupPath, "language.dat"), datei & vbCrLf)
@@ -49,8 +49,8 @@ Public Module Hilfen
     End Sub
 
     ''' <summary>
-    ''' Ein frischer Laufwerksordner für die Stick-Stand-ins (USBCOPY_DRIVES); sticks nennt die
-    ''' Buchstaben der vorhandenen Sticks, z. B. "EFI".
+    ''' A fresh drives folder for the stick stand-ins (USBCOPY_DRIVES); sticks names the
+    ''' letters of the sticks present, e.g. "EFI".
     ''' </summary>
     Public Function NeueSticks(ByVal sticks As String) As String
         Dim ordner As String = Path.Combine(Path.GetTempPath(), "usbcopy-" & Guid.NewGuid().ToString("N"))
@@ -62,7 +62,7 @@ Public Module Hilfen
         Return ordner
     End Function
 
-    ''' <summary>Wartet (und lässt die Fenster arbeiten), bis bedingung gilt oder die Zeit um ist.</summary>
+    ''' <summary>Waits (and lets the windows work) until bedingung holds or the time is up.</summary>
     Public Function Warten(ByVal bedingung As Func(Of Boolean), Optional ByVal sekunden As Integer = 30) As Boolean
         Dim ende As Date = Now.AddSeconds(sekunden)
         While Now < ende

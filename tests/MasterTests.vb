@@ -2,8 +2,8 @@ Imports System.Linq
 Imports USB_Copy
 
 ''' <summary>
-''' Issue 8: Master erfassen (Ordner, Image), auswählen, löschen - über die Menüpunkte beider Fenster,
-''' die Dialoge bedient ein Timer.
+''' Issue 8: capture a master (folder, image), select it, delete it - through both windows' menu items;
+''' a timer works the dialogs.
 ''' </summary>
 Public Class MasterTests
     Implements IDisposable
@@ -11,7 +11,7 @@ Public Class MasterTests
     Private ReadOnly content As String = Path.Combine(Path.GetTempPath(), "usbcopy-master-" & Guid.NewGuid().ToString("N"))
     Private sticks As String
 
-    ''' <summary>Wie Form1_Load: contentpfad mit Masterdaten\Temp\ als aktuellem Master.</summary>
+    ''' <summary>As Form1_Load: contentpfad with Masterdaten\Temp\ as the current master.</summary>
     Public Sub New()
         contentpfad = content
         ProjektPfad = content
@@ -25,7 +25,7 @@ Public Class MasterTests
         Directory.Delete(sticks, True)
     End Sub
 
-    ''' <summary>Sobald ein Fenster des Typs typ offen ist, führt ein Timer schritt damit aus.</summary>
+    ''' <summary>As soon as a window of type typ is open, a timer runs schritt on it.</summary>
     Private Sub Bedienen(ByVal typ As String, ByVal schritt As Action(Of Form))
         Dim uhr As New Timer With {.Interval = 100}
         AddHandler uhr.Tick, Sub()
@@ -33,7 +33,7 @@ Public Class MasterTests
                                  If f Is Nothing Then Return
                                  uhr.Stop()
                                  schritt(f)
-                                 ' Bleibt der Dialog offen (der Job ging nicht), schließt ihn die Notbremse: der Test scheitert statt zu hängen.
+                                 ' If the dialog stays open (the job failed), the emergency brake closes it: the test fails instead of hanging.
                                  Dim notbremse As New Timer With {.Interval = 20000}
                                  AddHandler notbremse.Tick, Sub()
                                                                 notbremse.Stop()
@@ -77,7 +77,7 @@ Public Class MasterTests
                      End Sub)
             Rufe(f, "MenuItem5_Click", Nothing, EventArgs.Empty)
 
-            ' "-" wird abgewiesen: Meldung 62, der Name verliert das Zeichen, nichts unter "Neu1-".
+            ' "-" is refused: message 62, the name loses the character, nothing under "Neu1-".
             Assert.Equal(sprachdatei(62), meldung)
             Assert.Equal({"Neu1", "Temp"}, New DirectoryInfo(content & "/Masterdaten").GetDirectories().Select(Function(o) o.Name).OrderBy(Function(n) n).ToArray())
             Assert.Equal(Baum(quelle), Baum(content & "/Masterdaten/Neu1"))

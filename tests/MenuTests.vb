@@ -1,6 +1,6 @@
 Imports USB_Copy
 
-''' <summary>Issue 9: Menüs und Dialoge - Einstellungen, Sprachwechsel, USB-Liste, USB-Info.</summary>
+''' <summary>Issue 9: menus and dialogs - settings, language switch, USB list, USB info.</summary>
 Public Class MenuTests
 
     <Fact>
@@ -8,7 +8,7 @@ Public Class MenuTests
         Dim ini As String = Path.Combine(Application.StartupPath, "copybox.ini")
         File.WriteAllLines(ini, {"MASTERPFAD=Temp\", "FORMAT=FAT32", "FV=0", "LAUFWERK 2=E:\", "EIGENER=wert"})
         Using f As New Form1, t As New Timer With {.Interval = 200}
-            ' Der Dialog läuft modal: der Timer füllt ihn aus und drückt OK.
+            ' The dialog is modal: the timer fills it in and presses OK.
             AddHandler t.Tick, Sub()
                                    For Each k As Form In Application.OpenForms
                                        If TypeOf k Is konfiguration Then

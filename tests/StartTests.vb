@@ -1,6 +1,6 @@
 Imports USB_Copy
 
-''' <summary>Issue: Start - das Fenster lädt seine Sprache aus den mitgelieferten Dateien.</summary>
+''' <summary>Issue: start - the window loads its language from the shipped files.</summary>
 Public Class StartTests
 
     <Fact>

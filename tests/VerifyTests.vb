@@ -2,12 +2,12 @@ Imports USB_Copy
 Imports System.Linq
 
 ''' <summary>
-''' Issue 6: die manuelle Prüfung (Button4 → manuelles_prüfen → prüfen2) vergleicht jeden Stick über
-''' seinen Verify-Worker dataveryN mit dem Master, in beiden Fenstern.
+''' Issue 6: the manual verify (Button4 → manuelles_prüfen → prüfen2) compares each stick through
+''' its verify worker dataveryN with the master, in both windows.
 ''' </summary>
 Public Class VerifyTests
 
-    ' Laufwerksfeld und Dateibalken von Port 1..10 (Form1 hat die ersten sieben).
+    ' Drive box and file bar of ports 1..10 (Form1 has the first seven).
     Private Shared ReadOnly Laufwerke() As String = {"laufwerk1", "TextBox5", "TextBox8", "TextBox11", "TextBox35", "TextBox32", "TextBox29", "TextBox25", "TextBox21", "TextBox18"}
     Private Shared ReadOnly Balken() As String = {"ProgressBar1", "ProgressBar2", "ProgressBar3", "ProgressBar4", "ProgressBar8", "ProgressBar7", "ProgressBar6", "ProgressBar13", "ProgressBar12", "ProgressBar11"}
 
@@ -39,7 +39,7 @@ Public Class VerifyTests
         End Using
     End Sub
 
-    ''' <summary>Ports 1, 4 und der letzte: gut, eine Datei geändert, eine Datei fehlt.</summary>
+    ''' <summary>Ports 1, 4 and the last: good, one file changed, one file missing.</summary>
     Private Shared Sub Ordnermaster(ByVal f As Form, ByVal letzter As Integer)
         Dim m As String = Master(f)
         File.WriteAllText(Path.Combine(m, "a.txt"), "eins")
@@ -63,10 +63,10 @@ Public Class VerifyTests
         Next
     End Sub
 
-    ''' <summary>Alle Ports mit dem Image des Masters, Port 4 weicht in einem Block um ein Byte ab.</summary>
+    ''' <summary>All ports with the master's image; port 4 differs by one byte in one block.</summary>
     Private Shared Sub Imagemaster(ByVal f As Form, ByVal anzahl As Integer)
-        ' Kopf: Zylinder, Spuren je Zylinder, Sektoren je Spur, Bytes je Sektor (je 10 Ziffernbytes),
-        ' dann 3 Zylinder zu 4096 Bytes und ein Rest von 1000 Bytes.
+        ' Header: cylinders, tracks per cylinder, sectors per track, bytes per sector (10 digit bytes each),
+        ' then 3 cylinders of 4096 bytes and a remainder of 1000 bytes.
         Dim kopf(99) As Byte, daten(3 * 4096 + 999) As Byte
         Dim werte() As Integer = {3, 1, 8, 512}
         For i As Integer = 0 To 3
@@ -92,7 +92,7 @@ Public Class VerifyTests
         Next
     End Sub
 
-    ''' <summary>Ein leerer Master unter contentpfad\masterdaten\m\, wie Form1_Load quellpfad bildet.</summary>
+    ''' <summary>An empty master under contentpfad\masterdaten\m\, as Form1_Load builds quellpfad.</summary>
     Private Shared Function Master(ByVal f As Form) As String
         SpracheLaden(f, "german1.dat")
         contentpfad = Path.Combine(Path.GetTempPath(), "usbcopy-" & Guid.NewGuid().ToString("N"))
@@ -110,9 +110,9 @@ Public Class VerifyTests
     End Function
 
     ''' <summary>
-    ''' Stick von Port n ist Laufwerk D+n ("E:\" an Port 1). Startet die Prüfung wie Button4 und wartet,
-    ''' bis Button4 wieder frei ist und jeder Port sein Ergebnis hat. Timer2 und Timer3 (Erkennung und
-    ''' Anzeige) ruhen, sonst setzt Timer3 die Balken am Ende zurück.
+    ''' The stick of port n is drive D+n ("E:\" at port 1). Starts the verify as Button4 does and waits
+    ''' until Button4 is free again and every port has its result. Timer2 and Timer3 (detection and
+    ''' display) rest, otherwise Timer3 resets the bars at the end.
     ''' </summary>
     Private Shared Function Pruefen(ByVal f As Form, ByVal ports() As Integer) As String()
         Zeigen(f)

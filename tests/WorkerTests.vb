@@ -3,12 +3,12 @@ Imports System.Linq
 Imports USB_Copy
 
 ''' <summary>
-''' Issue 5: der Kopierlauf über die Port-Threads (datacopy1..10) in beiden Fenstern, so gestartet
-''' wie copy_start mit "parallel" (CheckBox2) ihn übergibt: kopie_start = "start", dann kopiertimer.
+''' Issue 5: the copy run through the port threads (datacopy1..10) in both windows, started
+''' as copy_start hands it on with "parallel" (CheckBox2): kopie_start = "start", then kopiertimer.
 ''' </summary>
 Public Class WorkerTests
 
-    ' Je Port (1..10): Pfadfeld, Zählfeld, Statusknopf.
+    ' Per port (1..10): path box, count box, status button.
     Private Shared ReadOnly Pfad() As String = {"", "laufwerk1", "TextBox5", "TextBox8", "TextBox11", "TextBox35", "TextBox32", "TextBox29", "TextBox25", "TextBox21", "TextBox18"}
     Private Shared ReadOnly Zahl() As String = {"", "TextBox1", "TextBox3", "TextBox6", "TextBox9", "TextBox33", "TextBox30", "TextBox27", "TextBox22", "TextBox19", "TextBox16"}
     Private Shared ReadOnly Knopf() As String = {"", "Button2", "Button5", "Button7", "Button9", "Button31", "Button29", "Button27", "Button21", "Button11", "Button10"}
@@ -32,8 +32,8 @@ Public Class WorkerTests
     End Function
 
     ''' <summary>
-    ''' Ein Master-Ordner wie Form1_Load ihn findet (contentpfad\Masterdaten\TEST\), dazu die
-    ''' Sticks der Ports (Buchstabe E = Port 1 ... N = Port 10) und weitere Laufwerke (extra).
+    ''' A master folder as Form1_Load finds it (contentpfad\Masterdaten\TEST\), plus the
+    ''' sticks of the ports (letter E = port 1 ... N = port 10) and further drives (extra).
     ''' </summary>
     Private Shared Function Master(ByVal ports() As Integer, ByVal extra As String) As String
         Dim sticks As String = extra
@@ -48,8 +48,8 @@ Public Class WorkerTests
     End Function
 
     ''' <summary>
-    ''' Der Lauf wie copy_start ihn mit CheckBox2 übergibt; wartet, bis jeder Port fertig ist, und
-    ''' gibt die Zustände (status) der Ports zurück.
+    ''' The run as copy_start hands it on with CheckBox2; waits until every port is done and
+    ''' returns the ports' states (status).
     ''' </summary>
     Private Shared Function Lauf(ByVal f As Form, ByVal ports() As Integer, ByVal quelle As String, ByVal prüfen As Boolean) As String()
         Dim status() As String = Feld(Of String())(f, "status")
@@ -67,19 +67,19 @@ Public Class WorkerTests
         kopie_start = "start"
         kopie_start_nr = 0
         Rufe(f, "img_copy_fortschrittsüberwachung")
-        ' Ein Tick startet einen Port; die Ticks folgen hier gleich aufeinander, damit kopiertimer
-        ' die Ports arbeiten sieht und nach dem Lauf (Form1_10_Port) resp.txt schreibt.
+        ' One tick starts one port; here the ticks follow each other at once, so that kopiertimer
+        ' sees the ports working and writes resp.txt after the run (Form1_10_Port).
         For i As Integer = 1 To 11
             Rufe(f, "kopiertimer_Tick", f, EventArgs.Empty)
         Next
-        ' Der elfte Tick folgt dem Start des letzten Ports sofort und sieht ihn arbeiten; der Tick nach
-        ' dem Lauf schreibt dann resp.txt.
+        ' The eleventh tick follows the start of the last port at once and sees it working; the tick
+        ' after the run then writes resp.txt.
         Assert.True(Warten(Function() kopie_start = "off" AndAlso portstatus.All(Function(p) p = 0) AndAlso ports.All(Function(n) status(n) = sprachdatei(26) OrElse status(n) = sprachdatei(25)), 60))
         Rufe(f, "kopiertimer_Tick", f, EventArgs.Empty)
         Return status
     End Function
 
-    ''' <summary>Port n ist fertig: Zustand, Farbe, Zähler und (fehlerfrei) die Laufzeit seit dem Start.</summary>
+    ''' <summary>Port n is done: state, colour, counter and (when error-free) the run time since the start.</summary>
     Private Shared Sub Ergebnis(ByVal f As Form, ByVal status() As String, ByVal n As Integer, ByVal ok As Boolean)
         Assert.Equal(sprachdatei(If(ok, 26, 25)), status(n))
         Assert.Equal(If(ok, Grün, Rot), Ctl(f, Knopf(n)).BackColor)
@@ -129,7 +129,7 @@ Public Class WorkerTests
             SpracheLaden(f, "english1.dat")
             Dim quelle As String = Master(Ports(f), "")
             Ordner(quelle)
-            ' Der Stick am mittleren Port ist defekt: a.txt und docs\a.txt sind dieselbe Datei.
+            ' The stick at the middle port is faulty: a.txt and docs\a.txt are the same file.
             Dim stick As String = Path.Combine(Environment.GetEnvironmentVariable("USBCOPY_DRIVES"), Chr(68 + Ports(f)(1)))
             Directory.CreateDirectory(Path.Combine(stick, "docs"))
             File.WriteAllText(Path.Combine(stick, "a.txt"), "")
@@ -148,7 +148,7 @@ Public Class WorkerTests
     Public Sub Image_Master_wird_Byte_für_Byte_geschrieben_und_geprüft(ByVal zehn As Boolean)
         Using f As Form = Fenster(zehn)
             SpracheLaden(f, "english1.dat")
-            ' Stick S ist die Vorlage: 509 Sektoren (eine Primzahl, also 509 Zylinder zu 1 Sektor).
+            ' Stick S is the template: 509 sectors (a prime, so 509 cylinders of 1 sector).
             Dim zwei() As Integer = Ports(f).Take(2).ToArray()
             Dim quelle As String = Master(zwei, "S")
             Dim drives As String = Environment.GetEnvironmentVariable("USBCOPY_DRIVES")
@@ -168,7 +168,7 @@ Public Class WorkerTests
                 Ergebnis(f, status, n, True)
                 Assert.Equal(vorlage, File.ReadAllBytes(Path.Combine(drives, Chr(68 + n) & ".img")))
             Next
-            If zehn Then ' img_prog zeigt die geschriebenen Bytes von Port 1 auch nach dem Lauf
+            If zehn Then ' img_prog shows the bytes written to port 1 also after the run
                 Dim balken As ProgressBar = Ctl(f, "progress_1")
                 Assert.True(Warten(Function() balken.Maximum = vorlage.Length AndAlso balken.Value = vorlage.Length, 5))
             End If
