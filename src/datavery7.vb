@@ -50,7 +50,7 @@ Public Class datavery7
         Dim ii As Integer
         ii = CInt(stick_)
         ' Resetting the counter makes the file numbers in done1 start at 1 for each run.
-        zähler = 0 ' Zählvariable wird zurückgesetzt
+        zähler = 0 ' the counter is reset
         Dim laufwerk As String = laufwerk_
         Dim quellpfad As String = quellpfad_
         LOGprint(" - Stick " & ii & " manuelle Überprüfung gestartet")
@@ -243,7 +243,7 @@ err2:
         End If
     End Function
 
-    'Schreibt einen Eintrag in das LogFile
+    'Writes an entry to the log file
     Public Function LOGprint(ByVal message As String)
         Dim zähler As Long
         zähler = 0
@@ -264,7 +264,7 @@ err1:
         If zähler > 5 Then Exit Function
         GoTo 10
     End Function
-    Public Sub img_verify(ByVal ziel As String, ByVal quelle As String, ByVal port As String) 'Vergleicht ob IMG wirklich genau gleich ist
+    Public Sub img_verify(ByVal ziel As String, ByVal quelle As String, ByVal port As String) 'Checks whether the image is really exactly the same
         On Error GoTo err1
         Dim quell_sektor, ziel_sektor, i As Long
         Dim tatsächlich, wahr, tatsächlich2 As Long
@@ -463,7 +463,7 @@ err1:
     ''' midnight.
     ''' </summary>
     Private Function timer() As Long
-        Dim meineZeitAlsDatum As DateTime = Nothing ' Variable für die vollständige Zeit
+        Dim meineZeitAlsDatum As DateTime = Nothing ' variable for the full time
         meineZeitAlsDatum = Now()  ' Jetzige Zeit laden
         ' Jetzige Zeit in Millisekunden umrechnen: Stunden, Minuten, Sekunden
         timer = (meineZeitAlsDatum.Hour * 3600 + meineZeitAlsDatum.Minute * 60 + meineZeitAlsDatum.Second) * 1000 + meineZeitAlsDatum.Millisecond
