@@ -19,6 +19,11 @@
  * mounted at the drive root "X:\" (written X:\134, as mountinfo escapes '\'), file system vfat, from
  * its raw volume X.img.
  *
+ * The Windows shell opens a document with the program its type belongs to, and Process.Start("x.pdf")
+ * goes there; Mono 6.8 first tries to run the file itself and gives up when it may not. Here an existing
+ * file whose name ends in ".pdf" (any case) may be run (access/faccessat with X_OK), and running it
+ * (execve) runs the desktop's opener instead: xdg-open <that file>, looked up on PATH.
+ *
  * Build: gcc -shared -fPIC -O2 -o stubs/bin/libwinpath.so stubs/winpath.c -ldl
  * Use:   LD_PRELOAD=stubs/bin/libwinpath.so USBCOPY_DRIVES=<drives folder> mono USB_Copy.exe
  */
@@ -222,8 +227,23 @@ WRAP(int, statvfs, (const char *p, struct statvfs *st), (p, st))
 WRAP(int, statvfs64, (const char *p, struct statvfs64 *st), (p, st))
 WRAP(int, statfs, (const char *p, struct statfs *st), (p, st))
 WRAP(int, statfs64, (const char *p, struct statfs64 *st), (p, st))
-WRAP(int, access, (const char *p, int mode), (p, mode))
-WRAP_AT(int, faccessat, (int d, const char *p, int mode, int fl), (d, p, mode, fl))
+/* a document that the shell opens: an existing file named *.pdf */
+static int document_at(int d, const char *p)
+{
+    size_t n = p ? strlen(p) : 0;
+    struct stat st;
+    return n > 4 && strcasecmp(p + n - 4, ".pdf") == 0 && NEXT(fstatat)(d, p, &st, 0) == 0 && S_ISREG(st.st_mode);
+}
+WRAP(int, access, (const char *p, int mode), (p, document_at(AT_FDCWD, p) ? mode & ~X_OK : mode))
+WRAP_AT(int, faccessat, (int d, const char *p, int mode, int fl), (d, p, document_at(d, p) ? mode & ~X_OK : mode, fl))
+int execve(const char *p, char *const argv[], char *const envp[])
+{
+    char b_[PATH_MAX], *open_[] = { "xdg-open", NULL, NULL };
+    p = map(p, b_);
+    if (!document_at(AT_FDCWD, p)) return NEXT(execve)(p, argv, envp);
+    open_[1] = (char *)p;
+    return execvpe(open_[0], open_, envp);
+}
 WRAP(ssize_t, readlink, (const char *p, char *out, size_t len), (p, out, len))
 WRAP(char *, realpath, (const char *p, char *out), (p, out))
 

@@ -81,4 +81,33 @@ Public Class MenuTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Handbuch_geht_an_den_Oeffner_des_Desktops_und_das_Fenster_bleibt()
+        ' The desktop's opener is a host program: an xdg-open of the test's own notes what it gets.
+        Dim ordner As String = NeueSticks("")
+        Dim bekommen As String = Path.Combine(ordner, "bekommen")
+        File.WriteAllText(Path.Combine(ordner, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> " & bekommen & vbLf)
+        Diagnostics.Process.Start("chmod", "+x " & Path.Combine(ordner, "xdg-open")).WaitForExit()
+        File.WriteAllText(Path.Combine(ordner, "manual_english.pdf"), "%PDF")
+        Dim pfad As String = Environment.GetEnvironmentVariable("PATH"), zuvor As String = Environment.CurrentDirectory
+        Environment.SetEnvironmentVariable("PATH", ordner & ":" & pfad)
+        Environment.CurrentDirectory = ordner
+        Try
+            Using f As New Form1, p As New Form1_10_Port
+                For Each fenster As Form In {f, p}
+                    SpracheLaden(fenster, "english1.dat")
+                    Zeigen(fenster)
+                Next
+                f.MenuItem15.PerformClick()
+                p.MenuItem15.PerformClick()
+                Assert.True(Warten(Function() File.Exists(bekommen) AndAlso File.ReadAllLines(bekommen).Length = 2))
+                Assert.True(f.Visible AndAlso p.Visible)
+            End Using
+            Assert.Equal({Path.Combine(ordner, "manual_english.pdf"), Path.Combine(ordner, "manual_english.pdf")}, File.ReadAllLines(bekommen))
+        Finally
+            Environment.CurrentDirectory = zuvor
+            Environment.SetEnvironmentVariable("PATH", pfad)
+        End Try
+    End Sub
+
 End Class
