@@ -238,11 +238,10 @@ WRAP(int, access, (const char *p, int mode), (p, document_at(AT_FDCWD, p) ? mode
 WRAP_AT(int, faccessat, (int d, const char *p, int mode, int fl), (d, p, document_at(d, p) ? mode & ~X_OK : mode, fl))
 int execve(const char *p, char *const argv[], char *const envp[])
 {
-    char b_[PATH_MAX], *open_[] = { "xdg-open", NULL, NULL };
+    char b_[PATH_MAX];
     p = map(p, b_);
-    if (!document_at(AT_FDCWD, p)) return NEXT(execve)(p, argv, envp);
-    open_[1] = (char *)p;
-    return execvpe(open_[0], open_, envp);
+    char *const open_[] = { "xdg-open", (char *)p, NULL };
+    return document_at(AT_FDCWD, p) ? execvpe(open_[0], open_, envp) : NEXT(execve)(p, argv, envp);
 }
 WRAP(ssize_t, readlink, (const char *p, char *out, size_t len), (p, out, len))
 WRAP(char *, realpath, (const char *p, char *out), (p, out))
