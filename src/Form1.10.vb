@@ -174,10 +174,7 @@ Fehler:
             ' With MenuItem24 checked the label shows the amount in textbox14 divided by the
             ' seconds from rate. Otherwise it shows the time elapsed since copytime(1).
             If Me.MenuItem24.Checked Then
-                ' Assigning to Long rounds to whole seconds: rate 2500 gives 2, 3500 gives 4, and
-                ' any rate below 500 gives 0.
-                laufzeit = rate / 1000    'in sekunden
-                Label27.Text = Format(Val(Me.textbox14.Text) / laufzeit, "0.000") & " " & Label18.Text & "\s"                    '213k/s
+                Label27.Text = Format(Val(Me.textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") & " " & Label18.Text & "\s"                    '213k/s
             Else
                 laufzeit = (timer() - copytime(1)) / 1000
                 ' Shows minutes and zero-padded seconds: laufzeit 125 gives Fix(125/60)=2 and
@@ -231,8 +228,7 @@ Fehler:
 
             Dim laufzeit As Long
             If Me.MenuItem24.Checked Then
-                laufzeit = rate / 1000    'in sekunden
-                Label28.Text = Format(Val(Me.textbox14.Text) / laufzeit, "0.000") & " " & Label18.Text & "\s"                    '213k/s
+                Label28.Text = Format(Val(Me.textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") & " " & Label18.Text & "\s"                    '213k/s
             Else
                 laufzeit = (timer() - copytime(2)) / 1000
                 Label28.Text = Fix(laufzeit / 60) & ":" & Format(laufzeit - Fix(laufzeit / 60) * 60, "00")
@@ -280,8 +276,7 @@ Fehler:
             Dim laufzeit As Long
 
             If Me.MenuItem24.Checked Then
-                laufzeit = rate / 1000    'in sekunden
-                Label29.Text = Format(Val(Me.textbox14.Text) / laufzeit, "0.000") & " " & Label18.Text & "\s"                    '213k/s
+                Label29.Text = Format(Val(Me.textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") & " " & Label18.Text & "\s"                    '213k/s
             Else
                 laufzeit = (timer() - copytime(3)) / 1000
                 Label29.Text = Fix(laufzeit / 60) & ":" & Format(laufzeit - Fix(laufzeit / 60) * 60, "00")
@@ -327,8 +322,7 @@ Fehler:
 
             Dim laufzeit As Long
             If Me.MenuItem24.Checked Then
-                laufzeit = rate / 1000    'in sekunden
-                Label42.Text = Format(Val(Me.textbox14.Text) / laufzeit, "0.000") & " " & Label18.Text & "\s"                    '213k/s
+                Label42.Text = Format(Val(Me.textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") & " " & Label18.Text & "\s"                    '213k/s
             Else
                 laufzeit = (timer() - copytime(4)) / 1000
                 Label42.Text = Fix(laufzeit / 60) & ":" & Format(laufzeit - Fix(laufzeit / 60) * 60, "00")
@@ -375,8 +369,7 @@ Fehler:
 
             Dim laufzeit As Long
             If Me.MenuItem24.Checked Then
-                laufzeit = rate / 1000    'in sekunden
-                Label43.Text = Format(Val(Me.textbox14.Text) / laufzeit, "0.000") & " " & Label18.Text & "\s"                    '213k/s
+                Label43.Text = Format(Val(Me.textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") & " " & Label18.Text & "\s"                    '213k/s
             Else
                 laufzeit = (timer() - copytime(5)) / 1000
                 Label43.Text = Fix(laufzeit / 60) & ":" & Format(laufzeit - Fix(laufzeit / 60) * 60, "00")
@@ -423,8 +416,7 @@ Fehler:
 
             Dim laufzeit As Long
             If Me.MenuItem24.Checked Then
-                laufzeit = rate / 1000    'in sekunden
-                Label44.Text = Format(Val(Me.textbox14.Text) / laufzeit, "0.000") & " " & Label18.Text & "\s"                    '213k/s
+                Label44.Text = Format(Val(Me.textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") & " " & Label18.Text & "\s"                    '213k/s
             Else
                 laufzeit = (timer() - copytime(6)) / 1000
                 Label44.Text = Fix(laufzeit / 60) & ":" & Format(laufzeit - Fix(laufzeit / 60) * 60, "00")
