@@ -7,7 +7,7 @@ Partial Public Class Form1
 
     Private Declare Function GetDriveType Lib "kernel32" Alias "GetDriveTypeA" (ByVal RootDir As String) As Integer
     Private Declare Function GetAsyncKeyState Lib "user32" _
-       (ByVal vKey As Long) As Integer
+       (ByVal vKey As Integer) As Integer
 
 #Region "Masterdatenoption-Teil 3 auch oberfläche:"
 
