@@ -251,7 +251,7 @@ errhandling400:
         errcount = errcount + 1
         ' Once errcount passes 5, the message is dropped without notice.
         If errcount > 5 Then Exit Function
-        GoTo again231
+        Resume again231
     End Function
 
 #End Region
@@ -338,7 +338,7 @@ errhandling400:
                 text1 = text1 & "          " & ha_sp(i + 0) & vbNewLine
                 If System.IO.File.Exists(Application.StartupPath & "\usb.inf") = True Then
                     ' This header is written again for each listed stick.
-                    text1 = text1 & vbNewLine & " USB_INF Datei Stand : " & System.IO.File.GetLastAccessTime(Application.StartupPath & "\usb.inf") & vbNewLine & " (http://www.usb.org/developers/tools/comp_dump) " & vbNewLine & vbNewLine
+                    text1 = text1 & vbNewLine & " USB_INF Datei Stand : " & System.IO.File.GetLastWriteTime(Application.StartupPath & "\usb.inf") & vbNewLine & " (http://www.usb.org/developers/tools/comp_dump) " & vbNewLine & vbNewLine
                     ' Field 0 must contain "VID_". Otherwise hersteller(1) does not exist.
                     hersteller = Split(ha_sp(i), "VID_")
                     teil = Split(hersteller(1), "&PID")
