@@ -580,6 +580,7 @@ fehler:
 fehler:
         ' Unlike Form1_Load, an error here only shows a message and start-up continues.
         MsgBox("language error \ " & Err.Description)
+        FileClose(1)
     End Sub
 
     ''' <summary>
