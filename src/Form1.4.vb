@@ -297,7 +297,7 @@ Fehler:
             If state = True Then
                 status(7) = sprachdatei(18)
             End If
-            Button29.Refresh()
+            Button27.Refresh()
             ProgressBar6.Value = 0
         End If
         TextBox28.Text = status(7)
