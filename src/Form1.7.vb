@@ -391,26 +391,28 @@ Partial Public Class Form1
         If ii = 7 Then
             TextBox28.Text = result
         End If
-        If ii = 1 Then
-            status(1) = result
-        End If
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
         ' Only with CheckBox2 ticked are the running total and counter_write updated.
@@ -467,26 +469,28 @@ Partial Public Class Form1
             TextBox28.Text = result
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
         If CheckBox2.Checked Then
 
