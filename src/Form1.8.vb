@@ -497,6 +497,7 @@ Partial Public Class Form1
 
             ' Uses the fixed file number 1, which must not already be open when this runs.
             FileOpen(1, System.Windows.Forms.Application.StartupPath + "\copybox.ini", OpenMode.Input)
+            Try
             Do While Not EOF(1)
                 ' Input reads comma-separated fields, so a value that contains a comma arrives as
                 ' more than one read.
@@ -516,7 +517,9 @@ Partial Public Class Form1
                 If UCase(Trim(wert(0))) = "LAUFWERK 6" Then TextBox32.Text = Trim(wert(1))
                 If UCase(Trim(wert(0))) = "LAUFWERK 7" Then TextBox29.Text = Trim(wert(1))
             Loop
+            Finally
             FileClose(1)
+            End Try
         End If
     End Sub
 
