@@ -249,12 +249,13 @@ Partial Public Class Form1
         ListBox1.Items.Add("#### Ausgeschlossene Hardware zur Registrysäuberung ####")
         ListBox1.Items.Add(" ")
 
-        If UBound(USB_SN) < 0 Then
+        If UBound(USB_SN) < 0 OrElse (UBound(USB_SN) = 0 AndAlso USB_SN(0) = "") Then
             ListBox1.Items.Add("Es wurde keine USB-Store Hardware zum Ausschluss registriert")
+        Else
+            For reg_clss = 0 To UBound(USB_SN)
+                ListBox1.Items.Add(Format(reg_clss + 1, "00") & ".  S/N= " & USB_SN(reg_clss))
+            Next
         End If
-        For reg_clss = 0 To UBound(USB_SN)
-            ListBox1.Items.Add(Format(reg_clss + 1, "00") & ".  S/N= " & USB_SN(reg_clss))
-        Next
 
 
         '''''''''''''''''''''' USB HUB '''''''''''''''''''''
