@@ -144,14 +144,17 @@ Partial Public Class Form1_10_Port
                 FileOpen(dateinummer, contentpfad & "\Masterdaten\" & masterpfad & "\ucb.info", OpenMode.Input)
                 ' The volume name is the fourth line of ucb.info. A file with fewer lines makes
                 ' LineInput throw here.
-                masterz = LineInput(dateinummer)
-                masterz = LineInput(dateinummer)
-                masterz = LineInput(dateinummer)
-                VolumeName = LineInput(dateinummer)
-                Label1.Text = VolumeName
-                Dim nr(0) As Integer
-                nr(0) = dateinummer
-                FileClose(nr)
+                Try
+                    masterz = LineInput(dateinummer)
+                    masterz = LineInput(dateinummer)
+                    masterz = LineInput(dateinummer)
+                    VolumeName = LineInput(dateinummer)
+                    Label1.Text = VolumeName
+                Finally
+                    Dim nr(0) As Integer
+                    nr(0) = dateinummer
+                    FileClose(nr)
+                End Try
 
             End If
 
