@@ -257,7 +257,7 @@ Partial Public Class Form1_10_Port
             If File.Exists(laufwerk & temp_pfad) = False Then
                 error_ = Replace(sprachdatei(31), "&ii&", " " & ii)
 
-                fehler_very = sprachdatei(31)
+                fehler_very = error_
 
                 Exit Sub
             End If
@@ -478,7 +478,7 @@ ErrorHandler:
         If Res = -32767 Then
             ' Only one action per 5 seconds. The result is still True when a press is swallowed by
             ' this wait.
-            If (tasten_zeit + 5000) < timer() Then
+            If (tasten_zeit + 5000) < timer() Or timer() < tasten_zeit Then
 
                 tasten_zeit = timer()
                 If KCode = VK_F8 And oemversion = "true" Then
