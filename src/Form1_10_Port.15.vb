@@ -434,6 +434,7 @@ ANFANGLP:
         FileClose(FileNR)
         Exit Function
 FEHLERLP:
+        FileClose(FileNR)
         nur_start_einmal += 1
         If nur_start_einmal = 6 Then Exit Function
         Resume ANFANGLP
