@@ -163,6 +163,7 @@ fehler:
         Next
         Exit Sub
 fehler:
+        FileClose()
         ' After the message, the remaining files are not processed.
         MsgBox("Es ist ein Fehler aufgetreten" & vbNewLine & "Master: " & nr_ & vbNewLine & Err.Description)
     End Sub
@@ -321,7 +322,7 @@ fehler:
 
         status(CInt(port)) = status_
         If MenuItem24.Checked = True Then
-            Label28.Text = Format(((copydata(1) + Val(ist)) / 1024 / 1024) / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label28.Text = Format(((copydata(port) + Val(ist)) / 1024 / 1024) / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(CInt(port)) = ((timer() - Val(rate)) / 1000)
             Dim stunden_ As Long = Fix(copytime_(CInt(port)) / 3600)
@@ -353,7 +354,7 @@ fehler:
 
         status(CInt(port)) = status_
         If MenuItem24.Checked = True Then
-            Label29.Text = Format(((copydata(1) + Val(ist)) / 1024 / 1024) / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label29.Text = Format(((copydata(port) + Val(ist)) / 1024 / 1024) / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(CInt(port)) = ((timer() - Val(rate)) / 1000)
             Dim stunden_ As Long = Fix(copytime_(CInt(port)) / 3600)
@@ -384,7 +385,7 @@ fehler:
 
         status(CInt(port)) = status_
         If MenuItem24.Checked = True Then
-            Label42.Text = Format(((copydata(1) + Val(ist)) / 1024 / 1024) / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label42.Text = Format(((copydata(port) + Val(ist)) / 1024 / 1024) / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(CInt(port)) = ((timer() - Val(rate)) / 1000)
             Dim stunden_ As Long = Fix(copytime_(CInt(port)) / 3600)
@@ -415,7 +416,7 @@ fehler:
 
         status(CInt(port)) = status_
         If MenuItem24.Checked = True Then
-            Label43.Text = Format(((copydata(1) + Val(ist)) / 1024 / 1024) / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label43.Text = Format(((copydata(port) + Val(ist)) / 1024 / 1024) / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(CInt(port)) = ((timer() - Val(rate)) / 1000)
             Dim stunden_ As Long = Fix(copytime_(CInt(port)) / 3600)
