@@ -243,7 +243,7 @@ L1:
             e1 = 0
             FileOpen(8, "registri.dat", OpenMode.Input)
 
-            Do While EOF(8) = False Or e1 > 5
+            Do While EOF(8) = False And e1 < 5
                 e1 = e1 + 1
                 Input(8, ela)
                 reg_kennung(e1) = ela
@@ -526,6 +526,7 @@ L2:
         Exit Sub
 
 L0:
+        FileClose(1)
         MsgBox("language error \ " & Err.Description)
     End Sub
 
