@@ -60,6 +60,9 @@ Partial Public Class Form1_10_Port
                 TextBox35.Text = ""
                 TextBox32.Text = ""
                 TextBox29.Text = ""
+                TextBox25.Text = ""
+                TextBox21.Text = ""
+                TextBox18.Text = ""
                 laufwerk1.Visible = True
                 TextBox5.Visible = True
                 TextBox8.Visible = True
@@ -67,6 +70,9 @@ Partial Public Class Form1_10_Port
                 TextBox35.Visible = True
                 TextBox32.Visible = True
                 TextBox29.Visible = True
+                TextBox25.Visible = True
+                TextBox21.Visible = True
+                TextBox18.Visible = True
 
 
                 '---------------------------------------
@@ -287,13 +293,13 @@ Partial Public Class Form1_10_Port
 
                 If k2 = 3 Then
 
-                    If Len(Stick_Port21) = Len(Stick_Port24) + 3 And Strings.Right(Stick_Port21, 2) > Strings.Right(Stick_Port23, 2) Then
+                    If Len(Stick_Port21) = Len(Stick_Port24) + 3 And Strings.Right(Stick_Port21, 2) > Strings.Right(Stick_Port30, 2) Then
                         prot_2("  > Hub Version D ORICO USB3.0 3/3")
                         prot_2("  > Port = " & Stick_Port21)
                         Stick_Port31 = Stick_Port21
                         ' The USB 3.0 label replaces any label set by an earlier hub.
                         Label48.Text = "Hub ORI-3.0"
-                        usb_version = 2
+                        usb_version = 3
                     End If
                 End If
             End If
@@ -439,7 +445,7 @@ hub_ok:
                         prot_2(" > Stick S/N = " & Zeichen(2))
                     End If
 
-                    Stick_Port100(web) = Strings.Right(SplitAdd_shell_ein_(ii + 2), Len(SplitAdd_shell_ein_(ii + 2)) - Len(Stick_Port25) - 1)
+                    Stick_Port100(web) = Strings.Right(SplitAdd_shell_ein_(ii + 2), Len(SplitAdd_shell_ein_(ii + 2)) - Len(Stick_Port28) - 1)
 
                 End If
 
@@ -706,6 +712,7 @@ Fehler:
         prot_2(" ")
         prot_2("###################### PORT FEHLER ##########################")
         prot_2("Code: " & iii & " -> " & Err.Description)
+        If iii = "1" Then FileClose(1)
     End Sub
 
 End Class
