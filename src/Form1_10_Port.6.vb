@@ -490,9 +490,8 @@ Partial Public Class Form1_10_Port
                 zielstring = Replace(zielstring, "&ii&", ii)
                 MsgBox(zielstring)
                 Vstatus(ii) = "1" 'für verify-Fehler
-                ' Exit Sub leaves only this directory level. A caller higher up the recursion
-                ' carries on with its remaining subdirectories, so checking can go on after
-                ' Vstatus(ii) is already "1".
+                ' Exit Sub leaves only this directory level. Each caller higher up the recursion
+                ' checks Vstatus(ii) after its call and stops as well.
                 Exit Sub
             End If
 
@@ -585,6 +584,7 @@ Partial Public Class Form1_10_Port
                 System.IO.Directory.CreateDirectory(Form1_10_Port.laufwerk(ii) & zielstring)
             End If
             Call verifying(infoordner4, ii)
+            If Vstatus(ii) = "1" Then Exit Sub
         Next
 
         Exit Sub
