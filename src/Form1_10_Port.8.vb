@@ -28,7 +28,7 @@ Partial Public Class Form1_10_Port
             Progress_3.Value = wert
         End If
         'SPEED
-        Ürate(3) = CDbl(Format((copydata(1) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
+        Ürate(3) = CDbl(Format((copydata(3) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
 
         ' The menu item chooses between two displays: the speed in MB per second, or the elapsed
         ' time. The speed is bytes of finished files plus bytes of the current file, divided by
