@@ -43,17 +43,19 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then : TextBox20.Text = result : End If
         If ii = 10 Then : TextBox17.Text = result : End If
 
-        ' For ports 1 to 10, status is written here whatever Vstatus holds.
-        If ii = 1 Then : status(1) = result : End If
-        If ii = 2 Then : status(2) = result : End If
-        If ii = 3 Then : status(3) = result : End If
-        If ii = 4 Then : status(4) = result : End If
-        If ii = 5 Then : status(5) = result : End If
-        If ii = 6 Then : status(6) = result : End If
-        If ii = 7 Then : status(7) = result : End If
-        If ii = 8 Then : status(8) = result : End If
-        If ii = 9 Then : status(9) = result : End If
-        If ii = 10 Then : status(10) = result : End If
+        ' For ports 1 to 10, status is written here only while Vstatus is still "0".
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then : status(1) = result : End If
+            If ii = 2 Then : status(2) = result : End If
+            If ii = 3 Then : status(3) = result : End If
+            If ii = 4 Then : status(4) = result : End If
+            If ii = 5 Then : status(5) = result : End If
+            If ii = 6 Then : status(6) = result : End If
+            If ii = 7 Then : status(7) = result : End If
+            If ii = 8 Then : status(8) = result : End If
+            If ii = 9 Then : status(9) = result : End If
+            If ii = 10 Then : status(10) = result : End If
+        End If
 
         ' Totals are only summed and saved while CheckBox2 is checked.
         If CheckBox2.Checked = True Then
@@ -99,16 +101,18 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then : TextBox20.Text = result : End If
         If ii = 10 Then : TextBox17.Text = result : End If
 
-        If ii = 1 Then : status(1) = result : End If
-        If ii = 2 Then : status(2) = result : End If
-        If ii = 3 Then : status(3) = result : End If
-        If ii = 4 Then : status(4) = result : End If
-        If ii = 5 Then : status(5) = result : End If
-        If ii = 6 Then : status(6) = result : End If
-        If ii = 7 Then : status(7) = result : End If
-        If ii = 8 Then : status(8) = result : End If
-        If ii = 9 Then : status(9) = result : End If
-        If ii = 10 Then : status(10) = result : End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then : status(1) = result : End If
+            If ii = 2 Then : status(2) = result : End If
+            If ii = 3 Then : status(3) = result : End If
+            If ii = 4 Then : status(4) = result : End If
+            If ii = 5 Then : status(5) = result : End If
+            If ii = 6 Then : status(6) = result : End If
+            If ii = 7 Then : status(7) = result : End If
+            If ii = 8 Then : status(8) = result : End If
+            If ii = 9 Then : status(9) = result : End If
+            If ii = 10 Then : status(10) = result : End If
+        End If
 
         If CheckBox2.Checked = True Then
             Button15.BackColor = Color.FromArgb(0, 70, 160)
@@ -148,16 +152,18 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then : TextBox20.Text = result : End If
         If ii = 10 Then : TextBox17.Text = result : End If
 
-        If ii = 1 Then : status(1) = result : End If
-        If ii = 2 Then : status(2) = result : End If
-        If ii = 3 Then : status(3) = result : End If
-        If ii = 4 Then : status(4) = result : End If
-        If ii = 5 Then : status(5) = result : End If
-        If ii = 6 Then : status(6) = result : End If
-        If ii = 7 Then : status(7) = result : End If
-        If ii = 8 Then : status(8) = result : End If
-        If ii = 9 Then : status(9) = result : End If
-        If ii = 10 Then : status(10) = result : End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then : status(1) = result : End If
+            If ii = 2 Then : status(2) = result : End If
+            If ii = 3 Then : status(3) = result : End If
+            If ii = 4 Then : status(4) = result : End If
+            If ii = 5 Then : status(5) = result : End If
+            If ii = 6 Then : status(6) = result : End If
+            If ii = 7 Then : status(7) = result : End If
+            If ii = 8 Then : status(8) = result : End If
+            If ii = 9 Then : status(9) = result : End If
+            If ii = 10 Then : status(10) = result : End If
+        End If
 
         If CheckBox2.Checked = True Then
             Button15.BackColor = Color.FromArgb(0, 70, 160)
@@ -197,16 +203,18 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then : TextBox20.Text = result : End If
         If ii = 10 Then : TextBox17.Text = result : End If
 
-        If ii = 1 Then : status(1) = result : End If
-        If ii = 2 Then : status(2) = result : End If
-        If ii = 3 Then : status(3) = result : End If
-        If ii = 4 Then : status(4) = result : End If
-        If ii = 5 Then : status(5) = result : End If
-        If ii = 6 Then : status(6) = result : End If
-        If ii = 7 Then : status(7) = result : End If
-        If ii = 8 Then : status(8) = result : End If
-        If ii = 9 Then : status(9) = result : End If
-        If ii = 10 Then : status(10) = result : End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then : status(1) = result : End If
+            If ii = 2 Then : status(2) = result : End If
+            If ii = 3 Then : status(3) = result : End If
+            If ii = 4 Then : status(4) = result : End If
+            If ii = 5 Then : status(5) = result : End If
+            If ii = 6 Then : status(6) = result : End If
+            If ii = 7 Then : status(7) = result : End If
+            If ii = 8 Then : status(8) = result : End If
+            If ii = 9 Then : status(9) = result : End If
+            If ii = 10 Then : status(10) = result : End If
+        End If
 
         If CheckBox2.Checked = True Then
             Button15.BackColor = Color.FromArgb(0, 70, 160)
@@ -246,16 +254,18 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then : TextBox20.Text = result : End If
         If ii = 10 Then : TextBox17.Text = result : End If
 
-        If ii = 1 Then : status(1) = result : End If
-        If ii = 2 Then : status(2) = result : End If
-        If ii = 3 Then : status(3) = result : End If
-        If ii = 4 Then : status(4) = result : End If
-        If ii = 5 Then : status(5) = result : End If
-        If ii = 6 Then : status(6) = result : End If
-        If ii = 7 Then : status(7) = result : End If
-        If ii = 8 Then : status(8) = result : End If
-        If ii = 9 Then : status(9) = result : End If
-        If ii = 10 Then : status(10) = result : End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then : status(1) = result : End If
+            If ii = 2 Then : status(2) = result : End If
+            If ii = 3 Then : status(3) = result : End If
+            If ii = 4 Then : status(4) = result : End If
+            If ii = 5 Then : status(5) = result : End If
+            If ii = 6 Then : status(6) = result : End If
+            If ii = 7 Then : status(7) = result : End If
+            If ii = 8 Then : status(8) = result : End If
+            If ii = 9 Then : status(9) = result : End If
+            If ii = 10 Then : status(10) = result : End If
+        End If
 
         If CheckBox2.Checked = True Then
             Button15.BackColor = Color.FromArgb(0, 70, 160)
