@@ -74,7 +74,7 @@ Public Class IMG_Write_Progress
         ' The loop ends only after 35000 ms with no change on any active port, because zeit is
         ' reset whenever a reading moves. A port that keeps progressing keeps start running, and
         ' start blocks its caller the whole time.
-        While timer() - zeit < 35000
+        While (timer() - zeit + 86400000) Mod 86400000 < 35000
             If fort1 = "1" Then
                 result(1) = GetWriteProgress(1)
 
