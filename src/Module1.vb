@@ -119,13 +119,17 @@ Module Module1
     ''' </summary>
     Public Function schreibtest(ByVal drive As String) As Boolean
 
+        Dim offen As Boolean = False
         On Error GoTo der_fehler_ist
         FileOpen(1, drive & "x.dat", OpenMode.Output)
+        offen = True
         Print(1, "")
         FileClose(1)
+        offen = False
         System.IO.File.Delete(drive & "x.dat")
         Return True
 der_fehler_ist:
+        If offen Then FileClose(1)
         Return False
 
     End Function
