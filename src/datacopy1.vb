@@ -113,6 +113,11 @@ Public Class datacopy1
 
         If lösch = 1 Then
             löschen_1()
+            If fehler_ <> "" Then
+                LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_)
+                RaiseEvent done_1(Me, sprachdatei(25), CStr(ii), Rate, fehler_, "")
+                Exit Sub
+            End If
         End If
 
         ' Started after the optional formatting, so Rate covers copying and verifying only.
@@ -122,6 +127,8 @@ Public Class datacopy1
         If File.Exists(quellpfad & "ucb.img") And File.Exists(quellpfad & "ucb.info") Then
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             img_schreiben(laufwerk, quellpfad & "ucb.img", ii)
+            Rate = timer() - Rate
+            If Rate < 0 Then Rate = 0
             If verivy = True Then
                 zähler = 0
                 img_verify(laufwerk, quellpfad & "ucb.img", CStr(ii))
@@ -140,7 +147,7 @@ Public Class datacopy1
             If copystop = 1 Then
                 fehler_ = "cancel"
             Else
-                If Not SetVolumeLabel(laufwerk, VolumeName) Then
+                If SetVolumeLabel(laufwerk, VolumeName) = 0 Then
                     LOGprint(" - Fehler beim Schreiben des Volumename :" & VolumeName)
                 End If
                 Rate = timer() - Rate
@@ -193,6 +200,7 @@ L1:
             ' "docs\a.txt" and the target is "E:\docs\a.txt".
             pfad = Right(f.FullName, Len(f.FullName) - Len(quellpfad_))
             a = 0
+            If File.Exists(laufwerk & pfad) Then File.SetAttributes(laufwerk & pfad, FileAttributes.Normal)
 DO_AGAIN:
             a = a + 1
 
@@ -327,6 +335,7 @@ L0:
         Return Hash
 ' On error the function ends without a return value, so the caller receives Nothing.
 L0:
+        If FileStream IsNot Nothing Then FileStream.Close()
     End Function
 
     ''' <summary>
@@ -406,6 +415,7 @@ DO_AGAIN:
 L0:
         fehler_ = Err.Description
         LOGprint(" - Stick 1 IMG Schreibfehler : " & fehler_)
+        FileClose(10)
     End Function
     Public Function LOGprint(ByVal message As String)
         Dim error_count As Long = 0
@@ -760,6 +770,11 @@ L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_1(Me, CStr(0), CStr(hsize2), CStr(0), "err=" & Err.Description)
+        If source_handle <> 0 And source_handle <> INVALID_HANDLE_VALUE Then CloseHandle(source_handle)
+        If destination_handle <> 0 And destination_handle <> INVALID_HANDLE_VALUE Then
+            UnlockVolume(destination_handle)
+            CloseHandle(destination_handle)
+        End If
     End Sub
     ' ***********************IMG verify*****************
 
@@ -936,6 +951,11 @@ L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_1(Me, CStr(0), CStr(hsize2), CStr(0), "err=" & Err.Description)
+        If source_handle <> 0 And source_handle <> INVALID_HANDLE_VALUE Then CloseHandle(source_handle)
+        If destination_handle <> 0 And destination_handle <> INVALID_HANDLE_VALUE Then
+            UnlockVolume(destination_handle)
+            CloseHandle(destination_handle)
+        End If
     End Sub
 
     Public Function vergleichen(ByVal array01 As Byte(), ByVal array02 As Byte()) As Boolean
