@@ -138,13 +138,18 @@ Public Class datacopy10
 
             'schreiben protected
             LOGprint(" - Stick " & ii & " Kopie fehlerhaft : Der Zugriff auf den Datenträger ist nicht möglich - write protect")
-            RaiseEvent done_7(Me, sprachdatei(25), ii, rate)
+            RaiseEvent done_10(Me, sprachdatei(25), ii, rate)
             Exit Sub
         End If
 
 
         ' Formatting runs only after the write test has passed.
         If lösch_ = 1 Then löschen_1()
+        If fehler_ <> "" Then
+            LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_)
+            RaiseEvent done_10(Me, sprachdatei(25), ii, rate)
+            Exit Sub
+        End If
 
         rate = timer()
         Debug.WriteLine("10. " & ph_drive_2)
@@ -155,6 +160,8 @@ Public Class datacopy10
 
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             img_schreiben(laufwerk, quellpfad & "ucb.img", ii)
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
             If verivy Then
                 zähler = 0
                 img_verify(laufwerk, quellpfad & "ucb.img", ii)
@@ -320,9 +327,9 @@ fehler_hand001:
         Formatieren(laufwerk)
 
         Exit Sub
-' Errors in formatting are swallowed here; only fehler_ set by Formatieren shows a failure.
+' Errors in formatting are reported through fehler_ as a format error, like a failed check in Formatieren.
 fehler_hand001:
-
+        fehler_ = "format error"
     End Sub       '--------- file Löschen
 
     Sub prüfen(ByVal dir As DirectoryInfo, ByVal ii As Integer, ByVal laufwerk As String, ByVal quellpfad As String)
@@ -388,6 +395,8 @@ fehler_hand001:
         Next
         Return ret
 zweig:
+        If inputStream IsNot Nothing Then inputStream.Close()
+        Return "Lesefehler " & Guid.NewGuid().ToString()
     End Function
 
 
@@ -487,7 +496,7 @@ label_retry_write_DI:
             k += 1
             b = Write_DI(ii, ph_drive_2, I_sektorgrösse, I_sektoranzahl, (quelle & "ucb.img"))
             If b = False Then
-                If k < 1 Then
+                If k < 2 Then
                     GoTo label_retry_write_DI
                 Else
                     fehler_ = ("Schreibfehler")
@@ -629,7 +638,7 @@ Rem33:
         RaiseEvent verify_done_1(Me, sprachdatei(53), ii)
         ret = DirectCompare(ziel & "ucb.img", ph_drive_2, ii)
         '### result : -1=kein  Meldung  0 = gleich ; 1 = ungleich
-        If ret < 0 Then
+        If ret <> 0 Then
             fehler_ = "verify Fehler : " & (CType(ret, String))
             Exit Function
         Else
@@ -924,6 +933,8 @@ Next_Versuch_Protect_Drive:
 
         Exit Sub
 fehler_handler31:
+        If hSourceFile <> 0 Then CloseHandle(hSourceFile)
+        If hDestinationFile <> 0 Then CloseHandle(hDestinationFile)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_10(Me, 0, (CType(gesamt_geschrieben, String)), 0, "err=" & Err.Description)
@@ -1129,6 +1140,8 @@ fehler_handler31:
 
         Exit Sub
 fehler_handler36:
+        If hSourceFile <> 0 Then CloseHandle(hSourceFile)
+        If hDestinationFile <> 0 Then CloseHandle(hDestinationFile)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_10(Me, 0, (CType(gesamt_geschrieben, String)), 0, "err=" & Err.Description)
