@@ -58,7 +58,7 @@ Public Class datacopy2
     End Function
     Private Declare Ansi Function Get_PDI Lib "oem_usb_support.dll" (ByVal laufwerk As Integer, ByRef a As Integer, ByRef b As Integer, ByRef c As Integer, ByRef d As Integer) As Boolean
     Private Declare Ansi Function Get_USB_Information2 Lib "oem_usb_support.dll" (ByVal update As Boolean, ByVal kommando As Integer, ByVal extra As Integer) As String
-    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
     Public Declare Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, ByVal lpVolumeName As String) As Long
     Private Delegate Function Fortschritt(ByVal TotalFileSize As Long, ByVal TotalBytesTransferred As Long, ByVal StreamSize As Long, ByVal StreamBytesTransferred As Long, ByVal dwStreamNumber As Integer, ByVal dwCallbackReason As Integer, ByVal hSourceFile As Integer, ByVal hDestinationFile As Integer, ByVal lpData As Integer) As Integer
     Public Event refresh_2(ByVal obj As Object, ByVal zähler As String, ByVal datei As String, ByVal ii As String, ByVal status As String)
@@ -105,6 +105,11 @@ Public Class datacopy2
 
         'Stick Formatieren
         If lösch = 1 Then Call löschen_1()
+        If fehler_ <> "" Then
+            LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_)
+            RaiseEvent done_2(Me, sprachdatei(25), ii, rate, fehler_, lic_meldung)
+            Exit Sub
+        End If
 
         'Kopiervorgang starten
         rate = timer()
@@ -114,6 +119,8 @@ Public Class datacopy2
         If File.Exists(quellpfad & "ucb.img") = True And File.Exists(quellpfad & "ucb.info") = True Then
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             Call img_schreiben(laufwerk, quellpfad & "ucb.img", ii)
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
             If verivy = True Then
                 zähler = 0
                 Call img_verify(laufwerk, quellpfad & "ucb.img", ii)
@@ -156,6 +163,7 @@ Public Class datacopy2
 ' Runtime errors from here and from called procedures without their own handler, such as suche,
 ' end up here.
 fehler:
+        fehler_ = "Systemfehler : " & Err.Description
         LOGprint(" - Fehler beim Kopieren : " & Err.Description)
         RaiseEvent done_2(Me, sprachdatei(25), ii, rate, fehler_, lic_meldung)
     End Sub
@@ -301,6 +309,7 @@ ausfahrt:
     Public Function getHash(ByVal input2 As String) As String
         On Error GoTo EXIT_ERROR
         Dim result As String = ""
+        Dim fs As FileStream = Nothing
         If (IO.File.Exists(input2) = False) Then
 
             ' A missing file returns this message instead of a hash, so it never equals a real
@@ -308,7 +317,7 @@ ausfahrt:
             Return "Datei nicht gefunden"
         Else
             Dim datei As Long = FileLen(input2)
-            Dim fs As New FileStream(input2, FileMode.Open, FileAccess.Read,
+            fs = New FileStream(input2, FileMode.Open, FileAccess.Read,
             FileShare.Read, 8192)
             Dim sha As New SHA512Managed()
             Dim hash() As Byte = sha.ComputeHash(fs)
@@ -327,6 +336,7 @@ ausfahrt:
         End If
 
 EXIT_ERROR:
+        If fs IsNot Nothing Then fs.Close()
         Return getHash
     End Function
     ''' <summary>
@@ -407,6 +417,7 @@ EXIT_ERROR:
         Exit Function
 e2:
         fehler_ = Err.Description
+        FileClose(11)
         LOGprint(" - Stick 2 IMG Schreibfehler : " & fehler_)
     End Function
     ''' <summary>
@@ -490,7 +501,7 @@ more:   FileNR = FreeFile()
 more1:
         zähler = zähler + 1
         If zähler > 5 Then Exit Function
-        GoTo more
+        Resume more
     End Function
     Public Function LicProtector(ByVal ii As String)
     End Function
@@ -759,6 +770,8 @@ fehler2:
 
         fehler_ = "07"
         RaiseEvent refresh_2(Me, 0, pspeed, 0, "err=" & Err.Description)
+        CloseHandle(hFile_ziel)
+        CloseHandle(hFile_quelle)
     End Sub
     ''' <summary>
     ''' Reads the volume back and compares it block by block with the image. The short codes in
@@ -942,6 +955,8 @@ fehler2:
 
         fehler_ = "07"
         RaiseEvent refresh_2(Me, 0, kz, 0, "err=" & Err.Description)
+        CloseHandle(hFile_ziel)
+        CloseHandle(hFile_quelle)
     End Sub
     ''' <summary>
     ''' Arrays of different length never match, while two empty arrays do.
