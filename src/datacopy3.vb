@@ -92,7 +92,7 @@ Public Class datacopy3
 #End Region
 
 #Region "Copy und Verify Funktionen"
-    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
     Const COPY_FILE_RESTARTABLE As Integer = &H2
     Private pbcancel As Long
     Private nresult As Long
@@ -129,6 +129,11 @@ Public Class datacopy3
         End If
         ' Formatting happens before the start time is taken, so it is not part of rate.
         If löschen = 1 Then löschen_1()
+        If fehler_ <> "" Then
+            LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_)
+            RaiseEvent done_3(Me, sprachdatei(25), ii, rate)
+            Exit Sub
+        End If
         rate = timer()
         Debug.WriteLine("3. " & ph_drive_2)
         ' Image mode only when both ucb.img and ucb.info exist in the source folder; otherwise
@@ -136,6 +141,8 @@ Public Class datacopy3
         If System.IO.File.Exists(quellpfad & "ucb.img") = True And System.IO.File.Exists(quellpfad & "ucb.info") = True Then
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             img_schreiben(laufwerk, quellpfad & "ucb.img", ii)
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
 
             If verivy Then
 
@@ -433,6 +440,7 @@ fehler:
         GoTo weiter01
 
 fehler00:
+        FileClose(12)
         fehler_ = Err.Description
         LOGprint(" - Stick 3 IMG Schreibfehler : " & fehler_)
         Exit Function
@@ -557,7 +565,7 @@ fehlermeldung:
         zähler = zähler + 1
         If zähler > 5 Then Exit Function
 
-        GoTo lokanfang
+        Resume lokanfang
     End Function
 #End Region
 
@@ -860,6 +868,8 @@ Line4:
 fehler00:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        CloseHandle(file_io_v)
+        CloseHandle(file_io_n)
         RaiseEvent refresh_3(Me, 0, readed_2, 0, "err=" & Err.Description)
     End Sub
 #End Region
@@ -1091,6 +1101,9 @@ Line4:
 fehler00:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        UnlockVolume(file_io_v)
+        CloseHandle(file_io_v)
+        CloseHandle(file_io_n)
         RaiseEvent refresh_3(Me, 0, readed_2, 0, "err=" & Err.Description)
     End Sub
 #End Region
