@@ -29,7 +29,7 @@ Public Class datacopy4
     ''' ANSI alias, so paths are passed as ANSI strings. CopyFileEx watches pbcancel, and a nonzero
     ''' value cancels the copy.
     ''' </summary>
-    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Int32, ByRef pbcancel As Int64, ByVal dwCopyFlags As Int64) As Int64
+    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Int32, ByRef pbcancel As Int64, ByVal dwCopyFlags As Int32) As Int32
     Public Declare Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, ByVal lpVolumeName As String) As Int64
     Private nresult As Long
     Private Const COPY_FILE_RESTARTABLE = &H2
@@ -118,12 +118,19 @@ Public Class datacopy4
             Exit Sub
         End If
         If löschen_master = 1 Then löschen_1()
+        If fehler_ <> "" Then
+            LOGprint(" - Stick 4 Kopie fehlerhaft : " & fehler_)
+            RaiseEvent done_4(Me, sprachdatei(25), CStr(ii), CInt(rate))
+            Exit Sub
+        End If
         rate = timer()
         Debug.WriteLine("4. " & ph_drive_2)
         If System.IO.File.Exists(quellpfad & "ucb.img") = True And System.IO.File.Exists(quellpfad & "ucb.info") = True Then
 
             LOGprint(" - Stick " & CStr(ii) & " Imagekopie " & quellpfad)
             img_schreiben(laufwerk, quellpfad & "ucb.img", CStr(ii))
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
 
             If verivy = True Then
                 zähler = 0
@@ -263,6 +270,7 @@ copy1:
         Formatieren(laufwerk)
         Exit Sub
 L0:
+        fehler_ = "format error " & Err.Description
     End Sub
 
     ''' <summary>
@@ -439,6 +447,7 @@ WR_IMG:
         Exit Function
 L0:
         fehler_ = Err.Description
+        FileClose(13)
         LOGprint(" - Stick 4 IMG Schreibfehler : " & fehler_)
 
     End Function
@@ -535,7 +544,7 @@ L0:
 L1:
         procentz = procentz + 1
         If procentz > 5 Then Exit Function
-        GoTo L0
+        Resume L0
 
     End Function
     ''' <summary>
@@ -790,6 +799,7 @@ LOCKP:
         UnlockVolume(hZ)
         CloseHandle(hZ)
         CloseHandle(hQ)
+        hZ = 0 : hQ = 0
 
         RaiseEvent refresh_4(Me, CStr(0), CStr(0), CStr(0), sprachdatei(20))
 
@@ -798,6 +808,8 @@ LOCKP:
 L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        If hZ <> 0 Then CloseHandle(hZ)
+        If hQ <> 0 Then CloseHandle(hQ)
         RaiseEvent refresh_4(Me, CStr(0), CStr(write_gesamtmenge), CStr(0), "err=" & Err.Description)
 
     End Sub
@@ -959,12 +971,15 @@ L0:
         UnlockVolume(hZ)
         CloseHandle(hZ)
         CloseHandle(hQ)
+        hZ = 0 : hQ = 0
         RaiseEvent refresh_4(Me, CStr(0), CStr(0), CStr(0), sprachdatei(20))
 
         Exit Sub
 L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        If hZ <> 0 Then CloseHandle(hZ)
+        If hQ <> 0 Then CloseHandle(hQ)
         RaiseEvent refresh_4(Me, CStr(0), CStr(verifysize), CStr(0), "err=" & Err.Description)
 
     End Sub
