@@ -128,14 +128,16 @@ Public Class datacopy5
             ' still runs.
             löschen_1()
         End If
-        ' rate starts as the timer() reading in milliseconds since midnight; the file-copy path
-        ' turns it into elapsed milliseconds.
+        ' rate starts as the timer() reading in milliseconds since midnight; the copy paths
+        ' turn it into elapsed milliseconds.
         rate = timer()
         ' The image path needs both ucb.img and ucb.info. quellpfad is joined to the file names
         ' without a separator, so it has to end with one.
         If File.Exists(quellpfad & "ucb.img") And File.Exists(quellpfad & "ucb.info") Then
             LOGprint(" - Stick " & i_int & " Imagekopie " & quellpfad)
             img_schreiben(ziellw, quellpfad & "ucb.img", i_int)
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
             If verivy = True Then
                 zähler = 0 '   verivy Durchlauf
                 img_verify(ziellw, quellpfad & "ucb.img", i_int)
@@ -399,7 +401,7 @@ L0:
     Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" _
                 (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, _
                 ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, _
-                ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+                ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
 
     Const COPY_FILE_RESTARTABLE = 2
 
@@ -505,6 +507,7 @@ L0:
         Loop
         Exit Function
 L0:
+        FileClose(14)
         fehler_ = Err.Description
         LOGprint(" - Stick 5 IMG Schreibfehler : " & fehler_)
         Exit Function
@@ -613,9 +616,10 @@ L0:
         FileClose(FileNR)
         Exit Function
 L1:
+        FileClose(FileNR)
         ungültig = ungültig + 1
         If ungültig > 5 Then Exit Function
-        GoTo L0
+        Resume L0
     End Function
 
     Function prüfen_img(ByVal ii As Integer, ByVal quelle As String, ByVal ziel As String) As Integer
@@ -960,6 +964,8 @@ L101:
 L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        CloseHandle(hDevice1)
+        CloseHandle(hDevice2)
         RaiseEvent refresh_5(Me, 0, bt0, 0, "err=" & Err.Description)
 
 
@@ -1178,6 +1184,8 @@ L0:
 L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        CloseHandle(hDevice1)
+        CloseHandle(hDevice2)
         RaiseEvent refresh_5(Me, 0, bt0, 0, "err=" & Err.Description)
 
 
