@@ -49,7 +49,7 @@ Public Class datacopy6
     Private Shared Function CheckFilesEqual(ByVal port As Integer, ByVal pfad1 As String, ByVal pfad2 As String, ByVal ext As Boolean) As Integer
     End Function
     Public Declare Function GetLastError Lib "kernel32" Alias "GetLastError" () As Integer
-    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
     Declare Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, ByVal lpVolumeName As String) As Long
     Public Event refresh_6(ByVal obj As Object, ByVal zähler As String, ByVal datei As String, ByVal ii As String, ByVal status As String)
     Public Event verivy_11(ByVal obj As Object, ByVal port As String, ByVal meldung As String)
@@ -107,6 +107,8 @@ Public Class datacopy6
         If File.Exists(quellpfad & "ucb.img") And File.Exists(quellpfad & "ucb.info") Then
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             Call img_schreiben(laufwerk, quellpfad & "ucb.img", ii)
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
             If verivy Then
                 zähler = 0
                 Call img_verify(laufwerk, quellpfad & "ucb.img", ii)
@@ -286,6 +288,7 @@ Fehler_:
         Next
         Return ergebnis
 err1:
+        If fs IsNot Nothing Then fs.Close()
     End Function
 
     Function Fortschrittsanzeige(ByVal TotalFileSize As Long, ByVal TotalBytesTransferred As Long, ByVal StreamSize As Long, ByVal StreamBytesTransferred As Long, ByVal dwStreamNumber As Integer, ByVal dwCallbackReason As Integer, ByVal hSourceFile As Integer, ByVal hDestinationFile As Integer, ByVal lpData As Integer) As Integer
@@ -373,6 +376,7 @@ err1:
 Fehler_:
         fehler_ = Err.Description
         LOGprint(" - Stick 6 IMG Schreibfehler : " & fehler_)
+        FileClose(15)
         Exit Function
     End Function
 
@@ -459,12 +463,13 @@ Fehler_:
 Fehler_:
 
         error_count += 1
+        If FileNR > 0 Then FileClose(FileNR)
         ' Up to six attempts to append, with no pause between them. Opening shared lets other
         ' ports append to the same log.
         If error_count > 5 Then
             Exit Function
         End If
-        GoTo 3
+        Resume 3
 
     End Function
 
@@ -641,10 +646,9 @@ try2:
                 zeit = timer()
                 If ergebnis_bool = False And readsize <> writesize Then LOGprint("Port " & port & " - IMG Write Error:  could not write all data from numblock: " & geometry_zlinder - i & "/" & geometry_sekttorencylinder) : fehler_ = "03" : Modul_anabmeldung.CloseHandle(File2) : Modul_anabmeldung.CloseHandle(File1) : Exit Sub
                 f1 = f1 + readsize
-                ' The rate is in MiB per second: this block's bytes over the milliseconds since
-                ' cztimer. 50 MiB in 10,000 ms gives 5. The nonzero test keeps the division away
-                ' from zero.
-                If zeit - cztimer <> 0 Then RaiseEvent refresh_22(Form1, f1, length, readsize / 1024 / 1024 / ((zeit - cztimer) / 1000))
+                ' The last argument is the start time cztimer (ms since midnight); the window's
+                ' handler takes timer() minus it as the time for the speed.
+                If zeit - cztimer <> 0 Then RaiseEvent refresh_22(Form1, f1, length, CInt(cztimer))
                 RaiseEvent refresh_6(Me, 0, 0, 0, sprachdatei(24))
             Else
                 LOGprint("Port " & port & " - IMG Write Error :  can not be read all Data : numblck: " & geometry_zlinder - i & "/" & geometry_sekttorencylinder)
@@ -692,6 +696,8 @@ Fehler_:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_6(Me, 0, 0, 0, "err=" & Err.Description)
+        If File2 <> 0 And File2 <> INVALID_HANDLE_VALUE Then Modul_anabmeldung.CloseHandle(File2)
+        If File1 <> 0 And File1 <> INVALID_HANDLE_VALUE Then Modul_anabmeldung.CloseHandle(File1)
         Exit Sub
     End Sub
 
@@ -836,6 +842,8 @@ Fehler_:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_6(Me, 0, byte1, 0, "err=" & Err.Description)
+        If File2 <> 0 And File2 <> INVALID_HANDLE_VALUE Then Modul_anabmeldung.CloseHandle(File2)
+        If File1 <> 0 And File1 <> INVALID_HANDLE_VALUE Then Modul_anabmeldung.CloseHandle(File1)
         Exit Sub
     End Sub
     Function vergleichen(ByVal array01() As Byte, ByVal array02() As Byte) As Boolean
