@@ -35,8 +35,8 @@ Public Class datacopy7
     End Function
 
     Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, _
- ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, _
- ByVal dwCopyFlags As Long) As Long
+ ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Integer, _
+ ByVal dwCopyFlags As Integer) As Integer
     Public Declare Ansi Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, _
  ByVal lpVolumeName As String) As Long
 
@@ -159,7 +159,11 @@ Public Class datacopy7
         ' The format happens before the timer starts, so formatting time is not part of rate.
         If lösch = 1 Then    ' Führt einen Reset  / löscht den Stick
             löschen_1()
-
+            If fehler_ <> "" Then
+                LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_)
+                RaiseEvent done_7(Me, sprachdatei(25), CStr(ii), rate)
+                Exit Sub
+            End If
         End If
         ' rate holds the start time in milliseconds since midnight until it is turned into a
         ' duration below.
@@ -173,6 +177,8 @@ Public Class datacopy7
 
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             img_schreiben(laufwerk, quellpfad & "ucb.img", CStr(ii))
+            rate = timer() - rate 'Zeit für Kopie?
+            If rate < 0 Then rate = 0
 
             If verivy = True Then
                 zähler = 0
@@ -208,7 +214,7 @@ Public Class datacopy7
                 rate = timer() - rate 'Zeit für Kopie?
                 If rate < 0 Then rate = 0
 
-                If verivy = True Then 'Verifizierung?
+                If verivy = True And fehler_ = "" Then 'Verifizierung?
                     zähler = 0
                     prüfen(dir, ii, laufwerk, quellpfad)
                 End If
@@ -328,8 +334,7 @@ copyagain:  ''Kopie
     End Sub
 
     ''' <summary>
-    ''' Formats the stick. Errors here are swallowed, and the result shows only through fehler_ set
-    ''' in Formatieren.
+    ''' Formats the stick. Errors here are not raised, and the result shows only through fehler_.
     ''' </summary>
     Sub löschen_1()
         On Error GoTo fehler1
@@ -344,6 +349,7 @@ copyagain:  ''Kopie
 
         Exit Sub
 fehler1:
+        fehler_ = "format error"
     End Sub
 
     ''' <summary>
@@ -513,7 +519,7 @@ schreibcount7:
         zaehler = zaehler + 1
         Result = Write_DI(ii, ph_drive_2, shift, restbyte, quelle & "ucb.img")
         If Result = False Then
-            If zaehler < 1 Then
+            If zaehler < 2 Then
                 GoTo schreibcount7
             End If
 
@@ -523,6 +529,7 @@ schreibcount7:
 
         Exit Function
 img_fehler:
+        FileClose(16)
         fehler_ = Err.Description
         LOGprint(" - Stick 7 IMG Schreibfehler : " & fehler_ & Chr(13) & "Zusatzinfo : " & mode)
     End Function
@@ -962,6 +969,11 @@ lock_nochmal:
 
 fehler1:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
+        If handle_destination <> 0 Then
+            UnlockVolume(handle_destination)
+            CloseHandle(handle_destination)
+        End If
+        If handle_source <> 0 Then CloseHandle(handle_source)
 
 
         fehler_ = "07"
@@ -1201,6 +1213,11 @@ fehler1:
 
 pendetty:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
+        If handle_destination <> 0 Then
+            UnlockVolume(handle_destination)
+            CloseHandle(handle_destination)
+        End If
+        If handle_source <> 0 Then CloseHandle(handle_source)
 
 
         fehler_ = "07"
