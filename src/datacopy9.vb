@@ -53,7 +53,7 @@ Public Class datacopy9
     <DllImport("oem_usb_support.dll", CharSet:=CharSet.Ansi, EntryPoint:="CheckFilesEqual")> _
     Private Shared Function CheckFilesEqual(port As Int32, ByVal pfad1 As String, ByVal pfad2 As String, ByVal ext As Boolean) As Int32
     End Function
-    Private Declare Ansi Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+    Private Declare Ansi Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
     Public Declare Ansi Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, ByVal lpVolumeName As String) As Long
 #End Region
 
@@ -152,12 +152,13 @@ Public Class datacopy9
         Dim lic_meldung As String
 
         ' Checked before formatting, so a write-protected stick is never formatted. This path
-        ' raises done_7, while every other outcome raises done_9.
-        If schreibtest(laufwerk) = False Then LOGprint(" - Stick " & ii & " Kopie fehlerhaft : Der Zugriff auf den Datenträger ist nicht möglich - write protect") : RaiseEvent done_7(Me, sprachdatei(25), ii, rate) : Exit Sub
+        ' raises done_9, like every other outcome.
+        If schreibtest(laufwerk) = False Then LOGprint(" - Stick " & ii & " Kopie fehlerhaft : Der Zugriff auf den Datenträger ist nicht möglich - write protect") : RaiseEvent done_9(Me, sprachdatei(25), ii, rate) : Exit Sub
 
         ' Formatting runs before the copy timer starts, so rate excludes it. A "format error" from
-        ' Formatieren is cleared again when img_schreiben or suche resets fehler_.
+        ' Formatieren ends the job here, before any copy starts.
         If lösch = 1 Then löschen_1()
+        If Not fehler_ = "" Then LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_) : RaiseEvent done_9(Me, sprachdatei(25), ii, rate) : Exit Sub
         rate = timer()
 
         Debug.WriteLine("7. " & ph_drive_2)
@@ -169,6 +170,8 @@ Public Class datacopy9
             'Imagekopie
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             img_schreiben(laufwerk, quellpfad + "ucb.img", ii)
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
             If verivy = True Then
                 zähler = 0
                 img_verify(laufwerk, quellpfad + "ucb.img", ii)
@@ -295,7 +298,8 @@ restart:
         Dim laufwerk As String
         laufwerk = laufwerk_
         Formatieren(laufwerk)
-L0:     Exit Sub
+        Exit Sub
+L0:     fehler_ = "format error" : Exit Sub
     End Sub
 
     ''' <summary>
@@ -374,7 +378,8 @@ L0:     Exit Sub
             hash = hash + sTemp
         Next i
         Return hash
-L0:     Exit Function
+L0:     If inputStream IsNot Nothing Then inputStream.Close()
+        Exit Function
     End Function
 
     ''' <summary>
@@ -464,7 +469,7 @@ L0:     Exit Function
             block_kopie = block_kopie + 1
             ext = Write_DI(ii, ph_drive_2, block_start, block_max, quelle & "ucb.img")
             If ext = False Then
-                If block_kopie < 1 Then Continue Do
+                If block_kopie < 2 Then Continue Do
                 fehler_ = "Schreibfehler"
             End If
             Exit Do
@@ -473,6 +478,7 @@ L0:     Exit Function
 
         Exit Function
 L0:     fehler_ = Err.Description
+        FileClose(16)
         LOGprint(" - Stick 7 IMG Schreibfehler : " & fehler_ & Chr(13) & "Zusatzinfo : " & savingradio)
         Exit Function
     End Function
@@ -551,7 +557,7 @@ L0:     FileNR = FreeFile()
 ' all.
 L1:     errorc = errorc + 1
         If errorc > 5 Then Exit Function
-        GoTo L0
+        Resume L0
     End Function
 #End Region
 
@@ -846,6 +852,8 @@ L0:     Return False
 
 L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "09"
+        CloseHandle(hSource_dest)
+        CloseHandle(hSource_src)
         RaiseEvent refresh_9(Me, 0, CType(bytekopie, String), 0, "err=" & Err.Description)
         Exit Sub
     End Sub
@@ -1046,6 +1054,8 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         Exit Sub
 L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "09"
+        CloseHandle(hSource_dest)
+        CloseHandle(hSource_src)
         RaiseEvent refresh_9(Me, 0, CType(bytekopie, String), 0, "err=" & Err.Description)
         Exit Sub
 
