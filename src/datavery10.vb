@@ -195,6 +195,7 @@ Tryout:
         Exit Function
 
 Tryout:
+        If fs IsNot Nothing Then fs.Close()
     End Function
 
     Function prüfen_img(ByVal ii As Integer, ByVal quelle As String, ByVal ziel As String) As Integer
@@ -313,7 +314,7 @@ Tryout:
 Tryout2:
         counter = counter + 1
         If counter > 5 Then Exit Function
-        GoTo Tryout
+        Resume Tryout
 
     End Function
 
@@ -537,6 +538,8 @@ Tryout2:
         Exit Sub
 ERROR_VERIFY:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
+        CloseHandle(o)
+        CloseHandle(i)
         ' Uses the same code as cancellation.
         fehler_ = "10"
         RaiseEvent refresh_10(Me, 0, aaa, 0, "err=" & Err.Description)
