@@ -196,6 +196,7 @@ Public Class datavery2
 
         Return ergebnis
 fehler:
+        If stream2 IsNot Nothing Then stream2.Close()
     End Function
 
     ''' <summary>
@@ -418,7 +419,7 @@ fehler:
                 read = ReadFile(handle_Ziel, Sectorpudel, written, written1, IntPtr.Zero)
 
                 Buffer2 = timer()
-                If read = False And written <> written1 Then
+                If read = False Or written <> written1 Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - a1 & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(handle_Ziel)
@@ -510,6 +511,8 @@ fehler:
         RaiseEvent refresh_2(Me, 0, 0, 0, sprachdatei(26))
         Exit Sub
 9:      LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
+        If handle_Ziel <> 0 Then CloseHandle(handle_Ziel)
+        If handle_Quelle <> 0 Then CloseHandle(handle_Quelle)
         fehler_ = "07"
         RaiseEvent refresh_2(Me, 0, datensumme, 0, "err=" & Err.Description)
     End Sub
