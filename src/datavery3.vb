@@ -163,6 +163,7 @@ ErrorHandler:
         Next
         Return hashBuffer
 ErrorHandler:
+        If s IsNot Nothing Then s.Close()
     End Function
     Private Declare Function DirectCompare Lib "oem_usb_support.dll" (ByVal quelldatei As String, ByVal laufwerk As Integer, ByVal port As Integer) As Integer
 
@@ -281,7 +282,7 @@ err1:
         If anzahl_log > 5 Then
             Exit Function
         End If
-        GoTo schreiben
+        Resume schreiben
     End Function
     Public Sub img_verify(ByVal ziel As String, ByVal quelle As String, ByVal port As String)
         'überprüfen, ob geometry oder große des laufwerkes stimmt.
@@ -390,7 +391,7 @@ err1:
             If ok And br <> 0 Then
                 ok = Modul_anabmeldung.ReadFile(hDestination, data1, br, br_ziel, System.IntPtr.Zero)
                 wert = timer()
-                If ok = False And br <> br_ziel Then
+                If ok = False Or br <> br_ziel Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - numblock & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     Modul_anabmeldung.CloseHandle(hDestination)
@@ -443,7 +444,7 @@ err1:
                 ok = Modul_anabmeldung.ReadFile(hDestination, data1, br, br_ziel, System.IntPtr.Zero)
                 wert = timer()
 
-                If ok = False And br <> br_ziel Then
+                If ok = False Or br <> br_ziel Then
 
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
@@ -500,6 +501,8 @@ err1:
         RaiseEvent refresh_3(Me, 0, 0, 0, Module1.sprachdatei(26))
         Exit Sub
 error1:
+        If hDestination <> 0 And hDestination <> -1 Then Modul_anabmeldung.CloseHandle(hDestination)
+        If hSource <> 0 And hSource <> -1 Then Modul_anabmeldung.CloseHandle(hSource)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_3(Me, 0, CStr(datenabgleich), 0, "err=" & Err.Description)
