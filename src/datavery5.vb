@@ -195,6 +195,7 @@ Lfc:
 
         Return Ergebnis
 Lfc:
+        If Fs IsNot Nothing Then Fs.Close()
     End Function
 
     ''' <summary>
@@ -333,7 +334,7 @@ RetryWrite:
 handleLock:
         count = count + 1
         If count > 5 Then Exit Function
-        GoTo RetryWrite
+        Resume RetryWrite
 
     End Function
 
@@ -434,6 +435,7 @@ handleLock:
                 fehler_ = "08"
                 Call CloseHandle(wrHandle)
                 Call CloseHandle(rdHandle)
+                wrHandle = 0 : rdHandle = 0
                 RaiseEvent refresh_5(Me, 0, 0, 0, sprachdatei(23))
 
                 Exit Sub
@@ -443,11 +445,12 @@ handleLock:
                 ret1 = ReadFile(wrHandle, rdData2, rdDataSize, wrDataSize, IntPtr.Zero)
                 timer_neu = timer()
                 'compare
-                If ret1 = False And rdDataSize <> wrDataSize Then
+                If ret1 = False Or rdDataSize <> wrDataSize Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & (geometry_zlinder - ctr) & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     Call CloseHandle(wrHandle)
                     Call CloseHandle(rdHandle)
+                    wrHandle = 0 : rdHandle = 0
                     RaiseEvent refresh_5(Me, 0, 0, 0, sprachdatei(25))
                     Exit Sub
                 End If
@@ -458,6 +461,7 @@ handleLock:
                     fehler_ = "033"
                     Call CloseHandle(wrHandle)
                     Call CloseHandle(rdHandle)
+                    wrHandle = 0 : rdHandle = 0
                     RaiseEvent refresh_5(Me, 0, 0, 0, sprachdatei(25))
                     Exit Sub
                 End If
@@ -473,6 +477,7 @@ handleLock:
                 fehler_ = "04"
                 Call CloseHandle(wrHandle)
                 Call CloseHandle(rdHandle)
+                wrHandle = 0 : rdHandle = 0
                 RaiseEvent refresh_5(Me, 0, 0, 0, sprachdatei(25))
                 Exit Sub
             End If
@@ -530,10 +535,13 @@ handleLock:
         UnlockVolume(wrHandle)
         Call CloseHandle(wrHandle)
         Call CloseHandle(rdHandle)
+        wrHandle = 0 : rdHandle = 0
 
         RaiseEvent refresh_5(Me, 0, 0, 0, sprachdatei(26))
         Exit Sub
 Lfc:
+        If wrHandle <> 0 Then Call CloseHandle(wrHandle)
+        If rdHandle <> 0 Then Call CloseHandle(rdHandle)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_5(Me, 0, count, 0, "err=" & Err.Description)
