@@ -148,6 +148,7 @@ err2:
         Next
         Return isohash
 err1:
+        If datei IsNot Nothing Then datei.Close()
         Exit Function
     End Function
 
@@ -262,7 +263,7 @@ err2:
 err1:
         zähler += 1
         If zähler > 5 Then Exit Function
-        GoTo 10
+        Resume 10
     End Function
     Public Sub img_verify(ByVal ziel As String, ByVal quelle As String, ByVal port As String) 'Vergleicht ob IMG wirklich genau gleich ist
         On Error GoTo err1
@@ -357,7 +358,7 @@ err1:
                 ' both reads in step.
                 cve = ReadFile(adre2, puffer2, wahr, tatsächlich2, IntPtr.Zero)
                 adre_tat = timer()
-                If cve = False And wahr <> tatsächlich2 Then
+                If cve = False Or wahr <> tatsächlich2 Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - quellsektor2 & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(adre2)
@@ -403,7 +404,7 @@ err1:
                 adre_wahr = timer()
                 cve = ReadFile(adre2, puffer2, wahr, tatsächlich2, IntPtr.Zero)
                 adre_tat = timer()
-                If cve = False And wahr <> tatsächlich2 Then
+                If cve = False Or wahr <> tatsächlich2 Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(adre2)
@@ -442,6 +443,8 @@ err1:
 err1:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        If adre2 > 0 Then CloseHandle(adre2)
+        If adre1 > 0 Then CloseHandle(adre1)
         RaiseEvent refresh_6(Me, 0, progress, 0, "err=" & Err.Description)
         Exit Sub
     End Sub
