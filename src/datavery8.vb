@@ -160,6 +160,8 @@ bb:
         Next
         Return hash
 7:
+        If stream IsNot Nothing Then stream.Close()
+        If sha1 IsNot Nothing Then sha1.Clear()
     End Function
 
 
@@ -268,17 +270,20 @@ bb:
     Public Function LOGprint(ByVal message As String)
         On Error GoTo 111
         Dim n As Long = 0
+        Dim offen As Boolean = False
 138:
         FileNR = FreeFile()
         ' Shared access lets several stick checks append to the same log.
         FileOpen(FileNR, Application.StartupPath & "\log.txt", OpenMode.Append, OpenAccess.Write, OpenShare.Shared)
+        offen = True
         ' Now is joined directly to the message, so messages start with their own separator.
         PrintLine(FileNR, Now & message)
         FileClose(FileNR)
         Exit Function
 111: n = n + 1  'zähler erhöhen 
+        If offen Then FileClose(FileNR) : offen = False
         If n > 5 Then Exit Function
-        GoTo 138
+        Resume 138
     End Function
     Public Sub img_verify(ByVal ziel As String, ByVal quelle As String, ByVal port As String)
         Dim zeitende As Single
@@ -374,7 +379,7 @@ OPEN_EXISTING, 0, 0)
             If res = True And nrByteRead <> 0 Then 'ja alles richtig 
                 res = ReadFile(ihandle, buffer3, CInt(nrByteRead), lngBytesLeft, IntPtr.Zero)
                 zeitende = timer()
-                If Not res And nrByteRead <> lngBytesLeft Then 'irgendwas war falsch
+                If Not res Or nrByteRead <> lngBytesLeft Then 'irgendwas war falsch
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - fd3 & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(ihandle)
@@ -454,6 +459,9 @@ OPEN_EXISTING, 0, 0)
         RaiseEvent refresh_8(Me, 0, 0, 0, sprachdatei(26))
         Exit Sub
 778:
+        UnlockVolume(ihandle)
+        CloseHandle(ihandle)
+        CloseHandle(qhandle)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
 
         fehler_ = "08"
