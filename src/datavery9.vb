@@ -193,6 +193,7 @@ done_sub:
         Return hexWert
 ' The result variable has not been set here, so an error returns Nothing.
 fehler:
+        If mystream IsNot Nothing Then mystream.Close()
         Return getHash
 
     End Function
@@ -325,13 +326,14 @@ retry:
         Exit Function
 
 wait:
+        FileClose(FileNR)
         i = i + 1
 
         If i > 5 Then
             Exit Function
         End If
 
-        GoTo retry
+        Resume retry
 
     End Function
 
@@ -622,6 +624,12 @@ wait:
 ' Any runtime error inside the sub ends here with code 09, and the bytes compared so far are
 ' shown.
 cpy_abschluss:
+
+        If zielhandle <> 0 And zielhandle <> INVALID_HANDLE_VALUE Then
+            UnlockVolume(zielhandle)
+            CloseHandle(zielhandle)
+        End If
+        If quellhandle <> 0 And quellhandle <> INVALID_HANDLE_VALUE Then CloseHandle(quellhandle)
 
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
 
