@@ -152,6 +152,7 @@ fe:
         Return sp
 
 fe:
+        If Not dateistrom Is Nothing Then dateistrom.Close()
 
     End Function
 
@@ -416,7 +417,7 @@ fe:
                 bolFunctionReturnValue = ReadFile(zieldrive, buffer2, quelllen, byteswritten, IntPtr.Zero)
 
                 ti2 = timer()
-                If bolFunctionReturnValue = False And quelllen <> byteswritten Then
+                If bolFunctionReturnValue = False Or quelllen <> byteswritten Then
 
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & CStr(geometry_zlinder - geometry_zylinder0) & "/" & CStr(geometry_sekttorencylinder))
                     fehler_ = "032"
@@ -523,6 +524,8 @@ fe:
         RaiseEvent refresh_1(Me, 0, 0, 0, sprachdatei(26))
         Exit Sub
 fe:
+        If zieldrive <> 0 And zieldrive <> -1 Then CloseHandle(zieldrive)
+        If quelldrive <> 0 And quelldrive <> -1 Then CloseHandle(quelldrive)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_1(Me, 0, groesse_gesamt, 0, "err=" & Err.Description)
