@@ -231,7 +231,7 @@ fehler:
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         On Error GoTo fehler
-        ' The second On Error replaces the first. From here on, a failing statement is skipped and
+        ' The second On Error replaces the first. Until the folder copy, a failing statement is skipped and
         ' execution continues with the next one.
         On Error Resume Next
 
@@ -281,6 +281,7 @@ fehler:
             ' the file count from that moment.
             ProgressBar1.Maximum = dateianzahl
             dateianzahl2 = 0
+            On Error GoTo fehler
             masterdaten_kopieren(New DirectoryInfo(masterpfad1))
 
 
@@ -320,6 +321,7 @@ fehler:
 
 
             If Directory.Exists(contentpfad & "\Masterdaten\" & masterpfad) Then
+                dateilöschen(New DirectoryInfo(contentpfad & "\Masterdaten\" & masterpfad), contentpfad & "\Masterdaten\" & masterpfad)
                 Directory.Delete(contentpfad & "\Masterdaten\" & masterpfad, True)
                 Directory.CreateDirectory(contentpfad & "\Masterdaten\" & masterpfad)
             Else
@@ -937,7 +939,7 @@ fehler:
             If speed < 0.05 Then
                 Label10.Text = Format(speed * 1024, "0.00") & " KB/s"
 
-                sektor_rest = sektor_rest / (speed * 1024)
+                sektor_rest = sektor_rest / speed
             Else
                 Label10.Text = Format(speed, "0.00") & " MB/s"
                 sektor_rest = sektor_rest / speed
@@ -947,7 +949,7 @@ fehler:
         ' Negative speed values are status signals, not rates. -2 ends the read and closes the
         ' form.
         If speed = -2 Then
-            If Trim(TextBox2.Text) <> "" Then
+            If Trim(TextBox7.Text) <> "" Then
                 Volumename_flag = "2"
             Else
                 Volumename_flag = "0"
