@@ -63,11 +63,7 @@ Partial Public Class Form1
             Dim zeit7 As Long
 
             If MenuItem24.Checked = True Then 'MB/Min(10:6 Overhead+16kB) ************
-                ' rate/1000 is rounded to a whole number, the same way as the seconds below. The
-                ' master size divided by it gives the speed in the unit of Label18. For example,
-                ' 900.00 MB with rate 45,000 shows 20.000 MB\s.
-                zeit7 = CType(rate / 1000, Long)
-                Label45.Text = Format(Val(textbox14.Text) / zeit7, "0.000") & " " & Label18.Text & "\s" 'MB/s(10:6 Overhead) ***********************************************************
+                Label45.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") & " " & Label18.Text & "\s" 'MB/s(10:6 Overhead) ***********************************************************
             Else
 
                 ' Elapsed time since copytime(7) in milliseconds, rounded to seconds and shown as

@@ -341,10 +341,7 @@ fehler:
             ProgressBar1.Value = 0
             progress_1.Value = 0
             If MenuItem24.Checked Then
-                ' zeit is a Long, so the rate is rounded to whole units. For example, textbox14 =
-                ' 64 and rate = 8000 give zeit 8 and show "8.000".
-                zeit = rate / 1000
-                Label27.Text = Format(Val(textbox14.Text) / zeit, "0.000") + " " + Label18.Text + "\s"
+                Label27.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
 
                 zeit = (timer() - copytime(1)) / 1000
@@ -392,8 +389,7 @@ fehler:
             ProgressBar2.Value = 0
             Progress_2.Value = 0
             If MenuItem24.Checked Then
-                zeit = rate / 1000
-                Label28.Text = Format(Val(textbox14.Text) / zeit, "0.000") + " " + Label18.Text + "\s"
+                Label28.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
                 zeit = (timer() - copytime(2)) / 1000
                 Label28.Text = CStr(Fix(zeit / 60)) + ":" + Format(zeit - Fix(zeit / 60) * 60, "00")
@@ -437,8 +433,7 @@ fehler:
             ProgressBar3.Value = 0
             Progress_3.Value = 0
             If MenuItem24.Checked Then
-                zeit = rate / 1000
-                Label29.Text = Format(Val(textbox14.Text) / zeit, "0.000") + " " + Label18.Text + "\s"
+                Label29.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
                 zeit = (timer() - copytime(3)) / 1000
                 Label29.Text = CStr(Fix(zeit / 60)) + ":" + Format(zeit - Fix(zeit / 60) * 60, "00")
@@ -482,8 +477,7 @@ fehler:
             ProgressBar4.Value = 0
             Progress_4.Value = 0
             If MenuItem24.Checked Then
-                zeit = rate / 1000
-                Label42.Text = Format(Val(textbox14.Text) / zeit, "0.000") + " " + Label18.Text + "\s"
+                Label42.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
                 zeit = (timer() - copytime(4)) / 1000
 

@@ -35,10 +35,7 @@ Partial Public Class Form1_10_Port
             Progress_5.Value = 0
 
             If MenuItem24.Checked = True Then
-                Dim differenz As Long = ((rate) / 1000)
-                ' Speed is the master size in Label18's unit divided by whole units of rate/1000.
-                ' For example, "100.00" MB with rate 20000 gives differenz 20 and "5.000 MB\s".
-                Label43.Text = Format(Val(textbox14.Text) / differenz, "0.000") + " " + Label18.Text + "\s"
+                Label43.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
                 Dim differenz As Long = (timer() - copytime(5)) / 1000
                 ' Shows differenz as minutes and a two-digit remainder. 125 gives "2:05".
@@ -78,8 +75,7 @@ Partial Public Class Form1_10_Port
             ProgressBar7.Value = 0
             Progress_6.Value = 0
             If MenuItem24.Checked = True Then
-                Dim differenz As Long = ((rate) / 1000)
-                Label44.Text = Format(Val(textbox14.Text) / differenz, "0.000") + " " + Label18.Text + "\s"
+                Label44.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
                 Dim differenz As Long = (timer() - copytime(6)) / 1000
                 Label44.Text = Fix(differenz / 60) & ":" & Format((differenz - Fix(differenz / 60) * 60), "00")
@@ -113,8 +109,7 @@ Partial Public Class Form1_10_Port
             ProgressBar6.Value = 0
             Progress_7.Value = 0
             If MenuItem24.Checked = True Then
-                Dim differenz As Long = ((rate) / 1000)
-                Label45.Text = Format(Val(textbox14.Text) / differenz, "0.000") + " " + Label18.Text + "\s"
+                Label45.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
                 Dim differenz As Long = ((timer() - copytime(7)) / 1000)
                 Label45.Text = Fix(differenz / 60) & ":" & Format((differenz - Fix(differenz / 60) * 60), "00")

@@ -130,11 +130,7 @@ Partial Public Class Form1_10_Port
             ProgressBar10.Value = 0
             ProgressBar13.Value = 0
             If MenuItem24.Checked = True Then
-                ' rate is in milliseconds and is rounded to whole seconds by the Long conversion.
-                ' For example, rate 12400 gives aa = 12, and a textbox14 value of 600 then shows
-                ' "50.000".
-                Dim aa As Long = rate / 1000
-                Label33.Text = Format(Val(textbox14.Text) / aa, "0.000") + " " + Label18.Text + "\s"
+                Label33.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
                 ' Elapsed seconds are shown as m:ss with minutes uncapped. For example, 125 gives
                 ' "2:05" and 3725 gives "62:05".
@@ -176,9 +172,7 @@ Partial Public Class Form1_10_Port
             ProgressBar12.Value = 0
 
             If MenuItem24.Checked = True Then
-                Dim aa As Long
-                aa = rate / 1000
-                Label16.Text = Format(Val(textbox14.Text) / aa, "0.000") + " " + Label18.Text + "\s"
+                Label16.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
                 Dim bb As Long = (timer - copytime(9)) / 1000
                 Label16.Text = Fix(bb / 60) & ":" & Format(bb - Fix(bb / 60) * 60, "00")
@@ -213,8 +207,7 @@ Partial Public Class Form1_10_Port
             ProgressBar5.Value = 0
             ProgressBar11.Value = 0
             If MenuItem24.Checked = True Then
-                Dim aa As Long = rate / 1000
-                Label12.Text = Format(Val(textbox14.Text) / aa, "0.000") + " " + Label18.Text + "\s"
+                Label12.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") + " " + Label18.Text + "\s"
             Else
                 Dim bb As Long = (timer - copytime(10)) / 1000
                 Label12.Text = Fix(bb / 60) & ":" & Format(bb - Fix(bb / 60) * 60, "00")
