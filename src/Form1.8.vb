@@ -24,8 +24,7 @@ Partial Public Class Form1
         ' the end.
         portstatus(ii) = "0"
         Dim farbe As Color
-        ' Only drives not yet flagged take the result here. For ii from 1 to 7, status(ii) is also
-        ' set below whatever Vstatus holds.
+        ' Only drives not yet flagged take the result, here and below.
         If Vstatus(ii) = "0" Then
             status(ii) = result
         End If
@@ -73,27 +72,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
         If CheckBox2.Checked Then
@@ -161,27 +162,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
         If CheckBox2.Checked Then
@@ -244,27 +247,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
         If CheckBox2.Checked Then
@@ -327,27 +332,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
 
@@ -411,27 +418,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
 

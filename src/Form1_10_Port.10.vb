@@ -66,16 +66,18 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then TextBox20.Text = result
         If ii = 10 Then TextBox17.Text = result
         '*********************************************
-        If ii = 1 Then status(1) = result
-        If ii = 2 Then status(2) = result
-        If ii = 3 Then status(3) = result
-        If ii = 4 Then status(4) = result
-        If ii = 5 Then status(5) = result
-        If ii = 6 Then status(6) = result
-        If ii = 7 Then status(7) = result
-        If ii = 8 Then status(8) = result
-        If ii = 9 Then status(9) = result
-        If ii = 10 Then status(10) = result
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then status(1) = result
+            If ii = 2 Then status(2) = result
+            If ii = 3 Then status(3) = result
+            If ii = 4 Then status(4) = result
+            If ii = 5 Then status(5) = result
+            If ii = 6 Then status(6) = result
+            If ii = 7 Then status(7) = result
+            If ii = 8 Then status(8) = result
+            If ii = 9 Then status(9) = result
+            If ii = 10 Then status(10) = result
+        End If
         ' The total is only rebuilt and written while CheckBox2 is ticked. Otherwise the result is
         ' shown and stored without touching the total.
         If CheckBox2.Checked = True Then
@@ -119,16 +121,18 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then TextBox20.Text = result
         If ii = 10 Then TextBox17.Text = result
         '*********************************************
-        If ii = 1 Then status(1) = result
-        If ii = 2 Then status(2) = result
-        If ii = 3 Then status(3) = result
-        If ii = 4 Then status(4) = result
-        If ii = 5 Then status(5) = result
-        If ii = 6 Then status(6) = result
-        If ii = 7 Then status(7) = result
-        If ii = 8 Then status(8) = result
-        If ii = 9 Then status(9) = result
-        If ii = 10 Then status(10) = result
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then status(1) = result
+            If ii = 2 Then status(2) = result
+            If ii = 3 Then status(3) = result
+            If ii = 4 Then status(4) = result
+            If ii = 5 Then status(5) = result
+            If ii = 6 Then status(6) = result
+            If ii = 7 Then status(7) = result
+            If ii = 8 Then status(8) = result
+            If ii = 9 Then status(9) = result
+            If ii = 10 Then status(10) = result
+        End If
         If CheckBox2.Checked = True Then
 
             Button15.BackColor = Color.FromArgb(0, 70, 160)
@@ -164,16 +168,18 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then TextBox20.Text = result
         If ii = 10 Then TextBox17.Text = result
         '*********************************************
-        If ii = 1 Then status(1) = result
-        If ii = 2 Then status(2) = result
-        If ii = 3 Then status(3) = result
-        If ii = 4 Then status(4) = result
-        If ii = 5 Then status(5) = result
-        If ii = 6 Then status(6) = result
-        If ii = 7 Then status(7) = result
-        If ii = 8 Then status(8) = result
-        If ii = 9 Then status(9) = result
-        If ii = 10 Then status(10) = result
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then status(1) = result
+            If ii = 2 Then status(2) = result
+            If ii = 3 Then status(3) = result
+            If ii = 4 Then status(4) = result
+            If ii = 5 Then status(5) = result
+            If ii = 6 Then status(6) = result
+            If ii = 7 Then status(7) = result
+            If ii = 8 Then status(8) = result
+            If ii = 9 Then status(9) = result
+            If ii = 10 Then status(10) = result
+        End If
         If CheckBox2.Checked = True Then
 
             Button15.BackColor = Color.FromArgb(0, 70, 160)
@@ -209,16 +215,18 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then TextBox20.Text = result
         If ii = 10 Then TextBox17.Text = result
         '*********************************************
-        If ii = 1 Then status(1) = result
-        If ii = 2 Then status(2) = result
-        If ii = 3 Then status(3) = result
-        If ii = 4 Then status(4) = result
-        If ii = 5 Then status(5) = result
-        If ii = 6 Then status(6) = result
-        If ii = 7 Then status(7) = result
-        If ii = 8 Then status(8) = result
-        If ii = 9 Then status(9) = result
-        If ii = 10 Then status(10) = result
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then status(1) = result
+            If ii = 2 Then status(2) = result
+            If ii = 3 Then status(3) = result
+            If ii = 4 Then status(4) = result
+            If ii = 5 Then status(5) = result
+            If ii = 6 Then status(6) = result
+            If ii = 7 Then status(7) = result
+            If ii = 8 Then status(8) = result
+            If ii = 9 Then status(9) = result
+            If ii = 10 Then status(10) = result
+        End If
         If CheckBox2.Checked = True Then
 
             Button15.BackColor = Color.FromArgb(0, 70, 160)
@@ -253,16 +261,18 @@ Partial Public Class Form1_10_Port
         If ii = 9 Then TextBox20.Text = result
         If ii = 10 Then TextBox17.Text = result
         '*********************************************
-        If ii = 1 Then status(1) = result
-        If ii = 2 Then status(2) = result
-        If ii = 3 Then status(3) = result
-        If ii = 4 Then status(4) = result
-        If ii = 5 Then status(5) = result
-        If ii = 6 Then status(6) = result
-        If ii = 7 Then status(7) = result
-        If ii = 8 Then status(8) = result
-        If ii = 9 Then status(9) = result
-        If ii = 10 Then status(10) = result
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then status(1) = result
+            If ii = 2 Then status(2) = result
+            If ii = 3 Then status(3) = result
+            If ii = 4 Then status(4) = result
+            If ii = 5 Then status(5) = result
+            If ii = 6 Then status(6) = result
+            If ii = 7 Then status(7) = result
+            If ii = 8 Then status(8) = result
+            If ii = 9 Then status(9) = result
+            If ii = 10 Then status(10) = result
+        End If
         If CheckBox2.Checked = True Then
 
             Button15.BackColor = Color.FromArgb(0, 70, 160)
