@@ -42,7 +42,7 @@ Partial Public Class Form1_10_Port
     Public WithEvents img_prog As IMG_Write_Progress
 
     Public Declare Ansi Function CheckFilesEqual Lib "oem_usb_support.dll" (ByVal pfad1 As String, ByVal pfad2 As String, ByVal ext As Boolean, ByVal port As Integer) As Integer
-    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Long) As Integer
+    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Integer) As Integer
     Private Const VK_F5 As Integer = 116
     Private Const VK_F8 As Integer = 119
     Public fehler_very As String 'Verifyfehler
