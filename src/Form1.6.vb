@@ -336,7 +336,7 @@ fehler:
         If portprüfung = 0 Then
             ' status_2 runs only while no port has portstatus 1, and at most once every 5000 ms of
             ' timer().
-            If timer() - hub_timer > 5 * 1000 Then
+            If (timer() - hub_timer + 86400000) Mod 86400000 > 5 * 1000 Then
                 hub_abfrage = 1
             End If
             If hub_abfrage = 1 Then

@@ -449,7 +449,7 @@ Partial Public Class Form1_10_Port
         ' status_2 runs only while no port has portstatus 1, and at most once per 5000 timer()
         ' units. Setting hub_abfrage to 1 elsewhere forces the next tick to run it.
         If empty_port = 0 Then
-            If timer() - hub_timer > 5000 Then
+            If (timer() - hub_timer + 86400000) Mod 86400000 > 5000 Then
                 hub_abfrage = 1
             End If
             If hub_abfrage = 1 Then
