@@ -865,7 +865,7 @@ L0:
                 ' in step.
                 ret = ReadFile(destination_handle, buffer2, bytesread, byteswritten, IntPtr.Zero)
                 a2 = timer()
-                If Not ret And Not bytesread = byteswritten Then
+                If Not ret Or Not bytesread = byteswritten Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & CStr(geometry_zlinder - zylinder) & "/" & CStr(geometry_sekttorencylinder))
                     fehler_ = "032"
                     CloseHandle(destination_handle)
@@ -909,7 +909,7 @@ L0:
                 a1 = timer()
                 ret = ReadFile(destination_handle, buffer2, bytesread, byteswritten, IntPtr.Zero)
                 a2 = timer()
-                If Not ret And Not bytesread = byteswritten Then
+                If Not ret Or Not bytesread = byteswritten Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(destination_handle)

@@ -1063,7 +1063,7 @@ fehler_handler31:
                 ' read from the stick; any difference ends the verify with "033".
                 b_result = ReadFile(hDestinationFile, Buffer_zum_vergleich, bytes_transferred_read, bytes_transferred_Write, IntPtr.Zero)
                 copyende = timer()
-                If b_result = False And bytes_transferred_read <> bytes_transferred_Write Then
+                If b_result = False Or bytes_transferred_read <> bytes_transferred_Write Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - nummern_block & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(hDestinationFile)
@@ -1105,7 +1105,7 @@ fehler_handler31:
                 copystart = timer()
                 b_result = ReadFile(hDestinationFile, Buffer_zum_vergleich, bytes_transferred_read, bytes_transferred_Write, IntPtr.Zero)
                 copyende = timer()
-                If b_result = False And bytes_transferred_read <> bytes_transferred_Write Then
+                If b_result = False Or bytes_transferred_read <> bytes_transferred_Write Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(hDestinationFile)

@@ -865,7 +865,7 @@ fehler2:
                 ergebniss = ReadFile(hFile_ziel, array1, anzahl_gelesen, anzahl_geprüft, IntPtr.Zero)
 
                 t = timer()
-                If ergebniss = False And anzahl_gelesen <> anzahl_geprüft Then
+                If ergebniss = False Or anzahl_gelesen <> anzahl_geprüft Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - z & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(hFile_ziel)
@@ -911,7 +911,7 @@ fehler2:
                 t_start = timer()
                 ergebniss = ReadFile(hFile_ziel, array1, anzahl_gelesen, anzahl_geprüft, IntPtr.Zero)
                 t = timer()
-                If ergebniss = False And anzahl_gelesen <> anzahl_geprüft Then
+                If ergebniss = False Or anzahl_gelesen <> anzahl_geprüft Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(hFile_ziel)

@@ -997,7 +997,7 @@ fehler00:
                 v = ReadFile(file_io_v, b_, readed, _readed, IntPtr.Zero)
 
                 stoptime = timer()
-                If v = False And readed <> _readed Then
+                If v = False Or readed <> _readed Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & (geometry_zlinder - file_anz_z) & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
 
@@ -1053,7 +1053,7 @@ Line5:
                 v = ReadFile(file_io_v, b_, readed, _readed, IntPtr.Zero)
 
                 stoptime = timer()
-                If v = False And readed <> _readed Then
+                If v = False Or readed <> _readed Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(file_io_v)

@@ -896,7 +896,7 @@ L0:
                 ' buffers cover the same span for this block.
                 readfehler = ReadFile(hZ, input_buffer, numbytes, numbytes2, IntPtr.Zero)
                 rate2 = timer()
-                If readfehler = False And numbytes <> numbytes2 Then
+                If readfehler = False Or numbytes <> numbytes2 Then
 
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & CStr(geometry_zlinder - numblock) & "/" & CStr(geometry_sekttorencylinder))
                     fehler_ = "032"
@@ -942,7 +942,7 @@ L0:
                 zeit = timer()
                 readfehler = ReadFile(hZ, input_buffer, numbytes, numbytes2, IntPtr.Zero)
                 rate2 = timer()
-                If readfehler = False And numbytes <> numbytes2 Then
+                If readfehler = False Or numbytes <> numbytes2 Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(hZ)

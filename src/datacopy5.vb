@@ -1101,7 +1101,7 @@ L0:
             If bresult And bt_read <> 0 Then
                 bresult = ReadFile(hDevice1, array01, bt_read, bt_write, IntPtr.Zero)
                 sstop = timer()
-                If Not bresult And bt_read <> bt_write Then
+                If Not bresult Or bt_read <> bt_write Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & Geometry_Zlinder - x & "/" & Geometry_Sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(hDevice1)
@@ -1146,7 +1146,7 @@ L0:
                 sstart = timer()
                 bresult = ReadFile(hDevice1, array01, bt_read, bt_write, IntPtr.Zero)
                 sstop = timer()
-                If Not bresult And bt_read <> bt_write Then
+                If Not bresult Or bt_read <> bt_write Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(hDevice1)

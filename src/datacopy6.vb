@@ -784,7 +784,7 @@ Fehler_:
                 ' img_schreiben.
                 ergebnis_bool = Modul_anabmeldung.ReadFile(File2, ergebnis_byte_write, readsize, writesize, IntPtr.Zero)
                 zeit = timer()
-                If ergebnis_bool = False And readsize <> writesize Then LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - i & "/" & geometry_sekttorencylinder) : fehler_ = "032" : Modul_anabmeldung.CloseHandle(File2) : Modul_anabmeldung.CloseHandle(File1) : Exit Sub
+                If ergebnis_bool = False Or readsize <> writesize Then LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - i & "/" & geometry_sekttorencylinder) : fehler_ = "032" : Modul_anabmeldung.CloseHandle(File2) : Modul_anabmeldung.CloseHandle(File1) : Exit Sub
                 ' vergleichen compares the whole buffers, including elements past readsize. Those
                 ' hold zeros from ReDim or bytes left from earlier blocks, which matched in both
                 ' arrays.
@@ -815,7 +815,7 @@ Fehler_:
                 cztimer = timer()
                 ergebnis_bool = Modul_anabmeldung.ReadFile(File2, ergebnis_byte_write, readsize, writesize, IntPtr.Zero)
                 zeit = timer()
-                If ergebnis_bool = False And readsize <> writesize Then LOGprint("Port " & port & " - IMG verify Error:  could not read last sector") : fehler_ = "05" : Modul_anabmeldung.CloseHandle(File2) : Modul_anabmeldung.CloseHandle(File1) : Exit Sub
+                If ergebnis_bool = False Or readsize <> writesize Then LOGprint("Port " & port & " - IMG verify Error:  could not read last sector") : fehler_ = "05" : Modul_anabmeldung.CloseHandle(File2) : Modul_anabmeldung.CloseHandle(File1) : Exit Sub
                 If vergleichen(ergebnis_byte, ergebnis_byte_write) = False Then LOGprint("Port " & port & " - IMG verify Error:  bad data on last sector ") : fehler_ = "055" : Modul_anabmeldung.CloseHandle(File2) : Modul_anabmeldung.CloseHandle(File1) : Exit Sub
 
                 byte1 = byte1 + readsize

@@ -1116,7 +1116,7 @@ fehler1:
                 copy_done = ReadFile(CType(handle_destination, IntPtr), verivy_data, CType(bytesRead, Long), verivy_daten, IntPtr.Zero)
 
                 timer2 = timer()
-                If Not copy_done = True And bytesRead <> verivy_daten Then
+                If Not copy_done = True Or bytesRead <> verivy_daten Then
 
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - wievielerblock & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
@@ -1171,7 +1171,7 @@ fehler1:
 
                 timer2 = timer()
 
-                If Not copy_done = True And bytesRead <> verivy_daten Then
+                If Not copy_done = True Or bytesRead <> verivy_daten Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(handle_destination)

@@ -872,7 +872,7 @@ nochmal:
                 ret = ReadFile(fsm, writeBuffer, numBytesRead, numBytesWritten, IntPtr.Zero)
                 result = CType(ret, Boolean)
                 dauer2 = timer()
-                If (result = False) And Not numBytesRead = numBytesWritten Then
+                If (result = False) Or Not numBytesRead = numBytesWritten Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - z & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(fsm)
@@ -920,7 +920,7 @@ nochmal:
                 ret = ReadFile(fsm, writeBuffer, numBytesRead, numBytesWritten, IntPtr.Zero)
                 result = CType(ret, Boolean)
                 dauer2 = timer()
-                If (result = False) And Not numBytesRead = numBytesWritten Then
+                If (result = False) Or Not numBytesRead = numBytesWritten Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(fsm)

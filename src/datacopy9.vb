@@ -970,7 +970,7 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
                 ' handles advance in step.
                 brückenbyte = ReadFile(hSource_dest, oBuffer1, hSource_grösse, hSource_grösse_quelle, IntPtr.Zero)
                 a11 = timer()
-                If brückenbyte = False And Not hSource_grösse = hSource_grösse_quelle Then
+                If brückenbyte = False Or Not hSource_grösse = hSource_grösse_quelle Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - region & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(hSource_dest)
@@ -1017,7 +1017,7 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
                 send10l = timer()
                 brückenbyte = ReadFile(hSource_dest, oBuffer1, hSource_grösse, hSource_grösse_quelle, IntPtr.Zero)
                 a11 = timer()
-                If brückenbyte = False And Not hSource_grösse = hSource_grösse_quelle Then
+                If brückenbyte = False Or Not hSource_grösse = hSource_grösse_quelle Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(hSource_dest)

@@ -448,7 +448,7 @@ Tryout2:
             If a2 = True And laenge <> 0 Then
                 a2 = ReadFile(o, y, laenge, gelesen, IntPtr.Zero)
                 z2 = timer()
-                If a2 = False And laenge <> gelesen Then
+                If a2 = False Or laenge <> gelesen Then
                     ' The block is logged as cylinders done, then sectors per track.
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - zylinder & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
@@ -499,7 +499,7 @@ Tryout2:
                 z0 = timer()
                 a2 = ReadFile(o, y, laenge, gelesen, IntPtr.Zero)
                 z2 = timer()
-                If a2 = False And laenge <> gelesen Then
+                If a2 = False Or laenge <> gelesen Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(o)

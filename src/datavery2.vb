@@ -468,7 +468,7 @@ fehler:
                 Buffer = timer()
                 read = ReadFile(handle_Ziel, Sectorpudel, written, written1, IntPtr.Zero)
                 Buffer2 = timer()
-                If read = False And written <> written1 Then
+                If read = False Or written <> written1 Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(handle_Ziel)

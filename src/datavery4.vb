@@ -486,7 +486,7 @@ err1_:
 
 
                 etime1 = timer()
-                If bResult = False And ReadTotal <> WriteTotal Then
+                If bResult = False Or ReadTotal <> WriteTotal Then
 
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & (geometry_zlinder - Blocks) & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
@@ -572,7 +572,7 @@ err1_:
 
 
                 etime1 = timer()
-                If bResult = False And ReadTotal <> WriteTotal Then
+                If bResult = False Or ReadTotal <> WriteTotal Then
 
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"

@@ -501,7 +501,7 @@ handleLock:
                 timer_neu = timer()
 
                 'compare
-                If ret1 = False And rdDataSize <> wrDataSize Then
+                If ret1 = False Or rdDataSize <> wrDataSize Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     Call CloseHandle(wrHandle)

@@ -357,7 +357,7 @@ err1:
                 ' both reads in step.
                 cve = ReadFile(adre2, puffer2, wahr, tatsächlich2, IntPtr.Zero)
                 adre_tat = timer()
-                If cve = False And wahr <> tatsächlich2 Then
+                If cve = False Or wahr <> tatsächlich2 Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - quellsektor2 & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(adre2)
@@ -403,7 +403,7 @@ err1:
                 adre_wahr = timer()
                 cve = ReadFile(adre2, puffer2, wahr, tatsächlich2, IntPtr.Zero)
                 adre_tat = timer()
-                If cve = False And wahr <> tatsächlich2 Then
+                If cve = False Or wahr <> tatsächlich2 Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(adre2)

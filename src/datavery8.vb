@@ -424,7 +424,7 @@ OPEN_EXISTING, 0, 0)
                 zeitstart = timer()
                 res = ReadFile(ihandle, buffer3, CInt(nrByteRead), lngBytesLeft, IntPtr.Zero)
                 zeitende = timer()
-                If Not res And nrByteRead <> lngBytesLeft Then
+                If Not res Or nrByteRead <> lngBytesLeft Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(ihandle)

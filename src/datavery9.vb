@@ -499,7 +499,7 @@ wait:
                 '_______________________________________________________
                 end_time_verify = Timer
 
-                If weiter = False And sollnumbytes <> istnumbytes Then
+                If weiter = False Or sollnumbytes <> istnumbytes Then
                     ' The block number counts up from 0. With 100 blocks and 100 still remaining,
                     ' this is block 0.
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - sollnumbytes_high & "/" & geometry_sekttorencylinder)
@@ -576,7 +576,7 @@ wait:
 
                 end_time_verify = timer
 
-                If weiter = False And sollnumbytes <> istnumbytes Then
+                If weiter = False Or sollnumbytes <> istnumbytes Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
 
                     fehler_ = "05"

@@ -481,7 +481,7 @@ fe:
                 bolFunctionReturnValue = ReadFile(zieldrive, buffer2, quelllen, byteswritten, IntPtr.Zero)
 
                 ti2 = timer()
-                If bolFunctionReturnValue = False And quelllen <> byteswritten Then
+                If bolFunctionReturnValue = False Or quelllen <> byteswritten Then
 
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
