@@ -66,7 +66,7 @@ Public Class datacopy1
     Private Shared Function CheckFilesEqual(ByVal port As Integer, ByVal pfad1 As String, ByVal pfad2 As String, ByVal ext As Boolean) As Integer
     End Function
 
-    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
     Public Declare Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, ByVal lpVolumeName As String) As Long
 
     Private Delegate Function Fortschritt(ByVal TotalFileSize As Long, ByVal TotalBytesTransferred As Long, ByVal StreamSize As Long, ByVal StreamBytesTransferred As Long, ByVal dwStreamNumber As Integer, ByVal dwCallbackReason As Integer, ByVal hSourceFile As Integer, ByVal hDestinationFile As Integer, ByVal lpData As Integer) As Integer
@@ -156,7 +156,7 @@ Public Class datacopy1
                 If Rate < 0 Then Rate = 0
 
                 lic_meldung = ""
-                If verivy = True Then
+                If verivy = True And fehler_ = "" Then
                     zähler = 0
                     prüfen(dir1, ii, laufwerk, quellpfad)
                 End If
@@ -267,9 +267,10 @@ DO_AGAIN:
         Dim ii As Integer = stick_
         Dim laufwerk As String = laufwerk_
         Formatieren(laufwerk)
-        ' Errors during formatting are swallowed here, so p1 goes on to the copy.
+        ' An error during formatting sets fehler_, so p1 ends the job.
         Exit Sub
 L0:
+        fehler_ = "format error"
     End Sub
     Public Sub prüfen(ByVal dir As DirectoryInfo, ByVal ii As Integer, ByVal laufwerk As String, ByVal quellpfad As String)
         fehler_ = ""
@@ -433,6 +434,7 @@ L0:
         FileClose(FileNR)
         Exit Function
 L1:
+        FileClose(FileNR)
         error_count += 1
         ' Six open attempts are made in all. After that the message is silently dropped.
         If error_count > 5 Then Exit Function

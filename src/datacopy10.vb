@@ -59,7 +59,7 @@ Public Class datacopy10
     Public Event refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer)
     Public Event verivy_11(ByVal obj As Object, ByVal port As String, ByVal meldung As String)
     ''' <summary>
-    ''' Of these done events, the shown code raises only done_7 and done_10.
+    ''' Of these done events, the shown code raises only done_10.
     ''' </summary>
     Public Event done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer)
     Public Event done_2(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer)
@@ -110,7 +110,7 @@ Public Class datacopy10
 
 
     Private Delegate Function Fortschritt(ByVal TotalFileSize As Long, ByVal TotalBytesTransferred As Long, ByVal StreamSize As Long, ByVal StreamBytesTransferred As Long, ByVal dwStreamNumber As Integer, ByVal dwCallbackReason As Integer, ByVal hSourceFile As Integer, ByVal hDestinationFile As Integer, ByVal lpData As Integer) As Integer
-    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
 
     Public Declare Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, ByVal lpVolumeName As String) As Long
 
@@ -188,7 +188,7 @@ Public Class datacopy10
             rate = timer() - rate
             ' A copy running across midnight would give a negative duration; it is clamped to 0.
             If rate < 0 Then rate = 0
-            If verivy Then
+            If verivy And fehler_ = "" Then
                 zähler = 0
                 prüfen(dir, ii, laufwerk, quellpfad)
 
@@ -615,6 +615,7 @@ Rem77:
         FileClose(FileNR)
         Exit Function
 Rem33:
+        FileClose(FileNR)
         fehlerzähler += 1
         If fehlerzähler > 5 Then
             Exit Function
@@ -865,9 +866,9 @@ Next_Versuch_Protect_Drive:
                     Exit Sub
                 End If
                 gesamt_geschrieben += bytes_transferred_read
-                ' Progress is only raised once timer() has moved on, so no elapsed time of zero is
-                ' sent.
-                If (copyende - copystart) <> 0 Then RaiseEvent refresh_22(Form1, CType((gesamt_geschrieben), String), CType((gesamtwert), String), CType((copyende - copystart), Integer))
+                ' Progress is only raised once timer() has moved on. The start time copystart is
+                ' sent; the window's handler takes timer() minus it as the elapsed time.
+                If (copyende - copystart) <> 0 Then RaiseEvent refresh_22(Form1, CType((gesamt_geschrieben), String), CType((gesamtwert), String), CType(copystart, Integer))
 
                 RaiseEvent refresh_10(Me, 0, 0, 0, sprachdatei(24))
 
@@ -906,7 +907,7 @@ Next_Versuch_Protect_Drive:
                 End If
                 gesamt_geschrieben += bytes_transferred_read
                 ' Here the rate is megabytes per second; 8 MiB in 2000 ms gives 8 / 2 = 4. In the
-                ' block loop the last argument is the elapsed milliseconds instead.
+                ' block loop the last argument is the start time instead.
                 If (copyende - copystart) <> 0 Then RaiseEvent refresh_22(Form1, CType((gesamt_geschrieben), String), CType((gesamtwert), String), CType((bytes_transferred_read / 1024 / 1024 / ((copyende - copystart) / 1000)), Integer))
             Else
                 LOGprint("Port " & port & " - IMG Write Error :  can not be read last sector")
@@ -1078,7 +1079,7 @@ fehler_handler31:
                     Exit Sub
                 End If
                 gesamt_geschrieben += bytes_transferred_read
-                If (copyende - copystart) <> 0 Then RaiseEvent img_verify_response1(Form1, port, gesamt_geschrieben, gesamtwert, sprachdatei(53), CType((copyende - copystart), Integer))
+                If (copyende - copystart) <> 0 Then RaiseEvent img_verify_response1(Form1, port, gesamt_geschrieben, gesamtwert, sprachdatei(53), CType(copystart, Integer))
 
             Else
                 LOGprint("Port " & port & " - IMG verify Error :  can not be read all Data : numblck: " & geometry_zlinder - nummern_block & "/" & geometry_sekttorencylinder)

@@ -142,7 +142,7 @@ Public Class datacopy2
                 rate = timer() - rate
                 ' A run across midnight gives a negative difference, which is shown as 0.
                 If rate < 0 Then rate = 0
-                If verivy = True Then
+                If verivy = True And fehler_ = "" Then
                     zähler = 0
                     prüfen(dir1, ii, laufwerk, quellpfad)
                 End If
@@ -260,7 +260,9 @@ ausfahrt:
         Dim ii As Integer = stick_
         Dim laufwerk As String = laufwerk_
         Call Formatieren(laufwerk)
+        Exit Sub
 ausfahrt:
+        fehler_ = "format error"
     End Sub
     ''' <summary>
     ''' Walks the source tree again and checks each file on the stick. It stops at the first missing
@@ -499,6 +501,7 @@ more:   FileNR = FreeFile()
         FileClose(FileNR)
         Exit Function
 more1:
+        FileClose(FileNR)
         zähler = zähler + 1
         If zähler > 5 Then Exit Function
         Resume more

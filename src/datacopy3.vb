@@ -174,7 +174,7 @@ Public Class datacopy3
 
                 ' A copy running past midnight gives a negative difference, which is clamped to 0.
                 If rate < 0 Then rate = 0
-                If verivy Then
+                If verivy And fehler_ = "" Then
                     ' The counter restarts so verify progress counts from 1.
                     zähler = 0
                     prüfen(dir1, ii, laufwerk, quellpfad)
@@ -304,6 +304,7 @@ Label_1:
 
         Exit Sub
 fehler01:
+        fehler_ = "format error"
     End Sub
 #End Region
 
@@ -562,6 +563,7 @@ lokanfang:
         FileClose(FileNR)
         Exit Function
 fehlermeldung:
+        FileClose(FileNR)
         zähler = zähler + 1
         If zähler > 5 Then Exit Function
 

@@ -157,7 +157,7 @@ Public Class datacopy4
                 ' negative difference, such as 1,000 - 86,399,000. That case is clamped to 0.
                 rate = timer() - rate
                 If rate < 0 Then rate = 0
-                If verivy = True Then
+                If verivy = True And fehler_ = "" Then
                     zähler = 0
                     prüfen(dir1, ii, laufwerk, quellpfad)
                 End If
@@ -542,6 +542,7 @@ L0:
         FileClose(FileNR)
         Exit Function
 L1:
+        FileClose(FileNR)
         procentz = procentz + 1
         If procentz > 5 Then Exit Function
         Resume L0

@@ -124,9 +124,13 @@ Public Class datacopy5
         End If
         '   ENDE Write_Protect
         If loesch = 1 Then
-            ' Errors raised while formatting end in the empty handler of löschen_1, so the copy
-            ' still runs.
+            ' A failed format leaves fehler_ set and ends the job here.
             löschen_1()
+            If fehler_ <> "" Then
+                LOGprint(" - Stick " & i_int & " Kopie fehlerhaft : " & fehler_)
+                RaiseEvent done_5(Me, sprachdatei(25), i_int, CInt(rate))
+                Exit Sub
+            End If
         End If
         ' rate starts as the timer() reading in milliseconds since midnight; the copy paths
         ' turn it into elapsed milliseconds.
@@ -162,7 +166,7 @@ Public Class datacopy5
                 ' timer() restarts at midnight, so a copy running past midnight gives a negative
                 ' difference, which is reported as 0.
                 If rate < 0 Then rate = 0
-                If verivy = True Then
+                If verivy = True And fehler_ = "" Then
                     ' zähler is reset so the verify pass counts files from 1 again.
                     zähler = 0 '   verivy Durchlauf
                     prüfen(dir1, i_int, ziellw, quellpfad)
@@ -295,6 +299,7 @@ loop1:
 
         Exit Sub
 L0:
+        fehler_ = "format error"
 
 
     End Sub

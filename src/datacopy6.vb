@@ -95,8 +95,13 @@ Public Class datacopy6
         End If
         ' lösch = Format
         If lösch00 = 1 Then
-            ' Errors while formatting are swallowed in löschen_1, and the copy continues.
+            ' A failed format ends the job here, before any copy starts.
             Call löschen_1()
+            If fehler_ <> "" Then
+                LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_)
+                RaiseEvent done_6(Me, sprachdatei(25), ii, rate) '"Fehler..."
+                Exit Sub
+            End If
         End If
         rate = timer()
 
@@ -126,7 +131,7 @@ Public Class datacopy6
             ' rate now holds the elapsed milliseconds of the file copy, with verify excluded; a
             ' negative value from midnight is clamped.
             If rate < 0 Then rate = 0
-            If verivy Then
+            If verivy And fehler_ = "" Then
                 zähler = 0
                 Call prüfen(dir, ii, laufwerk, quellpfad)
             End If
@@ -223,7 +228,7 @@ try_:
         Formatieren(laufwerk)
         Exit Sub
 Fehler_:
-
+        fehler_ = "format error"
     End Sub
 
 
@@ -791,8 +796,9 @@ Fehler_:
                 If vergleichen(ergebnis_byte, ergebnis_byte_write) = False Then LOGprint("Port " & port & " - IMG verify Error:  bad data on numblock: " & geometry_zlinder - i & "/" & geometry_sekttorencylinder) : fehler_ = "033" : Modul_anabmeldung.CloseHandle(File2) : Modul_anabmeldung.CloseHandle(File1) : Exit Sub
 
                 byte1 = byte1 + readsize
-                ' Here the last argument is the elapsed milliseconds since cztimer, not a rate.
-                If zeit - cztimer <> 0 Then RaiseEvent img_verify_response1(Form1, port, byte1, length, sprachdatei(53), zeit - cztimer)
+                ' The last argument is the start time cztimer; the window's handler takes timer()
+                ' minus it as the time for the speed.
+                If zeit - cztimer <> 0 Then RaiseEvent img_verify_response1(Form1, port, byte1, length, sprachdatei(53), CInt(cztimer))
             Else
                 LOGprint("Port " & port & " - IMG verify Error :  can not be read all Data : numblck: " & geometry_zlinder - i & "/" & geometry_sekttorencylinder)
                 fehler_ = "04"

@@ -646,9 +646,10 @@ nochmal:
         FileClose(FileNR)
         Exit Function
 fehler1:
+        FileClose(FileNR)
         security += 1
         If security > 5 Then Exit Function
-        GoTo nochmal
+        Resume nochmal
 
     End Function
 

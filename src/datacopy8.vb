@@ -38,7 +38,7 @@ Public Class datacopy8
     Public Event refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer)
     Public Event verivy_11(ByVal obj As Object, ByVal port As String, ByVal meldung As String)
     ''' <summary>
-    ''' Of the done_n events, only done_7 and done_8 are raised in this class.
+    ''' Of the done_n events, only done_8 is raised in this class.
     ''' </summary>
     Public Event done_2(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer)
     Public Event done_3(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer)
@@ -74,7 +74,7 @@ Public Class datacopy8
     <DllImport("oem_usb_support.dll", EntryPoint:="CheckFilesEqual", CharSet:=CharSet.Ansi)>
     Private Shared Function CheckFilesEqual(ByVal port As Integer, ByVal pfad1 As String, ByVal pfad2 As String, ByVal ext As Boolean) As Integer
     End Function
-    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
     Public Declare Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, ByVal lpVolumeName As String) As Long
     Private Delegate Function Fortschritt(ByVal TotalFileSize As Long, ByVal TotalBytesTransferred As Long, ByVal StreamSize As Long, ByVal StreamBytesTransferred As Long, ByVal dwStreamNumber As Integer, ByVal dwCallbackReason As Integer, ByVal hSourceFile As Integer, ByVal hDestinationFile As Integer, ByVal lpData As Integer) As Integer
     Private pbcancel As Long
@@ -94,13 +94,17 @@ Public Class datacopy8
         ' formatted nor copied.
         If schreibtest(laufwerk) = False Then
             LOGprint(" - Stick " & ii & " Kopie fehlerhaft : Der Zugriff auf den Datenträger ist nicht möglich - write protect")
-            ' A write-protected target is reported through done_7. Every other outcome here uses
-            ' done_8.
-            RaiseEvent done_7(Me, sprachdatei(25), ii, rate)
+            ' A write-protected target is reported through done_8, like every other outcome here.
+            RaiseEvent done_8(Me, sprachdatei(25), ii, rate)
             Exit Sub
         End If
         If löschen = 1 Then
             löschen_1()
+            If fehler_ <> "" Then
+                LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_)
+                RaiseEvent done_8(Me, sprachdatei(25), ii, rate)
+                Exit Sub
+            End If
         End If
         Dim s2 As String
         rate = timer()
@@ -110,6 +114,8 @@ Public Class datacopy8
         If (File.Exists(quellpfad & "ucb.img") = True) And (File.Exists(quellpfad & "ucb.info") = True) Then
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             img_schreiben(laufwerk, quellpfad & "ucb.img", ii)
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
 
             If verivy = True Then
                 zähler = 0
@@ -135,7 +141,7 @@ Public Class datacopy8
                 ' means the copy crossed midnight.
                 rate = timer() - rate
                 If rate < 0 Then rate = 0
-                If verivy = True Then
+                If verivy = True And fehler_ = "" Then
                     zähler = 0
                     prüfen(dir, ii, laufwerk, quellpfad)
                 End If
@@ -245,8 +251,8 @@ Public Class datacopy8
     End Sub
 
     ''' <summary>
-    ''' Formatting errors are swallowed here. The outcome shows only through fehler_ as set by
-    ''' Formatieren.
+    ''' Formatting errors are not raised here. The outcome shows only through fehler_, set by
+    ''' Formatieren or to "format error" by the handler.
     ''' </summary>
     Sub löschen_1()
         On Error GoTo 1
@@ -255,6 +261,7 @@ Public Class datacopy8
         Formatieren(laufwerk)
         Exit Sub
 1:
+        fehler_ = "format error"
     End Sub
     Public Sub prüfen(ByVal dir As DirectoryInfo, ByVal ii As Integer, ByVal laufwerk As String, ByVal quellpfad As String)
         fehler_ = ""
@@ -492,6 +499,7 @@ nochmal:
         FileClose(FileNR)
         Exit Function
 1:
+        FileClose(FileNR)
         sicherung = sicherung + 1
         If sicherung > 5 Then Exit Function
         Resume nochmal
@@ -766,6 +774,11 @@ nochmal:
 
 1:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
+        If fsm <> 0 Then
+            UnlockVolume(fsm)
+            CloseHandle(fsm)
+        End If
+        If fs <> 0 Then CloseHandle(fs)
         fehler_ = "08"
         RaiseEvent refresh_8(Me, 0, filesizeanalyse, 0, "err=" & Err.Description)
 
@@ -961,6 +974,11 @@ nochmal:
 
 1:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
+        If fsm <> 0 Then
+            UnlockVolume(fsm)
+            CloseHandle(fsm)
+        End If
+        If fs <> 0 Then CloseHandle(fs)
         fehler_ = "08"
         RaiseEvent refresh_8(Me, 0, filesizeanalyse, 0, "err=" & Err.Description)
 

@@ -194,7 +194,7 @@ Public Class datacopy9
             ' A copy running across midnight gives a negative duration from timer, so it is
             ' clamped to 0.
             If rate < 0 Then rate = 0
-            If verivy = True Then
+            If verivy = True And fehler_ = "" Then
                 'Daten Verivy
                 zähler = 0
                 ' zähler restarts so the verify pass reports its own count from 1.
@@ -379,7 +379,7 @@ L0:     fehler_ = "format error" : Exit Sub
         Next i
         Return hash
 L0:     If inputStream IsNot Nothing Then inputStream.Close()
-        Exit Function
+        Return "Lesefehler " & Guid.NewGuid().ToString()
     End Function
 
     ''' <summary>
@@ -555,7 +555,8 @@ L0:     FileNR = FreeFile()
 
 ' Retries the open after an error because the log file is shared, making at most 6 attempts in
 ' all.
-L1:     errorc = errorc + 1
+L1:     FileClose(FileNR)
+        errorc = errorc + 1
         If errorc > 5 Then Exit Function
         Resume L0
     End Function
