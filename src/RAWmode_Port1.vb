@@ -684,9 +684,10 @@ iniecarprint:
         FileClose(x)
         Exit Function
 err_handler:
+        FileClose(x)
         loopover = loopover + 1
         If loopover > 5 Then Exit Function
-        GoTo iniecarprint
+        Resume iniecarprint
     End Function
 
 

@@ -312,6 +312,7 @@ Tryout:
         Exit Function
 
 Tryout2:
+        FileClose(FileNR)
         counter = counter + 1
         If counter > 5 Then Exit Function
         Resume Tryout

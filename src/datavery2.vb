@@ -310,6 +310,7 @@ fehler:
         FileClose(FileNR)
         Exit Function
 11:     i = i + 1
+        FileClose(FileNR)
         If i > 5 Then Exit Function
         Resume 10
     End Function

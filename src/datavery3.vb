@@ -278,6 +278,7 @@ schreiben:
         FileClose(FileNR)
         Exit Function
 err1:
+        FileClose(FileNR)
         anzahl_log = anzahl_log + 1
         If anzahl_log > 5 Then
             Exit Function

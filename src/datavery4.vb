@@ -347,6 +347,7 @@ neu_:
 
         Exit Function
 err1_:
+        FileClose(FileNR)
         startekopier = startekopier + 1
         If startekopier > 5 Then
 
@@ -646,6 +647,11 @@ err_:
 
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        If write_handle > 0 Then
+            UnlockVolume(write_handle)
+            CloseHandle(write_handle)
+        End If
+        If read_handle > 0 Then CloseHandle(read_handle)
 
         ' recordcount lets the form show how many bytes were verified before the error.
         RaiseEvent refresh_4(Me, "0", recordcount, "0", "err=" & Err.Description)

@@ -332,6 +332,7 @@ RetryWrite:
         FileClose(FileNR)
         Exit Function
 handleLock:
+        FileClose(FileNR)
         count = count + 1
         If count > 5 Then Exit Function
         Resume RetryWrite

@@ -261,6 +261,7 @@ err2:
 
         Exit Function
 err1:
+        FileClose(FileNR)
         zähler += 1
         If zähler > 5 Then Exit Function
         Resume 10

@@ -260,9 +260,10 @@ err2:
 
         Exit Function
 err1:
+        FileClose(FileNR)
         zähler += 1
         If zähler > 5 Then Exit Function
-        GoTo 10
+        Resume 10
     End Function
     Public Sub img_verify(ByVal ziel As String, ByVal quelle As String, ByVal port As String) 'Checks whether the image is really exactly the same
         On Error GoTo err1
@@ -442,6 +443,8 @@ err1:
 err1:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        If adre2 > 0 Then CloseHandle(adre2)
+        If adre1 > 0 Then CloseHandle(adre1)
         RaiseEvent refresh_7(Me, 0, progress, 0, "err=" & Err.Description)
         Exit Sub
     End Sub

@@ -298,9 +298,10 @@ def:
 
         Exit Function
 fe:
+        FileClose(FileNR)
         versuche = versuche + 1
         If versuche > 5 Then Exit Function
-        GoTo def
+        Resume def
 
     End Function
 
