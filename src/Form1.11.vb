@@ -116,8 +116,11 @@ Partial Public Class Form1
         Next
 
         Return fileHash
-' After an error the function ends here without a value and returns Nothing.
+' After an error the stream is closed and a text unique to this call is returned, so two failed
+' reads never compare as equal.
 fehler:
+        If fileData IsNot Nothing Then fileData.Close()
+        Return "Lesefehler " & Guid.NewGuid().ToString()
     End Function
 
     '################################################################ Menü Produktion ************************************************************************************
@@ -461,7 +464,7 @@ fehler:
 
             If Not System.IO.File.Exists(laufwerk & fileNameTeil) Then ' Prüfen ob Datei existiert
                 fehler = Replace(sprachdatei(31), "&ii&", " " & CType(ii, String))
-                fehler_very = sprachdatei(31)
+                fehler_very = fehler
                 Exit Sub
             End If
 

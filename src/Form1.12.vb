@@ -146,8 +146,9 @@ Partial Public Class Form1
         ' set. A key that was only held gives another value and returns False.
         If resultat = -32767 Then
             ' A trigger is ignored unless timer() has moved on by more than 5000 since the last
-            ' accepted one. True is still returned when the trigger is ignored.
-            If tasten_zeit + 5000 < timer() Then
+            ' accepted one or has gone back past midnight. True is still returned when the trigger
+            ' is ignored.
+            If tasten_zeit + 5000 < timer() Or timer() < tasten_zeit Then
                 tasten_zeit = timer()
 
                 ' 119 is the virtual key code of F8 and 116 of F5. F8 only acts when oemversion is

@@ -248,6 +248,7 @@ again231:
         FileClose(FileNR)
         Exit Function
 errhandling400:
+        FileClose(FileNR)
         errcount = errcount + 1
         ' Once errcount passes 5, the message is dropped without notice.
         If errcount > 5 Then Exit Function

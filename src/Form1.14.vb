@@ -85,7 +85,7 @@ Partial Public Class Form1
         End If
         status(port) = status_
         If MenuItem24.Checked = True Then
-            Label29.Text = Format((copydata(CInt(2)) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label29.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(port) = (timer - Val(rate)) / 1000
             Dim hh As Long = Fix(copytime_(port) / 3600)
@@ -123,7 +123,7 @@ Partial Public Class Form1
         End If
         status(port) = status_
         If MenuItem24.Checked = True Then
-            Label42.Text = Format((copydata(CInt(2)) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label42.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(port) = (timer - Val(rate)) / 1000
             Dim hh As Long = Fix(copytime_(port) / 3600)
@@ -161,7 +161,7 @@ Partial Public Class Form1
         End If
         status(port) = status_
         If MenuItem24.Checked = True Then
-            Label43.Text = Format((copydata(CInt(2)) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label43.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(port) = (timer - Val(rate)) / 1000
             Dim hh As Long = Fix(copytime_(port) / 3600)
@@ -198,7 +198,7 @@ Partial Public Class Form1
         End If
         status(port) = status_
         If MenuItem24.Checked = True Then
-            Label44.Text = Format((copydata(CInt(2)) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label44.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(port) = (timer - Val(rate)) / 1000
             Dim hh As Long = Fix(copytime_(port) / 3600)
@@ -235,7 +235,7 @@ Partial Public Class Form1
         End If
         status(port) = status_
         If MenuItem24.Checked = True Then
-            Label45.Text = Format((copydata(CInt(2)) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
+            Label45.Text = Format((copydata(port) + Val(ist)) / 1024 / 1024 / ((timer - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
             copytime_(port) = (timer - Val(rate)) / 1000
             Dim hh As Long = Fix(copytime_(port) / 3600)

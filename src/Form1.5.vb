@@ -660,6 +660,7 @@ fehler:
         prot_2(" ")
         prot_2("###################### PORT FEHLER ##########################")
         prot_2("Code: " & index & " -> " & Err.Description)
+        If index = "1" Then FileClose(1)
     End Sub
 
 End Class

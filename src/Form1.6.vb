@@ -370,8 +370,8 @@ fehler:
                 text1 = Replace(text1, "&ii&", ii)
                 MsgBox(text1)
                 Vstatus(ii) = "1"
-                ' Exit Sub ends only this directory level, and a calling level carries on with its
-                ' next subdirectory. Vstatus(ii) is already "1" by then.
+                ' Exit Sub ends only this directory level. Each calling level checks Vstatus(ii)
+                ' after its call and stops as well.
                 Exit Sub
             End If
             hash1 = getHash(file_1.FullName)
@@ -430,6 +430,7 @@ fehler:
                 IO.Directory.CreateDirectory(laufwerk(ii) & text1)
             End If
             verifying(sub_dir, ii)
+            If Vstatus(ii) = "1" Then Exit Sub
         Next
         Exit Sub
 

@@ -39,12 +39,15 @@ Partial Public Class Form1
                 FileOpen(filenumber, contentpfad & "\Masterdaten\" & masterpfad & "\ucb.info", OpenMode.Input)
                 ' The first three lines of ucb.info are skipped and the fourth is the volume name.
                 ' A shorter file throws at EOF, and this handler has no error trap.
-                file_in = LineInput(filenumber)
-                file_in = LineInput(filenumber)
-                file_in = LineInput(filenumber)
-                VolumeName = LineInput(filenumber)
-                Label1.Text = VolumeName
-                FileClose(filenumber)
+                Try
+                    file_in = LineInput(filenumber)
+                    file_in = LineInput(filenumber)
+                    file_in = LineInput(filenumber)
+                    VolumeName = LineInput(filenumber)
+                    Label1.Text = VolumeName
+                Finally
+                    FileClose(filenumber)
+                End Try
             End If
             ' In image mode the counts are fixed at 0 folders and 1 file, so the progress bars run
             ' from 0 to 1.

@@ -35,6 +35,7 @@ Partial Public Class Form1_10_Port
         f = File.Exists(System.Windows.Forms.Application.StartupPath & "\copybox.ini")
         If f = True Then
             FileOpen(1, System.Windows.Forms.Application.StartupPath & "\copybox.ini", OpenMode.Input)
+            Try
             Do While Not EOF(1)
                 ' Input splits at commas, so a drive value containing a comma is cut at it.
                 Input(1, zeile)
@@ -101,9 +102,11 @@ Partial Public Class Form1_10_Port
                 End If
 
             Loop
+            Finally
             ReDim nr(0)
             nr(0) = 1
             FileClose(nr)
+            End Try
         End If
     End Sub
 
@@ -364,10 +367,13 @@ ein:
         ListBox1.Items.Add(" ")
         ListBox1.Items.Add("#### Ausgeschlossene Hardware zur Registrysäuberung ####")
         ListBox1.Items.Add(" ")
-        If UBound(USB_SN) < 0 Then ListBox1.Items.Add("Es wurde keine USB-Store Hardware zum Ausschluss registriert")
-        For zahl = 0 To UBound(USB_SN)
-            ListBox1.Items.Add(Format(zahl + 1, "00") & ".  S/N= " & USB_SN(zahl))
-        Next
+        If UBound(USB_SN) < 0 OrElse (UBound(USB_SN) = 0 AndAlso USB_SN(0) = "") Then
+            ListBox1.Items.Add("Es wurde keine USB-Store Hardware zum Ausschluss registriert")
+        Else
+            For zahl = 0 To UBound(USB_SN)
+                ListBox1.Items.Add(Format(zahl + 1, "00") & ".  S/N= " & USB_SN(zahl))
+            Next
+        End If
 
         ' 2 Registry
         ListBox1.Items.Add(" ")

@@ -157,8 +157,11 @@ Partial Public Class Form1_10_Port
             sha_byte = sha_byte & strz
         Next
         Return sha_byte
-' On any error, control jumps here and the function returns Nothing.
+' On any error, control jumps here; the stream is closed and a text unique to this call is
+' returned, so two failed reads never compare as equal.
 es_gab_einen_fehler:
+        If filestream IsNot Nothing Then filestream.Close()
+        Return "Lesefehler " & Guid.NewGuid().ToString()
     End Function
 
 

@@ -72,7 +72,7 @@ Partial Public Class Form1_10_Port
             Progress_4.Value = wert
         End If
         'SPEED
-        Ürate(4) = CDbl(Format((copydata(1) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
+        Ürate(4) = CDbl(Format((copydata(4) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
         If MenuItem24.Checked Then
             Label42.Text = Format((copydata(4) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
@@ -101,7 +101,7 @@ Partial Public Class Form1_10_Port
             Progress_5.Value = wert
         End If
         'SPEED
-        Ürate(5) = CDbl(Format((copydata(1) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
+        Ürate(5) = CDbl(Format((copydata(5) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
         If MenuItem24.Checked Then
             Label43.Text = Format((copydata(5) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
@@ -131,7 +131,7 @@ Partial Public Class Form1_10_Port
             Progress_6.Value = wert
         End If
         'SPEED
-        Ürate(6) = CDbl(Format((copydata(1) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
+        Ürate(6) = CDbl(Format((copydata(6) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
         If MenuItem24.Checked Then
             Label44.Text = Format((copydata(6) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
@@ -161,7 +161,7 @@ Partial Public Class Form1_10_Port
             Progress_7.Value = wert
         End If
 
-        Ürate(7) = CDbl(Format((copydata(1) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
+        Ürate(7) = CDbl(Format((copydata(7) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
 
         If MenuItem24.Checked Then
             Label45.Text = Format((copydata(7) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
@@ -194,7 +194,7 @@ Partial Public Class Form1_10_Port
             ProgressBar10.Value = wert
         End If
         'SPEED
-        Ürate(8) = CDbl(Format((copydata(1) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
+        Ürate(8) = CDbl(Format((copydata(8) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
         If MenuItem24.Checked Then
             Label33.Text = Format((copydata(8) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
@@ -224,7 +224,7 @@ Partial Public Class Form1_10_Port
             ProgressBar9.Value = wert
         End If
         'SPEED
-        Ürate(9) = CDbl(Format((copydata(1) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
+        Ürate(9) = CDbl(Format((copydata(9) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
         If MenuItem24.Checked Then
             Label16.Text = Format((copydata(9) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
@@ -254,7 +254,7 @@ Partial Public Class Form1_10_Port
             ProgressBar5.Value = wert
         End If
         'SPEED
-        Ürate(10) = CDbl(Format((copydata(1) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
+        Ürate(10) = CDbl(Format((copydata(10) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00"))
         If MenuItem24.Checked Then
             Label12.Text = Format((copydata(10) + Val(wert)) / 1024 / 1024 / ((timer() - Val(rate)) / 1000), "0.00") & " MB\s"
         Else
