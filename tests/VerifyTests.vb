@@ -63,10 +63,13 @@ Public Class VerifyTests
         Next
     End Sub
 
-    ''' <summary>All ports with the master's image; port 4 differs by one byte in one block.</summary>
+    ''' <summary>
+    ''' All ports with the master's image; port 4 differs by one byte in one block. Then every stick is
+    ''' cut to the first two cylinders: the image's empty end must not pass as read.
+    ''' </summary>
     Private Shared Sub Imagemaster(ByVal f As Form, ByVal anzahl As Integer)
         ' Header: cylinders, tracks per cylinder, sectors per track, bytes per sector (10 digit bytes each),
-        ' then 3 cylinders of 4096 bytes and a remainder of 1000 bytes.
+        ' then 3 cylinders of 4096 bytes and a remainder of 1000 bytes; all but the first cylinder empty.
         Dim kopf(99) As Byte, daten(3 * 4096 + 999) As Byte
         Dim werte() As Integer = {3, 1, 8, 512}
         For i As Integer = 0 To 3
@@ -74,7 +77,7 @@ Public Class VerifyTests
                 kopf(i * 10 + j) = CByte(Val(werte(i).ToString("0000000000").Chars(j)))
             Next
         Next
-        For i As Integer = 0 To daten.Length - 1
+        For i As Integer = 0 To 4095
             daten(i) = CByte((i * 7) Mod 251)
         Next
         File.WriteAllBytes(Path.Combine(Master(f), "ucb.img"), kopf.Concat(daten).ToArray())
@@ -87,8 +90,14 @@ Public Class VerifyTests
         File.WriteAllBytes(Path.Combine(sticks, "H.img"), daten)
 
         Dim status() As String = Pruefen(f, ports)
+        daten(4096 + 300) = CByte(daten(4096 + 300) Xor 1)
         For Each p As Integer In ports
             Assert.Equal(If(p = 4, sprachdatei(33), sprachdatei(26)), status(p))
+            File.WriteAllBytes(Path.Combine(sticks, Chr(68 + p) & ".img"), daten.Take(2 * 4096).ToArray())
+        Next
+        status = Pruefen(f, ports)
+        For Each p As Integer In ports
+            Assert.NotEqual(sprachdatei(26), status(p))
         Next
     End Sub
 

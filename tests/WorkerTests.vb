@@ -62,6 +62,8 @@ Public Class WorkerTests
             status(n) = sprachdatei(18)
             vstatus(n) = "0"
         Next
+        ' Timer3 (the display) rests: once every port is done it clears the time labels.
+        Feld(Of Timer)(f, "_Timer3").Enabled = False
         CType(Ctl(f, "CheckBox1"), CheckBox).Checked = prüfen
         CType(Ctl(f, "CheckBox2"), CheckBox).Checked = True
         kopie_start = "start"
@@ -79,12 +81,15 @@ Public Class WorkerTests
         Return status
     End Function
 
-    ''' <summary>Port n is done: state, colour, counter and (when error-free) the run time since the start.</summary>
+    ''' <summary>
+    ''' Port n is done: state, colour, counter and (when error-free) the run time since the start, or with
+    ''' MenuItem24 the speed: the master's size (textbox14) over the run time, a number above 0.
+    ''' </summary>
     Private Shared Sub Ergebnis(ByVal f As Form, ByVal status() As String, ByVal n As Integer, ByVal ok As Boolean)
         Assert.Equal(sprachdatei(If(ok, 26, 25)), status(n))
         Assert.Equal(If(ok, Grün, Rot), Ctl(f, Knopf(n)).BackColor)
         Assert.Equal(If(ok, "1", "0"), Ctl(f, Zahl(n)).Text)
-        If ok Then Assert.Matches("^0:0[0-9]$", Ctl(f, Zeit(n)).Text)
+        If ok Then Assert.Matches(If(Feld(Of MenuItem)(f, "_MenuItem24").Checked, "^(?!0\.000 )[0-9]+\.[0-9]{3} ", "^0:0[0-9]$"), Ctl(f, Zeit(n)).Text)
     End Sub
 
     Private Shared Sub Ordner(ByVal quelle As String)
@@ -161,6 +166,8 @@ Public Class WorkerTests
             Dim lesen As New RAWmode_Port1 With {.quelle = "S:\", .ziel = quelle & "ucb.img"}
             lesen.IMG_lesen()
             Assert.True(File.Exists(quelle & "ucb.info"))
+            Feld(Of MenuItem)(f, "_MenuItem24").Checked = True
+            Ctl(f, "textbox14").Text = "1"
 
             Dim status() As String = Lauf(f, zwei, quelle, True)
 
