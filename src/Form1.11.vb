@@ -63,11 +63,7 @@ Partial Public Class Form1
             Dim zeit7 As Long
 
             If MenuItem24.Checked = True Then 'MB/Min(10:6 Overhead+16kB) ************
-                ' rate/1000 is rounded to a whole number, the same way as the seconds below. The
-                ' master size divided by it gives the speed in the unit of Label18. For example,
-                ' 900.00 MB with rate 45,000 shows 20.000 MB\s.
-                zeit7 = CType(rate / 1000, Long)
-                Label45.Text = Format(Val(textbox14.Text) / zeit7, "0.000") & " " & Label18.Text & "\s" 'MB/s(10:6 Overhead) ***********************************************************
+                Label45.Text = Format(Val(textbox14.Text) * 1000 / Math.Max(rate, 1), "0.000") & " " & Label18.Text & "\s" 'MB/s(10:6 Overhead) ***********************************************************
             Else
 
                 ' Elapsed time since copytime(7) in milliseconds, rounded to seconds and shown as
@@ -120,8 +116,11 @@ Partial Public Class Form1
         Next
 
         Return fileHash
-' After an error the function ends here without a value and returns Nothing.
+' After an error the stream is closed and a text unique to this call is returned, so two failed
+' reads never compare as equal.
 fehler:
+        If fileData IsNot Nothing Then fileData.Close()
+        Return "Lesefehler " & Guid.NewGuid().ToString()
     End Function
 
     '################################################################ Menü Produktion ************************************************************************************
@@ -465,7 +464,7 @@ fehler:
 
             If Not System.IO.File.Exists(laufwerk & fileNameTeil) Then ' Prüfen ob Datei existiert
                 fehler = Replace(sprachdatei(31), "&ii&", " " & CType(ii, String))
-                fehler_very = sprachdatei(31)
+                fehler_very = fehler
                 Exit Sub
             End If
 

@@ -24,8 +24,7 @@ Partial Public Class Form1
         ' the end.
         portstatus(ii) = "0"
         Dim farbe As Color
-        ' Only drives not yet flagged take the result here. For ii from 1 to 7, status(ii) is also
-        ' set below whatever Vstatus holds.
+        ' Only drives not yet flagged take the result, here and below.
         If Vstatus(ii) = "0" Then
             status(ii) = result
         End If
@@ -73,27 +72,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
         If CheckBox2.Checked Then
@@ -161,27 +162,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
         If CheckBox2.Checked Then
@@ -244,27 +247,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
         If CheckBox2.Checked Then
@@ -327,27 +332,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
 
@@ -411,27 +418,29 @@ Partial Public Class Form1
 
         End If
 
-        If ii = 1 Then
-            status(1) = result
-        End If
+        If Vstatus(ii) = "0" Then
+            If ii = 1 Then
+                status(1) = result
+            End If
 
-        If ii = 2 Then
-            status(2) = result
-        End If
-        If ii = 3 Then
-            status(3) = result
-        End If
-        If ii = 4 Then
-            status(4) = result
-        End If
-        If ii = 5 Then
-            status(5) = result
-        End If
-        If ii = 6 Then
-            status(6) = result
-        End If
-        If ii = 7 Then
-            status(7) = result
+            If ii = 2 Then
+                status(2) = result
+            End If
+            If ii = 3 Then
+                status(3) = result
+            End If
+            If ii = 4 Then
+                status(4) = result
+            End If
+            If ii = 5 Then
+                status(5) = result
+            End If
+            If ii = 6 Then
+                status(6) = result
+            End If
+            If ii = 7 Then
+                status(7) = result
+            End If
         End If
 
 
@@ -497,6 +506,7 @@ Partial Public Class Form1
 
             ' Uses the fixed file number 1, which must not already be open when this runs.
             FileOpen(1, System.Windows.Forms.Application.StartupPath + "\copybox.ini", OpenMode.Input)
+            Try
             Do While Not EOF(1)
                 ' Input reads comma-separated fields, so a value that contains a comma arrives as
                 ' more than one read.
@@ -516,7 +526,9 @@ Partial Public Class Form1
                 If UCase(Trim(wert(0))) = "LAUFWERK 6" Then TextBox32.Text = Trim(wert(1))
                 If UCase(Trim(wert(0))) = "LAUFWERK 7" Then TextBox29.Text = Trim(wert(1))
             Loop
+            Finally
             FileClose(1)
+            End Try
         End If
     End Sub
 

@@ -66,7 +66,7 @@ Public Class datacopy1
     Private Shared Function CheckFilesEqual(ByVal port As Integer, ByVal pfad1 As String, ByVal pfad2 As String, ByVal ext As Boolean) As Integer
     End Function
 
-    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
     Public Declare Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, ByVal lpVolumeName As String) As Long
 
     Private Delegate Function Fortschritt(ByVal TotalFileSize As Long, ByVal TotalBytesTransferred As Long, ByVal StreamSize As Long, ByVal StreamBytesTransferred As Long, ByVal dwStreamNumber As Integer, ByVal dwCallbackReason As Integer, ByVal hSourceFile As Integer, ByVal hDestinationFile As Integer, ByVal lpData As Integer) As Integer
@@ -113,6 +113,11 @@ Public Class datacopy1
 
         If lösch = 1 Then
             löschen_1()
+            If fehler_ <> "" Then
+                LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_)
+                RaiseEvent done_1(Me, sprachdatei(25), CStr(ii), Rate, fehler_, "")
+                Exit Sub
+            End If
         End If
 
         ' Started after the optional formatting, so Rate covers copying and verifying only.
@@ -122,6 +127,8 @@ Public Class datacopy1
         If File.Exists(quellpfad & "ucb.img") And File.Exists(quellpfad & "ucb.info") Then
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             img_schreiben(laufwerk, quellpfad & "ucb.img", ii)
+            Rate = timer() - Rate
+            If Rate < 0 Then Rate = 0
             If verivy = True Then
                 zähler = 0
                 img_verify(laufwerk, quellpfad & "ucb.img", CStr(ii))
@@ -140,7 +147,7 @@ Public Class datacopy1
             If copystop = 1 Then
                 fehler_ = "cancel"
             Else
-                If Not SetVolumeLabel(laufwerk, VolumeName) Then
+                If SetVolumeLabel(laufwerk, VolumeName) = 0 Then
                     LOGprint(" - Fehler beim Schreiben des Volumename :" & VolumeName)
                 End If
                 Rate = timer() - Rate
@@ -149,7 +156,7 @@ Public Class datacopy1
                 If Rate < 0 Then Rate = 0
 
                 lic_meldung = ""
-                If verivy = True Then
+                If verivy = True And fehler_ = "" Then
                     zähler = 0
                     prüfen(dir1, ii, laufwerk, quellpfad)
                 End If
@@ -193,6 +200,7 @@ L1:
             ' "docs\a.txt" and the target is "E:\docs\a.txt".
             pfad = Right(f.FullName, Len(f.FullName) - Len(quellpfad_))
             a = 0
+            If File.Exists(laufwerk & pfad) Then File.SetAttributes(laufwerk & pfad, FileAttributes.Normal)
 DO_AGAIN:
             a = a + 1
 
@@ -259,9 +267,10 @@ DO_AGAIN:
         Dim ii As Integer = stick_
         Dim laufwerk As String = laufwerk_
         Formatieren(laufwerk)
-        ' Errors during formatting are swallowed here, so p1 goes on to the copy.
+        ' An error during formatting sets fehler_, so p1 ends the job.
         Exit Sub
 L0:
+        fehler_ = "format error"
     End Sub
     Public Sub prüfen(ByVal dir As DirectoryInfo, ByVal ii As Integer, ByVal laufwerk As String, ByVal quellpfad As String)
         fehler_ = ""
@@ -327,6 +336,7 @@ L0:
         Return Hash
 ' On error the function ends without a return value, so the caller receives Nothing.
 L0:
+        If FileStream IsNot Nothing Then FileStream.Close()
     End Function
 
     ''' <summary>
@@ -406,6 +416,7 @@ DO_AGAIN:
 L0:
         fehler_ = Err.Description
         LOGprint(" - Stick 1 IMG Schreibfehler : " & fehler_)
+        FileClose(10)
     End Function
     Public Function LOGprint(ByVal message As String)
         Dim error_count As Long = 0
@@ -423,6 +434,7 @@ L0:
         FileClose(FileNR)
         Exit Function
 L1:
+        FileClose(FileNR)
         error_count += 1
         ' Six open attempts are made in all. After that the message is silently dropped.
         If error_count > 5 Then Exit Function
@@ -760,6 +772,11 @@ L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_1(Me, CStr(0), CStr(hsize2), CStr(0), "err=" & Err.Description)
+        If source_handle <> 0 And source_handle <> INVALID_HANDLE_VALUE Then CloseHandle(source_handle)
+        If destination_handle <> 0 And destination_handle <> INVALID_HANDLE_VALUE Then
+            UnlockVolume(destination_handle)
+            CloseHandle(destination_handle)
+        End If
     End Sub
     ' ***********************IMG verify*****************
 
@@ -850,7 +867,7 @@ L0:
                 ' in step.
                 ret = ReadFile(destination_handle, buffer2, bytesread, byteswritten, IntPtr.Zero)
                 a2 = timer()
-                If Not ret And Not bytesread = byteswritten Then
+                If Not ret Or Not bytesread = byteswritten Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & CStr(geometry_zlinder - zylinder) & "/" & CStr(geometry_sekttorencylinder))
                     fehler_ = "032"
                     CloseHandle(destination_handle)
@@ -894,7 +911,7 @@ L0:
                 a1 = timer()
                 ret = ReadFile(destination_handle, buffer2, bytesread, byteswritten, IntPtr.Zero)
                 a2 = timer()
-                If Not ret And Not bytesread = byteswritten Then
+                If Not ret Or Not bytesread = byteswritten Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(destination_handle)
@@ -936,6 +953,11 @@ L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_1(Me, CStr(0), CStr(hsize2), CStr(0), "err=" & Err.Description)
+        If source_handle <> 0 And source_handle <> INVALID_HANDLE_VALUE Then CloseHandle(source_handle)
+        If destination_handle <> 0 And destination_handle <> INVALID_HANDLE_VALUE Then
+            UnlockVolume(destination_handle)
+            CloseHandle(destination_handle)
+        End If
     End Sub
 
     Public Function vergleichen(ByVal array01 As Byte(), ByVal array02 As Byte()) As Boolean

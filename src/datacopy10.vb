@@ -59,7 +59,7 @@ Public Class datacopy10
     Public Event refresh_22(ByVal obj As Object, ByVal wert As String, ByVal wertmax As String, ByVal rate As Integer)
     Public Event verivy_11(ByVal obj As Object, ByVal port As String, ByVal meldung As String)
     ''' <summary>
-    ''' Of these done events, the shown code raises only done_7 and done_10.
+    ''' Of these done events, the shown code raises only done_10.
     ''' </summary>
     Public Event done_1(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer)
     Public Event done_2(ByVal obj As Object, ByVal result As String, ByVal ii As String, ByVal rate As Integer)
@@ -110,7 +110,7 @@ Public Class datacopy10
 
 
     Private Delegate Function Fortschritt(ByVal TotalFileSize As Long, ByVal TotalBytesTransferred As Long, ByVal StreamSize As Long, ByVal StreamBytesTransferred As Long, ByVal dwStreamNumber As Integer, ByVal dwCallbackReason As Integer, ByVal hSourceFile As Integer, ByVal hDestinationFile As Integer, ByVal lpData As Integer) As Integer
-    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+    Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
 
     Public Declare Function SetVolumeLabel Lib "kernel32.dll" Alias "SetVolumeLabelA" (ByVal lpRootPathName As String, ByVal lpVolumeName As String) As Long
 
@@ -138,13 +138,18 @@ Public Class datacopy10
 
             'schreiben protected
             LOGprint(" - Stick " & ii & " Kopie fehlerhaft : Der Zugriff auf den Datenträger ist nicht möglich - write protect")
-            RaiseEvent done_7(Me, sprachdatei(25), ii, rate)
+            RaiseEvent done_10(Me, sprachdatei(25), ii, rate)
             Exit Sub
         End If
 
 
         ' Formatting runs only after the write test has passed.
         If lösch_ = 1 Then löschen_1()
+        If fehler_ <> "" Then
+            LOGprint(" - Stick " & ii & " Kopie fehlerhaft : " & fehler_)
+            RaiseEvent done_10(Me, sprachdatei(25), ii, rate)
+            Exit Sub
+        End If
 
         rate = timer()
         Debug.WriteLine("10. " & ph_drive_2)
@@ -155,6 +160,8 @@ Public Class datacopy10
 
             LOGprint(" - Stick " & ii & " Imagekopie " & quellpfad)
             img_schreiben(laufwerk, quellpfad & "ucb.img", ii)
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
             If verivy Then
                 zähler = 0
                 img_verify(laufwerk, quellpfad & "ucb.img", ii)
@@ -181,7 +188,7 @@ Public Class datacopy10
             rate = timer() - rate
             ' A copy running across midnight would give a negative duration; it is clamped to 0.
             If rate < 0 Then rate = 0
-            If verivy Then
+            If verivy And fehler_ = "" Then
                 zähler = 0
                 prüfen(dir, ii, laufwerk, quellpfad)
 
@@ -320,9 +327,9 @@ fehler_hand001:
         Formatieren(laufwerk)
 
         Exit Sub
-' Errors in formatting are swallowed here; only fehler_ set by Formatieren shows a failure.
+' Errors in formatting are reported through fehler_ as a format error, like a failed check in Formatieren.
 fehler_hand001:
-
+        fehler_ = "format error"
     End Sub       '--------- file Löschen
 
     Sub prüfen(ByVal dir As DirectoryInfo, ByVal ii As Integer, ByVal laufwerk As String, ByVal quellpfad As String)
@@ -388,6 +395,8 @@ fehler_hand001:
         Next
         Return ret
 zweig:
+        If inputStream IsNot Nothing Then inputStream.Close()
+        Return "Lesefehler " & Guid.NewGuid().ToString()
     End Function
 
 
@@ -487,7 +496,7 @@ label_retry_write_DI:
             k += 1
             b = Write_DI(ii, ph_drive_2, I_sektorgrösse, I_sektoranzahl, (quelle & "ucb.img"))
             If b = False Then
-                If k < 1 Then
+                If k < 2 Then
                     GoTo label_retry_write_DI
                 Else
                     fehler_ = ("Schreibfehler")
@@ -606,6 +615,7 @@ Rem77:
         FileClose(FileNR)
         Exit Function
 Rem33:
+        FileClose(FileNR)
         fehlerzähler += 1
         If fehlerzähler > 5 Then
             Exit Function
@@ -629,7 +639,7 @@ Rem33:
         RaiseEvent verify_done_1(Me, sprachdatei(53), ii)
         ret = DirectCompare(ziel & "ucb.img", ph_drive_2, ii)
         '### result : -1=kein  Meldung  0 = gleich ; 1 = ungleich
-        If ret < 0 Then
+        If ret <> 0 Then
             fehler_ = "verify Fehler : " & (CType(ret, String))
             Exit Function
         Else
@@ -856,9 +866,9 @@ Next_Versuch_Protect_Drive:
                     Exit Sub
                 End If
                 gesamt_geschrieben += bytes_transferred_read
-                ' Progress is only raised once timer() has moved on, so no elapsed time of zero is
-                ' sent.
-                If (copyende - copystart) <> 0 Then RaiseEvent refresh_22(Form1, CType((gesamt_geschrieben), String), CType((gesamtwert), String), CType((copyende - copystart), Integer))
+                ' Progress is only raised once timer() has moved on. The start time copystart is
+                ' sent; the window's handler takes timer() minus it as the elapsed time.
+                If (copyende - copystart) <> 0 Then RaiseEvent refresh_22(Form1, CType((gesamt_geschrieben), String), CType((gesamtwert), String), CType(copystart, Integer))
 
                 RaiseEvent refresh_10(Me, 0, 0, 0, sprachdatei(24))
 
@@ -897,7 +907,7 @@ Next_Versuch_Protect_Drive:
                 End If
                 gesamt_geschrieben += bytes_transferred_read
                 ' Here the rate is megabytes per second; 8 MiB in 2000 ms gives 8 / 2 = 4. In the
-                ' block loop the last argument is the elapsed milliseconds instead.
+                ' block loop the last argument is the start time instead.
                 If (copyende - copystart) <> 0 Then RaiseEvent refresh_22(Form1, CType((gesamt_geschrieben), String), CType((gesamtwert), String), CType((bytes_transferred_read / 1024 / 1024 / ((copyende - copystart) / 1000)), Integer))
             Else
                 LOGprint("Port " & port & " - IMG Write Error :  can not be read last sector")
@@ -924,6 +934,8 @@ Next_Versuch_Protect_Drive:
 
         Exit Sub
 fehler_handler31:
+        If hSourceFile <> 0 Then CloseHandle(hSourceFile)
+        If hDestinationFile <> 0 Then CloseHandle(hDestinationFile)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_10(Me, 0, (CType(gesamt_geschrieben, String)), 0, "err=" & Err.Description)
@@ -1052,7 +1064,7 @@ fehler_handler31:
                 ' read from the stick; any difference ends the verify with "033".
                 b_result = ReadFile(hDestinationFile, Buffer_zum_vergleich, bytes_transferred_read, bytes_transferred_Write, IntPtr.Zero)
                 copyende = timer()
-                If b_result = False And bytes_transferred_read <> bytes_transferred_Write Then
+                If b_result = False Or bytes_transferred_read <> bytes_transferred_Write Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - nummern_block & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(hDestinationFile)
@@ -1067,7 +1079,7 @@ fehler_handler31:
                     Exit Sub
                 End If
                 gesamt_geschrieben += bytes_transferred_read
-                If (copyende - copystart) <> 0 Then RaiseEvent img_verify_response1(Form1, port, gesamt_geschrieben, gesamtwert, sprachdatei(53), CType((copyende - copystart), Integer))
+                If (copyende - copystart) <> 0 Then RaiseEvent img_verify_response1(Form1, port, gesamt_geschrieben, gesamtwert, sprachdatei(53), CType(copystart, Integer))
 
             Else
                 LOGprint("Port " & port & " - IMG verify Error :  can not be read all Data : numblck: " & geometry_zlinder - nummern_block & "/" & geometry_sekttorencylinder)
@@ -1094,7 +1106,7 @@ fehler_handler31:
                 copystart = timer()
                 b_result = ReadFile(hDestinationFile, Buffer_zum_vergleich, bytes_transferred_read, bytes_transferred_Write, IntPtr.Zero)
                 copyende = timer()
-                If b_result = False And bytes_transferred_read <> bytes_transferred_Write Then
+                If b_result = False Or bytes_transferred_read <> bytes_transferred_Write Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(hDestinationFile)
@@ -1129,6 +1141,8 @@ fehler_handler31:
 
         Exit Sub
 fehler_handler36:
+        If hSourceFile <> 0 Then CloseHandle(hSourceFile)
+        If hDestinationFile <> 0 Then CloseHandle(hDestinationFile)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_10(Me, 0, (CType(gesamt_geschrieben, String)), 0, "err=" & Err.Description)

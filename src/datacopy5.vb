@@ -124,18 +124,24 @@ Public Class datacopy5
         End If
         '   ENDE Write_Protect
         If loesch = 1 Then
-            ' Errors raised while formatting end in the empty handler of löschen_1, so the copy
-            ' still runs.
+            ' A failed format leaves fehler_ set and ends the job here.
             löschen_1()
+            If fehler_ <> "" Then
+                LOGprint(" - Stick " & i_int & " Kopie fehlerhaft : " & fehler_)
+                RaiseEvent done_5(Me, sprachdatei(25), i_int, CInt(rate))
+                Exit Sub
+            End If
         End If
-        ' rate starts as the timer() reading in milliseconds since midnight; the file-copy path
-        ' turns it into elapsed milliseconds.
+        ' rate starts as the timer() reading in milliseconds since midnight; the copy paths
+        ' turn it into elapsed milliseconds.
         rate = timer()
         ' The image path needs both ucb.img and ucb.info. quellpfad is joined to the file names
         ' without a separator, so it has to end with one.
         If File.Exists(quellpfad & "ucb.img") And File.Exists(quellpfad & "ucb.info") Then
             LOGprint(" - Stick " & i_int & " Imagekopie " & quellpfad)
             img_schreiben(ziellw, quellpfad & "ucb.img", i_int)
+            rate = timer() - rate
+            If rate < 0 Then rate = 0
             If verivy = True Then
                 zähler = 0 '   verivy Durchlauf
                 img_verify(ziellw, quellpfad & "ucb.img", i_int)
@@ -160,7 +166,7 @@ Public Class datacopy5
                 ' timer() restarts at midnight, so a copy running past midnight gives a negative
                 ' difference, which is reported as 0.
                 If rate < 0 Then rate = 0
-                If verivy = True Then
+                If verivy = True And fehler_ = "" Then
                     ' zähler is reset so the verify pass counts files from 1 again.
                     zähler = 0 '   verivy Durchlauf
                     prüfen(dir1, i_int, ziellw, quellpfad)
@@ -293,6 +299,7 @@ loop1:
 
         Exit Sub
 L0:
+        fehler_ = "format error"
 
 
     End Sub
@@ -399,7 +406,7 @@ L0:
     Private Declare Function CopyFileEx Lib "kernel32.dll" Alias "CopyFileExA" _
                 (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, _
                 ByVal lpProgressRoutine As Fortschritt, ByVal lpData As Integer, _
-                ByRef pbcancel As Long, ByVal dwCopyFlags As Long) As Long
+                ByRef pbcancel As Long, ByVal dwCopyFlags As Integer) As Integer
 
     Const COPY_FILE_RESTARTABLE = 2
 
@@ -505,6 +512,7 @@ L0:
         Loop
         Exit Function
 L0:
+        FileClose(14)
         fehler_ = Err.Description
         LOGprint(" - Stick 5 IMG Schreibfehler : " & fehler_)
         Exit Function
@@ -613,9 +621,10 @@ L0:
         FileClose(FileNR)
         Exit Function
 L1:
+        FileClose(FileNR)
         ungültig = ungültig + 1
         If ungültig > 5 Then Exit Function
-        GoTo L0
+        Resume L0
     End Function
 
     Function prüfen_img(ByVal ii As Integer, ByVal quelle As String, ByVal ziel As String) As Integer
@@ -960,6 +969,8 @@ L101:
 L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        CloseHandle(hDevice1)
+        CloseHandle(hDevice2)
         RaiseEvent refresh_5(Me, 0, bt0, 0, "err=" & Err.Description)
 
 
@@ -1095,7 +1106,7 @@ L0:
             If bresult And bt_read <> 0 Then
                 bresult = ReadFile(hDevice1, array01, bt_read, bt_write, IntPtr.Zero)
                 sstop = timer()
-                If Not bresult And bt_read <> bt_write Then
+                If Not bresult Or bt_read <> bt_write Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & Geometry_Zlinder - x & "/" & Geometry_Sekttorencylinder)
                     fehler_ = "032"
                     CloseHandle(hDevice1)
@@ -1140,7 +1151,7 @@ L0:
                 sstart = timer()
                 bresult = ReadFile(hDevice1, array01, bt_read, bt_write, IntPtr.Zero)
                 sstop = timer()
-                If Not bresult And bt_read <> bt_write Then
+                If Not bresult Or bt_read <> bt_write Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(hDevice1)
@@ -1178,6 +1189,8 @@ L0:
 L0:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        CloseHandle(hDevice1)
+        CloseHandle(hDevice2)
         RaiseEvent refresh_5(Me, 0, bt0, 0, "err=" & Err.Description)
 
 

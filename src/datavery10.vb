@@ -195,6 +195,7 @@ Tryout:
         Exit Function
 
 Tryout:
+        If fs IsNot Nothing Then fs.Close()
     End Function
 
     Function prüfen_img(ByVal ii As Integer, ByVal quelle As String, ByVal ziel As String) As Integer
@@ -311,9 +312,10 @@ Tryout:
         Exit Function
 
 Tryout2:
+        FileClose(FileNR)
         counter = counter + 1
         If counter > 5 Then Exit Function
-        GoTo Tryout
+        Resume Tryout
 
     End Function
 
@@ -447,7 +449,7 @@ Tryout2:
             If a2 = True And laenge <> 0 Then
                 a2 = ReadFile(o, y, laenge, gelesen, IntPtr.Zero)
                 z2 = timer()
-                If a2 = False And laenge <> gelesen Then
+                If a2 = False Or laenge <> gelesen Then
                     ' The block is logged as cylinders done, then sectors per track.
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - zylinder & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
@@ -498,7 +500,7 @@ Tryout2:
                 z0 = timer()
                 a2 = ReadFile(o, y, laenge, gelesen, IntPtr.Zero)
                 z2 = timer()
-                If a2 = False And laenge <> gelesen Then
+                If a2 = False Or laenge <> gelesen Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
                     CloseHandle(o)
@@ -537,6 +539,8 @@ Tryout2:
         Exit Sub
 ERROR_VERIFY:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
+        CloseHandle(o)
+        CloseHandle(i)
         ' Uses the same code as cancellation.
         fehler_ = "10"
         RaiseEvent refresh_10(Me, 0, aaa, 0, "err=" & Err.Description)

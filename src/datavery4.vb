@@ -347,6 +347,7 @@ neu_:
 
         Exit Function
 err1_:
+        FileClose(FileNR)
         startekopier = startekopier + 1
         If startekopier > 5 Then
 
@@ -486,7 +487,7 @@ err1_:
 
 
                 etime1 = timer()
-                If bResult = False And ReadTotal <> WriteTotal Then
+                If bResult = False Or ReadTotal <> WriteTotal Then
 
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & (geometry_zlinder - Blocks) & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
@@ -572,7 +573,7 @@ err1_:
 
 
                 etime1 = timer()
-                If bResult = False And ReadTotal <> WriteTotal Then
+                If bResult = False Or ReadTotal <> WriteTotal Then
 
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
@@ -646,6 +647,11 @@ err_:
 
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
+        If write_handle > 0 Then
+            UnlockVolume(write_handle)
+            CloseHandle(write_handle)
+        End If
+        If read_handle > 0 Then CloseHandle(read_handle)
 
         ' recordcount lets the form show how many bytes were verified before the error.
         RaiseEvent refresh_4(Me, "0", recordcount, "0", "err=" & Err.Description)
