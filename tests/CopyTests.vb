@@ -3,7 +3,7 @@ Imports System.Linq
 Imports USB_Copy
 
 ''' <summary>
-''' Issue 4: copy run on the UI thread (CheckBox2 off), counters and status display, in both windows.
+''' Copy run on the UI thread (CheckBox2 off), counters and status display, in both windows.
 ''' Sticks at ports 1, 2 and 5 (E:, F:, I:); port 3 points to G: with no stick.
 ''' </summary>
 Public Class CopyTests

@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports USB_Copy
 
 ''' <summary>
-''' Issue 7: drive detection (Timer2 → status_2 → laufwerke_vergeben), drive.ini and the switch
+''' Drive detection (Timer2 → status_2 → laufwerke_vergeben), drive.ini and the switch
 ''' to the 10-port window. drive.ini lies in the current directory: each test has its own.
 ''' </summary>
 Public Class DetectionTests

@@ -2,7 +2,7 @@ Imports System.Linq
 Imports USB_Copy
 
 ''' <summary>
-''' Issue 8: capture a master (folder, image), select it, delete it - through both windows' menu items;
+''' Capture a master (folder, image), select it, delete it - through both windows' menu items;
 ''' a timer works the dialogs.
 ''' </summary>
 Public Class MasterTests

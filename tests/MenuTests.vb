@@ -1,6 +1,6 @@
 Imports USB_Copy
 
-''' <summary>Issue 9: menus and dialogs - settings, language switch, USB list, USB info.</summary>
+''' <summary>Menus and dialogs - settings, language switch, USB list, USB info.</summary>
 Public Class MenuTests
 
     <Fact>

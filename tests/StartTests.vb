@@ -1,6 +1,6 @@
 Imports USB_Copy
 
-''' <summary>Issue: start - the window loads its language from the shipped files.</summary>
+''' <summary>Start - the window loads its language from the shipped files.</summary>
 Public Class StartTests
 
     <Fact>

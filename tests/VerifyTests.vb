@@ -2,7 +2,7 @@ Imports USB_Copy
 Imports System.Linq
 
 ''' <summary>
-''' Issue 6: the manual verify (Button4 → manuelles_prüfen → prüfen2) compares each stick through
+''' The manual verify (Button4 → manuelles_prüfen → prüfen2) compares each stick through
 ''' its verify worker dataveryN with the master, in both windows.
 ''' </summary>
 Public Class VerifyTests

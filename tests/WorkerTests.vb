@@ -3,7 +3,7 @@ Imports System.Linq
 Imports USB_Copy
 
 ''' <summary>
-''' Issue 5: the copy run through the port threads (datacopy1..10) in both windows, started
+''' The copy run through the port threads (datacopy1..10) in both windows, started
 ''' as copy_start hands it on with "parallel" (CheckBox2): kopie_start = "start", then kopiertimer.
 ''' </summary>
 Public Class WorkerTests
