@@ -349,7 +349,7 @@ fehler:
 
 
     Private Sub verifying(ByVal dir As IO.DirectoryInfo, ByVal ii As Integer)
-        On Error GoTo welt
+        On Error GoTo fehler
 
         Dim sub_dir As IO.DirectoryInfo
         Dim file_1 As IO.FileInfo
@@ -434,7 +434,7 @@ fehler:
         Next
         Exit Sub
 
-welt:
+fehler:
 
         Vstatus(ii) = "1"
         text1 = Replace(sprachdatei(32), "&ii&", " " & ii)
@@ -446,7 +446,7 @@ welt:
 
 
     Private Sub pd1(ByVal dir As IO.DirectoryInfo)
-        On Error GoTo welt
+        On Error GoTo fehler
 
         Dim sub_dir As IO.DirectoryInfo
         Dim file_1 As IO.FileInfo
@@ -476,7 +476,7 @@ welt:
 
 ' Any error ends this directory level with a message naming stick. zähler(1) keeps the files
 ' counted so far.
-welt:
+fehler:
 
         text1 = sprachdatei(29)
         text1 = Replace(text1, "&ii&", stick)

@@ -677,7 +677,7 @@ err_handler:
         Dim x As Long
 
         On Error GoTo err_handler
-iniecarprint:
+nochmal:
         x = FreeFile()
         FileOpen(x, Application.StartupPath + "\log.txt", OpenMode.Append, OpenAccess.Write, OpenShare.Shared)
         PrintLine(x, Now & message)
@@ -687,7 +687,7 @@ err_handler:
         FileClose(x)
         loopover = loopover + 1
         If loopover > 5 Then Exit Function
-        Resume iniecarprint
+        Resume nochmal
     End Function
 
 

@@ -375,7 +375,7 @@ fehler_hand001:
 
 
     Public Function getHash(ByVal input2 As String) As String
-        On Error GoTo zweig
+        On Error GoTo fehler
         ' A missing file yields a fixed text instead of a hash; the same text for both sides
         ' compares as equal.
         If System.IO.File.Exists(input2) = False Then Return "Datei nicht gefunden"
@@ -394,7 +394,7 @@ fehler_hand001:
             ret += hash
         Next
         Return ret
-zweig:
+fehler:
         If inputStream IsNot Nothing Then inputStream.Close()
         Return "Lesefehler " & Guid.NewGuid().ToString()
     End Function
@@ -602,8 +602,8 @@ fehler_handler30:
 
     Function LOGprint(ByVal message As String)
         Dim fehlerzähler As Long = 0
-        On Error GoTo Rem33
-Rem77:
+        On Error GoTo fehler
+nochmal:
         ' Every call takes a fresh file number and opens with shared access, so other ports can
         ' append to the same log.
         FileNR = FreeFile()
@@ -614,15 +614,15 @@ Rem77:
         PrintLine(FileNR, Now() & message)
         FileClose(FileNR)
         Exit Function
-Rem33:
+fehler:
         FileClose(FileNR)
         fehlerzähler += 1
         If fehlerzähler > 5 Then
             Exit Function
         End If
-        ' Errors retry the open from Rem77; after six failed attempts the line is dropped
+        ' Errors retry the open from nochmal; after six failed attempts the line is dropped
         ' silently.
-        Resume Rem77
+        Resume nochmal
 
     End Function
 
@@ -631,7 +631,7 @@ Rem33:
     '##############################################################################################################
 
     Function prüfen_img(ByVal ii As Integer, ByVal quelle As String, ByVal ziel As String) As Integer
-        On Error GoTo zweig
+        On Error GoTo fehler
         Dim ret As Integer
         fehler_ = ""
 
@@ -648,7 +648,7 @@ Rem33:
 
         Exit Function
 
-zweig:
+fehler:
         fehler_ = "Systemfehler : " & Err.Description
         Exit Function
     End Function

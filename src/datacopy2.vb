@@ -360,7 +360,7 @@ EXIT_ERROR:
     ''' matches the stick.
     ''' </summary>
     Public Function img_kopie(ByVal laufwerk As String, ByVal quelle As String, ByVal ii As String)
-        On Error GoTo e2
+        On Error GoTo fehler
         Dim pspeed As Long = 0
 
         FileOpen(11, quelle & "ucb.dat", OpenMode.Input, OpenAccess.Read, OpenShare.Shared)
@@ -381,7 +381,7 @@ EXIT_ERROR:
         Dim a() As String
         Dim sektoranzahl, sektorgrösse As Long
         ' The fourth and tenth lines of ucb.dat are key=value pairs holding the sector size and
-        ' the sector count. A file with fewer than 11 lines makes LineInput fail into e2.
+        ' the sector count. A file with fewer than 11 lines makes LineInput fail into fehler.
         a = Split(l4, "=")
         sektorgrösse = CLng(a(1))
         a = Split(l10, "=")
@@ -417,7 +417,7 @@ EXIT_ERROR:
             End If
         End If
         Exit Function
-e2:
+fehler:
         fehler_ = Err.Description
         FileClose(11)
         LOGprint(" - Stick 2 IMG Schreibfehler : " & fehler_)
@@ -427,7 +427,7 @@ e2:
     ''' SD_REF.2 with those in quelle.
     ''' </summary>
     Public Function prüfen_img_ref(ByVal ii As Integer, ByVal ziel As String, ByVal quelle As String) As Integer
-        On Error GoTo e3
+        On Error GoTo fehler
         fehler_ = ""
         If System.IO.Directory.Exists(Application.StartupPath & "\temp") = False Then System.IO.Directory.CreateDirectory(Application.StartupPath & "\Temp")
         If System.IO.Directory.Exists(Application.StartupPath & "\temp\stick" & ii) = False Then
@@ -471,7 +471,7 @@ e2:
 
 
         Exit Function
-e3:
+fehler:
         fehler_ = "Systemfehler : " & Err.Description
     End Function
     Public Function Struktur(ByVal f As String) As Integer
@@ -490,7 +490,7 @@ e3:
     End Function
     Public Function LOGprint(ByVal message As String)
         Dim zähler As Long = 0
-        On Error GoTo more1
+        On Error GoTo fehler
 ' The log is opened and closed for each message in shared mode, so other writers can append
 ' between calls.
 more:   FileNR = FreeFile()
@@ -500,7 +500,7 @@ more:   FileNR = FreeFile()
         PrintLine(FileNR, Now & message)
         FileClose(FileNR)
         Exit Function
-more1:
+fehler:
         FileClose(FileNR)
         zähler = zähler + 1
         If zähler > 5 Then Exit Function
@@ -509,7 +509,7 @@ more1:
     Public Function LicProtector(ByVal ii As String)
     End Function
     Public Function prüfen_img(ByVal ii As Integer, ByVal quelle As String, ByVal ziel As String) As Integer
-        On Error GoTo e3
+        On Error GoTo fehler
         fehler_ = ""
 
         Dim erg As Integer
@@ -527,7 +527,7 @@ more1:
 
         fehler_ = ""
         Exit Function
-e3:
+fehler:
         fehler_ = "Systemfehler : " & Err.Description
     End Function
     ''' <summary>

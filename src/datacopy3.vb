@@ -556,7 +556,7 @@ fehler:
         Dim zähler As Int64 = 0
 
         On Error GoTo fehlermeldung
-lokanfang:
+nochmal:
         FileNR = FreeFile()
         FileOpen(FileNR, Application.StartupPath & "\log.txt", OpenMode.Append, OpenAccess.Write, OpenShare.Shared)
         PrintLine(FileNR, Now() & message)
@@ -567,7 +567,7 @@ fehlermeldung:
         zähler = zähler + 1
         If zähler > 5 Then Exit Function
 
-        Resume lokanfang
+        Resume nochmal
     End Function
 #End Region
 
@@ -708,14 +708,14 @@ Fehler3:
 
 
         Dim num1 As Int64 = 0
-ddd:
+lock_nochmal:
         ' Up to 10 lock attempts, each failure logged, before giving up with "01".
         v = LockVolume2(file_io_v)
 
         If v = False Then
             LOGprint("Port " & port & " - IMG Write Error : can not protect destination drive")
             num1 = num1 + 1
-            If num1 < 10 Then GoTo ddd
+            If num1 < 10 Then GoTo lock_nochmal
             fehler_ = "01"
             CloseHandle(file_io_v)
 

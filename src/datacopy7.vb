@@ -727,7 +727,7 @@ fehler:
     ''' case. Any error, such as a drive that is not ready, returns False.
     ''' </summary>
     Private Function format_check(ByVal drv As String) As Boolean
-        On Error GoTo pfh
+        On Error GoTo fehler
 
         Dim wechsel2 As String
 
@@ -739,7 +739,7 @@ fehler:
         If UCase(DriveFormat_system) <> UCase(format) Then Return False
         Return True
 
-pfh:
+fehler:
     End Function
     '/////////////////////////////  Basic Routinen ///////////////////////////////
     Sub img_schreiben(ByVal ziel As String, ByVal quelle As String, ByVal port As String)
@@ -989,7 +989,7 @@ fehler1:
     ''' </summary>
     Sub img_verify(ByVal ziel As String, ByVal quelle As String, ByVal port As String)
         'Funktion img kopieren
-        On Error GoTo pendetty
+        On Error GoTo fehler1
 
         Dim copy_done As Boolean
         Dim bytesRead_, bytesWriten_, read As Long
@@ -1212,7 +1212,7 @@ fehler1:
         RaiseEvent refresh_7(Me, 0, 0, 0, sprachdatei(20))
         Exit Sub
 
-pendetty:
+fehler1:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         If handle_destination <> 0 Then
             UnlockVolume(handle_destination)

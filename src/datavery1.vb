@@ -286,7 +286,7 @@ fe:
 
         Dim versuche As Long = 0
         On Error GoTo fe
-def:
+nochmal:
 
 
         FileNR = FreeFile()
@@ -301,7 +301,7 @@ fe:
         FileClose(FileNR)
         versuche = versuche + 1
         If versuche > 5 Then Exit Function
-        Resume def
+        Resume nochmal
 
     End Function
 

@@ -62,7 +62,7 @@ Public Class datavery10
 
     Sub p1()
 
-        On Error GoTo Tryout
+        On Error GoTo fehler
         Dim dir1 As DirectoryInfo = dir1_
         Dim ii As Integer = stick_
         Dim laufwerk As String = laufwerk_
@@ -93,7 +93,7 @@ Public Class datavery10
         Exit Sub
 
 ' A runtime error here is reported to the interface but not logged.
-Tryout:
+fehler:
         RaiseEvent done_very(Me, sprachdatei(25), ii)
 
     End Sub
@@ -156,7 +156,7 @@ Tryout:
     ''' missing file returns a fixed message instead of a hash.
     ''' </summary>
     Function getHash(ByVal input2 As String) As String
-        On Error GoTo Tryout
+        On Error GoTo fehler
         Dim hash As Byte()
         If Not File.Exists(input2) Then
             getHash = "Datei nicht gefunden"
@@ -194,12 +194,12 @@ Tryout:
 
         Exit Function
 
-Tryout:
+fehler:
         If fs IsNot Nothing Then fs.Close()
     End Function
 
     Function prüfen_img(ByVal ii As Integer, ByVal quelle As String, ByVal ziel As String) As Integer
-        On Error GoTo Tryout
+        On Error GoTo fehler
 
         fehler_ = ""
 
@@ -215,12 +215,12 @@ Tryout:
 
         fehler_ = ""
         Exit Function
-Tryout:
+fehler:
         fehler_ = "Systemfehler : " & Err.Description
     End Function
 
     Function prüfen_img_ref(ByVal ii As Integer, ByVal ziel As String, ByVal quelle As String) As Integer
-        On Error GoTo Tryout
+        On Error GoTo fehler
         fehler_ = ""
 
         'erzeuge temp verz.
@@ -269,7 +269,7 @@ Tryout:
 
         Exit Function
 
-Tryout:
+fehler:
         fehler_ = "Systemfehler : " & Err.Description
     End Function
 
@@ -300,8 +300,8 @@ Tryout:
 
     Function LOGprint(ByVal message As String)
         Dim counter As Long = 0
-        On Error GoTo Tryout2
-Tryout:
+        On Error GoTo fehler
+nochmal:
         FileNR = FreeFile()
         FileOpen(FileNR, Application.StartupPath & "\log.txt", OpenMode.Append, OpenAccess.Write, OpenShare.Shared)
         ' The timestamp is followed directly by the message, so messages begin with their own
@@ -311,11 +311,11 @@ Tryout:
 
         Exit Function
 
-Tryout2:
+fehler:
         FileClose(FileNR)
         counter = counter + 1
         If counter > 5 Then Exit Function
-        Resume Tryout
+        Resume nochmal
 
     End Function
 

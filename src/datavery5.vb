@@ -76,7 +76,7 @@ Public Class datavery5
     ''' file is compared.
     ''' </summary>
     Public Sub p1()
-        On Error GoTo Lfc
+        On Error GoTo fehler
         Dim d1 As IO.DirectoryInfo = dir1_
         Dim i As Integer = stick_
         zähler = 0
@@ -103,7 +103,7 @@ Public Class datavery5
         End If
         Exit Sub
 ' Any runtime error ends here with the error text from the language file.
-Lfc:
+fehler:
         RaiseEvent done_very(Me, sprachdatei(25), i)
         Exit Sub
 
@@ -163,7 +163,7 @@ Lfc:
     ''' nicht gefunden" instead of a hash. After a runtime error the function returns Nothing.
     ''' </summary>
     Public Function getHash(ByVal input2 As String) As String
-        On Error GoTo Lfc
+        On Error GoTo fehler
         ' open file from stream
         If Not System.IO.File.Exists(input2) Then Return "Datei nicht gefunden"
         Dim hash() As Byte 'checksum
@@ -194,7 +194,7 @@ Lfc:
 
 
         Return Ergebnis
-Lfc:
+fehler:
         If Fs IsNot Nothing Then Fs.Close()
     End Function
 
@@ -203,7 +203,7 @@ Lfc:
     ''' </summary>
     Public Function prüfen_img(ByVal ii As Integer, ByVal quelle As String, ByVal ziel As String) As Integer
 
-        On Error GoTo Lfc
+        On Error GoTo fehler
         fehler_ = ""
         Dim ergeb1 As Integer
         ergeb1 = DirectCompare(String.Concat(ziel, "ucb.img"), ph_drive, ii)
@@ -213,7 +213,7 @@ Lfc:
         End If
         fehler_ = ""
         Exit Function
-Lfc:
+fehler:
         fehler_ = "Systemfehler : " & Err.Description
     End Function
 
@@ -222,7 +222,7 @@ Lfc:
     ''' with those in quelle. The outcome is only in fehler_.
     ''' </summary>
     Public Function prüfen_img_ref(ByVal ii As Integer, ByVal ziel As String, ByVal quelle As String) As Integer
-        On Error GoTo Lfc
+        On Error GoTo fehler
         fehler_ = ""
 
         If Not System.IO.Directory.Exists(Application.StartupPath & "\temp") Then
@@ -274,7 +274,7 @@ Lfc:
         End If
 
         Exit Function
-Lfc:
+fehler:
         fehler_ = "Systemfehler : " & Err.Description
     End Function
 
@@ -340,7 +340,7 @@ handleLock:
     End Function
 
     Public Sub img_verify(ByVal ziel As String, ByVal quelle As String, ByVal port As String)
-        On Error GoTo Lfc
+        On Error GoTo fehler
         Dim ctr As Long = 0
         Dim ret1 As Boolean
         Dim rate As Long
@@ -405,7 +405,7 @@ handleLock:
         shift = 0
         ' Each of the ten header bytes becomes its decimal text and the texts are joined before
         ' CInt, so bytes 0,0,0,0,0,0,0,2,5,6 give 256. A value beyond Int32 raises an error and
-        ' ends at Lfc.
+        ' ends at fehler.
         geometry_zlinder = CInt(rdData(shift + 0) & rdData(shift + 1) & rdData(shift + 2) & rdData(shift + 3) & rdData(shift + 4) & rdData(shift + 5) & rdData(shift + 6) & rdData(shift + 7) & rdData(shift + 8) & rdData(shift + 9))
         shift = 10
         geometry_trackzylinder = CInt(rdData(shift + 0) & rdData(shift + 1) & rdData(shift + 2) & rdData(shift + 3) & rdData(shift + 4) & rdData(shift + 5) & rdData(shift + 6) & rdData(shift + 7) & rdData(shift + 8) & rdData(shift + 9))
@@ -540,7 +540,7 @@ handleLock:
 
         RaiseEvent refresh_5(Me, 0, 0, 0, sprachdatei(26))
         Exit Sub
-Lfc:
+fehler:
         If wrHandle <> 0 Then Call CloseHandle(wrHandle)
         If rdHandle <> 0 Then Call CloseHandle(rdHandle)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)

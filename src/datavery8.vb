@@ -64,7 +64,7 @@ Private Shared Function SetFilePath(ByVal pfad As String) As Integer
     Public Event done_very(ByVal obj As Object, ByVal result As String, ByVal ii As String)  'wenn verify abgeschlossen
     Public Event done1(ByVal obj As Object, ByVal zähler As String, ByVal datei As String, ByVal ii As String)
     Public Sub p1()
-        On Error GoTo bb
+        On Error GoTo fehler
         Dim dir As DirectoryInfo = dir1_
         Dim ii As Integer = CInt(stick_)
         Dim laufwerk As String = laufwerk_
@@ -90,7 +90,7 @@ Private Shared Function SetFilePath(ByVal pfad As String) As Integer
         End If
         Exit Sub
 ' An unexpected error only reports sprachdatei(25). Nothing is written to the log here.
-bb:
+fehler:
         RaiseEvent done_very(Me, sprachdatei(25), ii)
 
 

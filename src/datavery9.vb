@@ -314,7 +314,7 @@ Fehler1:
 
         ' A failed write, for example while another writer holds the log, is retried. Once the
         ' counter passes 5 the message is dropped and no error reaches the caller.
-        On Error GoTo wait
+        On Error GoTo fehler
 retry:
 
         FileNR = FreeFile()
@@ -325,7 +325,7 @@ retry:
         FileClose(FileNR)
         Exit Function
 
-wait:
+fehler:
         FileClose(FileNR)
         i = i + 1
 
