@@ -353,7 +353,6 @@ fehler:
 
         Dim sub_dir As IO.DirectoryInfo
         Dim file_1 As IO.FileInfo
-        Dim Antw As String
         Dim text1 As String
         Dim hash1 As String
         Dim hash2 As String
@@ -438,7 +437,7 @@ fehler:
 
         Vstatus(ii) = "1"
         text1 = Replace(sprachdatei(32), "&ii&", " " & ii)
-        Antw = CStr(MsgBox(text1, , sprachdatei(33)))
+        MsgBox(text1, , sprachdatei(33))
 
         Exit Sub
 
@@ -450,7 +449,6 @@ fehler:
 
         Dim sub_dir As IO.DirectoryInfo
         Dim file_1 As IO.FileInfo
-        Dim Antw As String
         Dim text1 As String
         For Each file_1 In dir.GetFiles
             text1 = Strings.Right(file_1.FullName, Len(file_1.FullName) - Len(quellpfad))
@@ -480,7 +478,7 @@ fehler:
 
         text1 = sprachdatei(29)
         text1 = Replace(text1, "&ii&", stick)
-        Antw = CStr(MsgBox(text1, , sprachdatei(28)))
+        MsgBox(text1, , sprachdatei(28))
 
         Exit Sub
 

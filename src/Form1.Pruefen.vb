@@ -550,10 +550,9 @@ FehlerAnzahl:  ' bei zugriffsfehler
         End If
     End Sub
     Public Function timer() As Long
-        Dim hurra_ As Date = Nothing
-        hurra_ = Now
+        Dim jetzt As Date = Now
         ' Milliseconds since local midnight, from 0 to 86,399,999. For example, 01:02:03.004 gives
         ' 3,723,004. A span measured across midnight comes out negative.
-        timer = ((hurra_.Hour * 3600) + (hurra_.Minute * 60) + (hurra_.Second)) * 1000 + hurra_.Millisecond
+        timer = ((jetzt.Hour * 3600) + (jetzt.Minute * 60) + (jetzt.Second)) * 1000 + jetzt.Millisecond
     End Function
 End Class

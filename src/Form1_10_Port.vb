@@ -235,12 +235,11 @@ Partial Public Class Form1_10_Port
 
 fehler:
         Dim msg As String
-        Dim entrance As String
         msg = sprachdatei(29)
 
         ' The &ii& placeholder in the message text is replaced by the slot suffix -2.
         msg = Replace(msg, "&ii&", "-2")
-        entrance = MsgBox(msg, MsgBoxStyle.OkOnly, sprachdatei(28))
+        MsgBox(msg, MsgBoxStyle.OkOnly, sprachdatei(28))
         Button5.BackColor = Color.FromArgb(255, 0, 0)  'rot
         ' Marks the port as failed. Because the state is not sprachdatei(18), the port is not
         ' copied again until the stick is removed.
@@ -323,11 +322,10 @@ fehler:
 
 fehler:
         Dim msg As String
-        Dim entrance As String
         msg = sprachdatei(29)
         ' The &ii& placeholder in the message text is replaced by the slot suffix -3.
         msg = Replace(msg, "&ii&", "-3")
-        entrance = MsgBox(msg, MsgBoxStyle.OkOnly, sprachdatei(28))
+        MsgBox(msg, MsgBoxStyle.OkOnly, sprachdatei(28))
 
         Button7.BackColor = Color.FromArgb(255, 0, 0)  'rot
         ' Marks port 3 as failed. It is not copied again until the stick is removed, and the next

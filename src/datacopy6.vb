@@ -303,11 +303,10 @@ err1:
     End Function
 
     Function timer() As Long
-        Dim mz As Date = Nothing
-        mz = Now()
+        Dim jetzt As Date = Now
         ' Milliseconds since midnight, so 01:02:03.004 gives 3,723,004. The value restarts at
         ' midnight, and a run across midnight gives a negative difference.
-        Return (mz.Hour * 3600 + mz.Minute * 60 + mz.Second) * 1000 + mz.Millisecond
+        Return (jetzt.Hour * 3600 + jetzt.Minute * 60 + jetzt.Second) * 1000 + jetzt.Millisecond
     End Function
 
     Function img_kopie(ByVal laufwerk As String, ByVal quelle As String, ByVal ii As String)

@@ -350,11 +350,10 @@ Public Class datacopy8
     End Function
 
     Function timer() As Long
-        Dim msec As Date
-        msec = Now
+        Dim jetzt As Date = Now
         ' Milliseconds since midnight: 10:00:00.250 gives 36,000,250. The count restarts at
         ' midnight, so a span across it comes out negative.
-        Return ((msec.Hour * 3600) + (msec.Minute * 60) + (msec.Second)) * 1000 + (msec.Millisecond)
+        Return ((jetzt.Hour * 3600) + (jetzt.Minute * 60) + (jetzt.Second)) * 1000 + (jetzt.Millisecond)
     End Function
     Function img_kopie(ByVal laufwerk As String, ByVal quelle As String, ByVal ii As String)
         On Error GoTo 1

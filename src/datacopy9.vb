@@ -408,11 +408,11 @@ L0:     If inputStream IsNot Nothing Then inputStream.Close()
     Public Function img_kopie(ByVal laufwerk As String, ByVal quelle As String, ByVal ii As String)
         On Error GoTo L0
         Dim fehler As Int64 = 0
-        Dim savingradio As String
+        Dim zusatzinfo As String
         Dim block_start As Int64
         Dim block_max As Int64
 
-        savingradio = "Open File.."
+        zusatzinfo = "Open File.."
         FileOpen(16, quelle + "ucb.dat", OpenMode.Input, OpenAccess.Read, OpenShare.Shared)
         Dim quellext As String
 
@@ -453,7 +453,7 @@ L0:     If inputStream IsNot Nothing Then inputStream.Close()
         z1 = Split(block_max_txt, "=", , CompareMethod.Binary)
         block_max = CType(z1(1), Long)
 
-        savingradio = "Grösse Ziellaufwerk ermitteln ....."
+        zusatzinfo = "Grösse Ziellaufwerk ermitteln ....."
         ' Asc(laufwerk) - 65 turns the drive letter into a zero-based index, "E" giving 4. This
         ' assumes an upper-case letter.
         ext = Get_PDI(Asc(laufwerk) - 65, a, b, c, d)
@@ -465,7 +465,7 @@ L0:     If inputStream IsNot Nothing Then inputStream.Close()
         Dim block_kopie As Int64 = 0
 
         Do
-            savingradio = "Image schreiben....." & block_kopie & "\2"
+            zusatzinfo = "Image schreiben....." & block_kopie & "\2"
             block_kopie = block_kopie + 1
             ext = Write_DI(ii, ph_drive_2, block_start, block_max, quelle & "ucb.img")
             If ext = False Then
@@ -479,7 +479,7 @@ L0:     If inputStream IsNot Nothing Then inputStream.Close()
         Exit Function
 L0:     fehler_ = Err.Description
         FileClose(16)
-        LOGprint(" - Stick 7 IMG Schreibfehler : " & fehler_ & Chr(13) & "Zusatzinfo : " & savingradio)
+        LOGprint(" - Stick 7 IMG Schreibfehler : " & fehler_ & Chr(13) & "Zusatzinfo : " & zusatzinfo)
         Exit Function
     End Function
 #End Region

@@ -574,9 +574,8 @@ ERROR_VERIFY:
     ''' at midnight.
     ''' </summary>
     Private Function timer() As Long
-        Dim tijd As Date
-        tijd = Now
-        timer = ((tijd.Hour * 3600) + (tijd.Minute * 60) + tijd.Second) * 1000 + tijd.Millisecond
+        Dim jetzt As Date = Now
+        timer = ((jetzt.Hour * 3600) + (jetzt.Minute * 60) + jetzt.Second) * 1000 + jetzt.Millisecond
     End Function
 
     Public Event done1(ByVal obj As Object, ByVal zähler As String, ByVal datei As String, ByVal ii As String)
