@@ -105,7 +105,7 @@ ByVal lpOverlapped As IntPtr) As Integer
         z_pfad = (quelle)
         Handle_Quelle = CreateFile(zlaufwerk, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
         ' Für Quelle: Handle ermitteln.
-        If Handle_Quelle = -1 Then
+        If Handle_Quelle = INVALID_HANDLE_VALUE Then
             MsgBox("Handle für ziel konnte nicht ermittelt werden")
             CloseHandle(Handle_Quelle)
             Exit Sub
@@ -119,7 +119,7 @@ ByVal lpOverlapped As IntPtr) As Integer
         End If
         Handle_Ziel = CreateFile(z_pfad, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
         ' Für Ziel: Handle ermitteln.
-        If Handle_Ziel = -1 Then
+        If Handle_Ziel = INVALID_HANDLE_VALUE Then
             Debug.Print("Handle für img konnte nicht ermittelt werden")
             CloseHandle(Handle_Quelle)
             Exit Sub
@@ -282,7 +282,7 @@ err_handler:
 
         Handle_Quelle = CreateFile(zlaufwerk, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
         ' Für Quelle: Handle ermitteln.
-        If Handle_Quelle = -1 Then
+        If Handle_Quelle = INVALID_HANDLE_VALUE Then
             LOGprint("IMG Data Read Error: can not find Drive Handle")
             CloseHandle(Handle_Quelle)
             Exit Sub
@@ -310,7 +310,7 @@ err_handler:
 
         ' Lade Handle des Zielimages.
         Handle_Ziel = CreateFile(z_pfad, GENERIC_WRITE, FILE_SHARE_WRITE, IntPtr.Zero, 1, 0, IntPtr.Zero)
-        If Handle_Ziel = -1 Then
+        If Handle_Ziel = INVALID_HANDLE_VALUE Then
             LOGprint("IMG Data Read Error: can not find handle for destination drive")
             CloseHandle(Handle_Quelle)
             Exit Sub
@@ -534,7 +534,7 @@ err_handler:
         ' DirektVerify
         Handle_Quelle1 = CreateFile(qlaufwerk1, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
         ' Für Quelle: Handle ermitteln.
-        If Handle_Quelle1 = -1 Then
+        If Handle_Quelle1 = INVALID_HANDLE_VALUE Then
             MsgBox("Handle für Quelle1 konnte nicht ermittelt werden")
             CloseHandle(Handle_Quelle1)
             Exit Sub
@@ -557,7 +557,7 @@ err_handler:
         ' DirektVerify
         Handle_Quelle2 = CreateFile(qlaufwerk2, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
         ' Für Quelle: Handle ermitteln.
-        If Handle_Quelle2 = -1 Then
+        If Handle_Quelle2 = INVALID_HANDLE_VALUE Then
             MsgBox("Handle für Quelle2 konnte nicht ermittelt werden")
             CloseHandle(Handle_Quelle2)
             Exit Sub

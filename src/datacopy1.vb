@@ -618,7 +618,7 @@ L0:
         Dim source_handle As Long, destination_handle As Long
 
         destination_handle = CreateFile(RAW_Target, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If destination_handle = -1 Then
+        If destination_handle = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG Write Error : can not read destination handle")
             CloseHandle(destination_handle)
@@ -639,7 +639,7 @@ L0:
         End While
 
         source_handle = CreateFile(RAWimageFile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If source_handle = -1 Then
+        If source_handle = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG Write Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(destination_handle)
@@ -809,7 +809,7 @@ L0:
         Dim source_handle As Long, destination_handle As Long
 
         destination_handle = CreateFile(RAW_Target, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If destination_handle = -1 Then
+        If destination_handle = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
             CloseHandle(destination_handle)
@@ -824,7 +824,7 @@ L0:
         End If
 
         source_handle = CreateFile(RAWimageFile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If source_handle = -1 Then
+        If source_handle = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(destination_handle)

@@ -617,7 +617,7 @@ fehler:
         hDevice = 0
         Dim hFile_ziel As Long = CreateFile(g1, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hFile_ziel = -1 Then
+        If hFile_ziel = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG Write Error : can not read destination handle")
             CloseHandle(hFile_ziel)
@@ -642,7 +642,7 @@ lock_we:
         'Stick Zuq
         Dim hFile_quelle As Long = CreateFile(ms, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hFile_quelle = -1 Then
+        If hFile_quelle = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG Write Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(hFile_ziel)
@@ -802,7 +802,7 @@ fehler2:
         hDevice = 0
         Dim hFile_ziel As Long = CreateFile(g1, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hFile_ziel = -1 Then
+        If hFile_ziel = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
             CloseHandle(hFile_ziel)
@@ -821,7 +821,7 @@ fehler2:
         'Stick Zuq
         Dim hFile_quelle As Long = CreateFile(ms, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hFile_quelle = -1 Then
+        If hFile_quelle = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(hFile_ziel)

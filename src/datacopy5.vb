@@ -780,7 +780,7 @@ L0:
         hDevice1 = CreateFile(dlaufwerk, GENERIC_READ Or GENERIC_WRITE _
             , FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hDevice1 = -1 Then
+        If hDevice1 = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG Write Error : can not read destination handle")
             CloseHandle(hDevice1)
@@ -804,7 +804,7 @@ L101:
         hDevice2 = CreateFile(qlaufwerk, GENERIC_READ _
           , FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hDevice2 = -1 Then
+        If hDevice2 = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG Write Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(hDevice1)
@@ -1010,7 +1010,7 @@ L0:
         hDevice1 = CreateFile(dlaufwerk, GENERIC_READ Or GENERIC_WRITE _
             , FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hDevice1 = -1 Then
+        If hDevice1 = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
             CloseHandle(hDevice1)
@@ -1028,7 +1028,7 @@ L0:
         hDevice2 = CreateFile(qlaufwerk, GENERIC_READ _
           , FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hDevice2 = -1 Then
+        If hDevice2 = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(hDevice1)

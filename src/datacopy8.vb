@@ -613,7 +613,7 @@ nochmal:
         ' &HC0000000 is GENERIC_READ Or GENERIC_WRITE. Sharing read and write lets the open
         ' succeed while other handles to the volume exist. A failed open returns -1.
         fsm = CreateFile(targetfile, &HC0000000, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If fsm = -1 Then
+        If fsm = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG Write Error : can not read destination handle")
             CloseHandle(fsm)
@@ -638,7 +638,7 @@ nochmal:
         End While
 
         fs = CreateFile(sourcefile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If fs = -1 Then
+        If fs = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG Write Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(fsm)
@@ -822,7 +822,7 @@ nochmal:
         ' image data that follows its header.
         fsm = CreateFile(targetfile, &HC0000000, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If fsm = -1 Then
+        If fsm = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
             CloseHandle(fsm)
@@ -838,7 +838,7 @@ nochmal:
 
         fs = CreateFile(sourcefile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If fs = -1 Then
+        If fs = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(fsm)

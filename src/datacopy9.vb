@@ -693,7 +693,7 @@ L0:     Return False
         Dim regioneingang As IntPtr
         regioneingang = 0
         hSource_dest = CreateFile(destinationigittext, GENERIC_WRITE Or GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If hSource_dest = -1 Then
+        If hSource_dest = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG Write Error : can not read destination handle")
             CloseHandle(hSource_dest)
@@ -723,7 +723,7 @@ L0:     Return False
         ' both handles.
         hSource_src = CreateFile(quellfile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hSource_src = -1 Then
+        If hSource_src = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG Write Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(hSource_dest)
@@ -905,7 +905,7 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         ' img_schreiben started writing.
         hSource_dest = CreateFile(destinationigittext, GENERIC_WRITE Or GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hSource_dest = -1 Then
+        If hSource_dest = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
 
@@ -922,7 +922,7 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
 
 
         hSource_src = CreateFile(quellfile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If hSource_src = -1 Then
+        If hSource_src = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(hSource_dest)

@@ -327,7 +327,7 @@ fe:
         zieldrive = CreateFile(dest, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, 0, OPEN_EXISTING, 0, 0)
 
         ' CreateFile returns -1 (INVALID_HANDLE_VALUE) on failure.
-        If zieldrive = -1 Then
+        If zieldrive = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
             CloseHandle(zieldrive)
@@ -343,7 +343,7 @@ fe:
         End If
 
         quelldrive = CreateFile(source, GENERIC_READ, FILE_SHARE_READ, 0, OPEN_EXISTING, 0, 0)
-        If quelldrive = -1 Then
+        If quelldrive = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(zieldrive)
@@ -525,8 +525,8 @@ fe:
         RaiseEvent refresh_1(Me, 0, 0, 0, sprachdatei(26))
         Exit Sub
 fe:
-        If zieldrive <> 0 And zieldrive <> -1 Then CloseHandle(zieldrive)
-        If quelldrive <> 0 And quelldrive <> -1 Then CloseHandle(quelldrive)
+        If zieldrive <> 0 And zieldrive <> INVALID_HANDLE_VALUE Then CloseHandle(zieldrive)
+        If quelldrive <> 0 And quelldrive <> INVALID_HANDLE_VALUE Then CloseHandle(quelldrive)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_1(Me, 0, groesse_gesamt, 0, "err=" & Err.Description)

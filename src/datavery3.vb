@@ -313,7 +313,7 @@ err1:
 
 
         hDestination = Modul_anabmeldung.CreateFile(ziel_file, GENERIC_WRITE Or GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, System.IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If hDestination = -1 Then
+        If hDestination = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
             Modul_anabmeldung.CloseHandle(hDestination)
@@ -334,7 +334,7 @@ err1:
         ' Share mode 1 lets other readers open the image during the compare.
         hSource = Modul_anabmeldung.CreateFile(aktueller_file, GENERIC_READ, 1, System.IntPtr.Zero, OPEN_EXISTING, 0, System.IntPtr.Zero)
 
-        If hSource = -1 Then
+        If hSource = INVALID_HANDLE_VALUE Then
 
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
 
@@ -502,8 +502,8 @@ err1:
         RaiseEvent refresh_3(Me, 0, 0, 0, Module1.sprachdatei(26))
         Exit Sub
 error1:
-        If hDestination <> 0 And hDestination <> -1 Then Modul_anabmeldung.CloseHandle(hDestination)
-        If hSource <> 0 And hSource <> -1 Then Modul_anabmeldung.CloseHandle(hSource)
+        If hDestination <> 0 And hDestination <> INVALID_HANDLE_VALUE Then Modul_anabmeldung.CloseHandle(hDestination)
+        If hSource <> 0 And hSource <> INVALID_HANDLE_VALUE Then Modul_anabmeldung.CloseHandle(hSource)
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
         RaiseEvent refresh_3(Me, 0, CStr(datenabgleich), 0, "err=" & Err.Description)

@@ -395,7 +395,7 @@ err1_:
         test = quellstring
         write_handle = CreateFile(writevolume, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, Nothing, OPEN_EXISTING, 0, Nothing)
 
-        If write_handle = -1 Then
+        If write_handle = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
             CloseHandle(write_handle)
@@ -412,7 +412,7 @@ err1_:
 
         read_handle = CreateFile(quellstring, GENERIC_READ, FILE_SHARE_READ, Nothing, OPEN_EXISTING, 0, Nothing)
 
-        If read_handle = -1 Then
+        If read_handle = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(write_handle)

@@ -373,7 +373,7 @@ handleLock:
         foo = datasource1
 
         wrHandle = CreateFile(wrDev, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If wrHandle = -1 Then
+        If wrHandle = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
             Call CloseHandle(wrHandle)
@@ -390,7 +390,7 @@ handleLock:
 
 
         rdHandle = CreateFile(datasource1, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If rdHandle = -1 Then
+        If rdHandle = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
             Call CloseHandle(wrHandle)

@@ -292,7 +292,7 @@ err1:
         ' Both share flags are needed so the volume can be opened while Windows still has it
         ' mounted.
         adre2 = CreateFile(quelle_sektor3, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If adre2 = -1 Then
+        If adre2 = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
             CloseHandle(adre2)
@@ -306,7 +306,7 @@ err1:
             Exit Sub
         End If
         adre1 = CreateFile(quelle2, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If adre1 = -1 Then
+        If adre1 = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
             CloseHandle(adre2)
