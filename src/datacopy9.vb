@@ -661,8 +661,8 @@ L0:     Return False
         Dim regiontext As String
         Dim destinationRegionname As String
         Dim source As String
-        Dim hSource_dest As Long
-        Dim hSource_src As Long
+        Dim handle_ziel As Long
+        Dim handle_quelle As Long
         Dim destination As String
         Dim region As Long
         Dim hSource_grösse_ziel As Long
@@ -680,7 +680,7 @@ L0:     Return False
         Dim zlinder As Int64
         Dim vgeometry As Int64
         Dim gesamt_img As Int64
-        Dim send10l, send11l, a11 As Single
+        Dim zeit_start, send11l, zeit_jetzt As Single
         Dim bytekopie As Int64 = 0
         fehler_ = ""
         Dim quellfile As String
@@ -692,11 +692,11 @@ L0:     Return False
         regiontext = quellfile
         Dim regioneingang As IntPtr
         regioneingang = 0
-        hSource_dest = CreateFile(destinationigittext, GENERIC_WRITE Or GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If hSource_dest = INVALID_HANDLE_VALUE Then
+        handle_ziel = CreateFile(destinationigittext, GENERIC_WRITE Or GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
+        If handle_ziel = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG Write Error : can not read destination handle")
-            CloseHandle(hSource_dest)
+            CloseHandle(handle_ziel)
             Exit Sub
         End If
 
@@ -705,14 +705,14 @@ L0:     Return False
         Do
             ' Up to ten lock attempts, each failure logged, with no pause between them. After the
             ' tenth failure the handle is closed and code "01" is returned.
-            If LockVolume2(hSource_dest) = False Then
+            If LockVolume2(handle_ziel) = False Then
                 LOGprint("Port " & port & " - IMG Write Error : can not protect destination drive")
                 i = i + 1
                 If i < 10 Then
                     Continue Do
                 Else
                     fehler_ = "01"
-                    CloseHandle(hSource_dest)
+                    CloseHandle(handle_ziel)
                     Exit Sub
                 End If
             End If
@@ -721,12 +721,12 @@ L0:     Return False
 
         ' The source is opened only after the target is locked. From here on every exit closes
         ' both handles.
-        hSource_src = CreateFile(quellfile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
+        handle_quelle = CreateFile(quellfile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hSource_src = INVALID_HANDLE_VALUE Then
+        If handle_quelle = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG Write Error : can not read source handle")
             fehler_ = "02"
-            CloseHandle(hSource_dest)
+            CloseHandle(handle_ziel)
 
             Exit Sub
         End If
@@ -736,7 +736,7 @@ L0:     Return False
         hSource_grösse_ziel = 0
         ' This read consumes the 100-byte header, so the source position is at the first image
         ' byte when the cylinder loop starts.
-        brückenbyte = ReadFile(hSource_src, oBuffer, 100, hSource_grösse_ziel, IntPtr.Zero)
+        brückenbyte = ReadFile(handle_quelle, oBuffer, 100, hSource_grösse_ziel, IntPtr.Zero)
 
         j = 0
         ' Each of the ten header bytes is turned into its decimal text, and the texts are joined
@@ -765,38 +765,38 @@ L0:     Return False
         oBuffer = New Byte(sektorblock) {}
         RaiseEvent refresh_9(Me, 0, 0, 0, sprachdatei(24))
 
-        send10l = timer()
+        zeit_start = timer()
         ' Counts down from the cylinder count to 1, so geometry_zlinder - region in the log
         ' messages is the zero-based index of the failing cylinder.
         For region = region To 1 Step -1
             Debug.WriteLine(region)
-            If copystop = 1 Then LOGprint("Port " & port & " - IMG Write canceled") : fehler_ = "08" : CloseHandle(hSource_dest) : CloseHandle(hSource_src) : Exit Sub
-            brückenbyte = ReadFile(hSource_src, oBuffer, sektorblock, hSource_grösse_ziel, IntPtr.Zero)
+            If copystop = 1 Then LOGprint("Port " & port & " - IMG Write canceled") : fehler_ = "08" : CloseHandle(handle_ziel) : CloseHandle(handle_quelle) : Exit Sub
+            brückenbyte = ReadFile(handle_quelle, oBuffer, sektorblock, hSource_grösse_ziel, IntPtr.Zero)
             ' A successful read of zero bytes means the image ended before the header's cylinder
             ' count was reached; it is reported as code "04".
             If brückenbyte = True And Not hSource_grösse_ziel = 0 Then
-                brückenbyte = WriteFile(hSource_dest, oBuffer, hSource_grösse_ziel, hSource_grösse_quelle, IntPtr.Zero)
-                a11 = timer()
+                brückenbyte = WriteFile(handle_ziel, oBuffer, hSource_grösse_ziel, hSource_grösse_quelle, IntPtr.Zero)
+                zeit_jetzt = timer()
                 ' Code "03" is only set when WriteFile returns False and the written count also
                 ' differs from the read count.
                 If brückenbyte = False And Not hSource_grösse_ziel = hSource_grösse_quelle Then
                     LOGprint("Port " & port & " - IMG Write Error:  could not write all data from numblock: " & geometry_zlinder - region & "/" & geometry_sekttorencylinder)
                     fehler_ = "03"
-                    CloseHandle(hSource_dest)
-                    CloseHandle(hSource_src)
+                    CloseHandle(handle_ziel)
+                    CloseHandle(handle_quelle)
 
                     Exit Sub
                 End If
 
                 bytekopie = bytekopie + hSource_grösse_ziel
-                If Not a11 - send10l = 0 Then RaiseEvent refresh_22(Form1, bytekopie, CType(lrückenbyte1, String), CInt(send10l))
+                If Not zeit_jetzt - zeit_start = 0 Then RaiseEvent refresh_22(Form1, bytekopie, CType(lrückenbyte1, String), CInt(zeit_start))
 
                 RaiseEvent refresh_9(Me, 0, 0, 0, sprachdatei(24))
             Else
                 LOGprint("Port " & port & " - IMG Write Error :  can not be read all Data : numblck: " & geometry_zlinder - region & "/" & geometry_sekttorencylinder)
                 fehler_ = "04"
-                CloseHandle(hSource_dest)
-                CloseHandle(hSource_src)
+                CloseHandle(handle_ziel)
+                CloseHandle(handle_quelle)
 
                 Exit Sub
             End If
@@ -812,49 +812,49 @@ L0:     Return False
             sektorblock = FileSystem.FileLen(quelle) - bytekopie - 100
             oBuffer = New Byte(sektorblock) {}
             Debug.WriteLine("Restblock: " & sektorblock)
-            send10l = timer()
-            brückenbyte = ReadFile(hSource_src, oBuffer, sektorblock, hSource_grösse_ziel, IntPtr.Zero)
-            a11 = timer()
+            zeit_start = timer()
+            brückenbyte = ReadFile(handle_quelle, oBuffer, sektorblock, hSource_grösse_ziel, IntPtr.Zero)
+            zeit_jetzt = timer()
             If brückenbyte = True And Not hSource_grösse_ziel = 0 Then
-                send10l = timer()
-                brückenbyte = WriteFile(hSource_dest, oBuffer, hSource_grösse_ziel, hSource_grösse_quelle, IntPtr.Zero)
-                a11 = timer()
+                zeit_start = timer()
+                brückenbyte = WriteFile(handle_ziel, oBuffer, hSource_grösse_ziel, hSource_grösse_quelle, IntPtr.Zero)
+                zeit_jetzt = timer()
                 If brückenbyte = False And Not hSource_grösse_ziel = hSource_grösse_quelle Then
                     LOGprint("Port " & port & " - IMG Write Error:  could not write last sector")
                     fehler_ = "05"
-                    CloseHandle(hSource_dest)
+                    CloseHandle(handle_ziel)
 
-                    CloseHandle(hSource_src)
+                    CloseHandle(handle_quelle)
                     Exit Sub
                 End If
                 bytekopie = bytekopie + hSource_grösse_ziel
                 ' Rate in MB per second: 4 MiB written in 500 ms gives 4 / 0.5 = 8.
-                If Not a11 - send10l = 0 Then RaiseEvent refresh_22(Form1, bytekopie, CType(lrückenbyte1, String), CInt((hSource_grösse_ziel / 1024 / 1024) / ((a11 - send10l) / 1000)))
+                If Not zeit_jetzt - zeit_start = 0 Then RaiseEvent refresh_22(Form1, bytekopie, CType(lrückenbyte1, String), CInt((hSource_grösse_ziel / 1024 / 1024) / ((zeit_jetzt - zeit_start) / 1000)))
 
             Else
                 LOGprint("Port " & port & " - IMG Write Error :  can not be read last sector")
                 fehler_ = "06"
-                CloseHandle(hSource_dest)
+                CloseHandle(handle_ziel)
 
-                CloseHandle(hSource_src)
+                CloseHandle(handle_quelle)
                 Exit Sub
             End If
         End If
         ' The flush comes before dismount, unlock and close, so buffered writes reach the stick
         ' while the volume is still locked.
-        brückenbyte = FlushFileBuffers(hSource_dest)
-        DismountVolume(hSource_dest)
-        UnlockVolume(hSource_dest)
-        CloseHandle(hSource_dest)
-        CloseHandle(hSource_src)
+        brückenbyte = FlushFileBuffers(handle_ziel)
+        DismountVolume(handle_ziel)
+        UnlockVolume(handle_ziel)
+        CloseHandle(handle_ziel)
+        CloseHandle(handle_quelle)
 
         RaiseEvent refresh_9(Me, 0, 0, 0, sprachdatei(20))
         Exit Sub
 
 L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "09"
-        CloseHandle(hSource_dest)
-        CloseHandle(hSource_src)
+        CloseHandle(handle_ziel)
+        CloseHandle(handle_quelle)
         RaiseEvent refresh_9(Me, 0, CType(bytekopie, String), 0, "err=" & Err.Description)
         Exit Sub
     End Sub
@@ -871,8 +871,8 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         Dim regiontext As String
         Dim destinationRegionname As String
         Dim source As String
-        Dim hSource_dest As Long
-        Dim hSource_src As Long
+        Dim handle_ziel As Long
+        Dim handle_quelle As Long
         Dim destination As String
         Dim region As Long
         Dim hSource_grösse As Long
@@ -891,7 +891,7 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         Dim zlinder As Int64
         Dim vgeometry As Int64
         Dim gesamt_img As Int64
-        Dim send10l, send11l, a11 As Single
+        Dim zeit_start, send11l, zeit_jetzt As Single
         Dim bytekopie As Int64 = 0
         fehler_ = ""
         Dim quellfile As String
@@ -903,29 +903,29 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         regioneingang = 0
         ' The volume is opened again here, so reading starts at offset 0, the same place
         ' img_schreiben started writing.
-        hSource_dest = CreateFile(destinationigittext, GENERIC_WRITE Or GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
+        handle_ziel = CreateFile(destinationigittext, GENERIC_WRITE Or GENERIC_READ, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
 
-        If hSource_dest = INVALID_HANDLE_VALUE Then
+        If handle_ziel = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
 
-            CloseHandle(hSource_dest)
+            CloseHandle(handle_ziel)
             Exit Sub
         End If
 
-        If LockVolume2(hSource_dest) = False Then
+        If LockVolume2(handle_ziel) = False Then
             LOGprint("Port " & port & " - IMG verify Error : can not protect destination drive")
             fehler_ = "01"
-            CloseHandle(hSource_dest)
+            CloseHandle(handle_ziel)
             Exit Sub
         End If
 
 
-        hSource_src = CreateFile(quellfile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If hSource_src = INVALID_HANDLE_VALUE Then
+        handle_quelle = CreateFile(quellfile, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
+        If handle_quelle = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
-            CloseHandle(hSource_dest)
+            CloseHandle(handle_ziel)
 
             Exit Sub
         End If
@@ -937,7 +937,7 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         '*****************************************
         Dim oBuffer As Byte() = New Byte(99) {}
         hSource_grösse = 0
-        brückenbyte = ReadFile(hSource_src, oBuffer, 100, hSource_grösse, IntPtr.Zero)
+        brückenbyte = ReadFile(handle_quelle, oBuffer, 100, hSource_grösse, IntPtr.Zero)
 
         j = 0
         geometry_zlinder = CType(System.Convert.ToString(oBuffer(j + 0)) + System.Convert.ToString(oBuffer(j + 1)) + System.Convert.ToString(oBuffer(j + 2)) + System.Convert.ToString(oBuffer(j + 3)) + System.Convert.ToString(oBuffer(j + 4)) + System.Convert.ToString(oBuffer(j + 5)) + System.Convert.ToString(oBuffer(j + 6)) + System.Convert.ToString(oBuffer(j + 7)) + System.Convert.ToString(oBuffer(j + 8)) + System.Convert.ToString(oBuffer(j + 9)), Integer)
@@ -960,23 +960,23 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         Dim oBuffer1 As Byte() = New Byte(sektorblock) {}
         RaiseEvent refresh_9(Me, 0, 0, 0, sprachdatei(16))
 
-        send10l = timer()
+        zeit_start = timer()
         For region = region To 1 Step -1
             Debug.WriteLine(region)
             ' Cancel sets "09" here, the same code the error handler below sets.
-            If copystop = 1 Then LOGprint("Port " & port & " - IMG verify canceled") : fehler_ = "09" : CloseHandle(hSource_dest) : CloseHandle(hSource_src) : Exit Sub
-            brückenbyte = ReadFile(hSource_src, oBuffer, sektorblock, hSource_grösse, IntPtr.Zero)
+            If copystop = 1 Then LOGprint("Port " & port & " - IMG verify canceled") : fehler_ = "09" : CloseHandle(handle_ziel) : CloseHandle(handle_quelle) : Exit Sub
+            brückenbyte = ReadFile(handle_quelle, oBuffer, sektorblock, hSource_grösse, IntPtr.Zero)
             If brückenbyte = True And Not hSource_grösse = 0 Then
                 ' Reads exactly as many bytes from the stick as came from the image, so both
                 ' handles advance in step.
-                brückenbyte = ReadFile(hSource_dest, oBuffer1, hSource_grösse, hSource_grösse_quelle, IntPtr.Zero)
-                a11 = timer()
+                brückenbyte = ReadFile(handle_ziel, oBuffer1, hSource_grösse, hSource_grösse_quelle, IntPtr.Zero)
+                zeit_jetzt = timer()
                 If brückenbyte = False Or Not hSource_grösse = hSource_grösse_quelle Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - region & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
-                    CloseHandle(hSource_dest)
+                    CloseHandle(handle_ziel)
 
-                    CloseHandle(hSource_src)
+                    CloseHandle(handle_quelle)
 
                     Exit Sub
                 End If
@@ -984,19 +984,19 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
 
                     LOGprint("Port " & port & " - IMG verify Error:  bad data on numblock: " & geometry_zlinder - region & "/" & geometry_sekttorencylinder)
                     fehler_ = "033"
-                    CloseHandle(hSource_dest)
-                    CloseHandle(hSource_src)
+                    CloseHandle(handle_ziel)
+                    CloseHandle(handle_quelle)
                     Exit Sub
                 End If
 
                 bytekopie = bytekopie + hSource_grösse
-                If Not a11 - send10l = 0 Then RaiseEvent img_verify_response1(Form1, port, bytekopie, lrückenbyte1, sprachdatei(53), CInt(send10l))
+                If Not zeit_jetzt - zeit_start = 0 Then RaiseEvent img_verify_response1(Form1, port, bytekopie, lrückenbyte1, sprachdatei(53), CInt(zeit_start))
 
             Else
                 LOGprint("Port " & port & " - IMG verify Error :  can not be read all Data : numblck: " & geometry_zlinder - region & "/" & geometry_sekttorencylinder)
                 fehler_ = "04"
-                CloseHandle(hSource_dest)
-                CloseHandle(hSource_src)
+                CloseHandle(handle_ziel)
+                CloseHandle(handle_quelle)
                 Exit Sub
             End If
 
@@ -1011,18 +1011,18 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
             oBuffer = New Byte(sektorblock) {}
             oBuffer1 = New Byte(sektorblock) {}
 
-            send10l = timer()
-            brückenbyte = ReadFile(hSource_src, oBuffer, sektorblock, hSource_grösse, IntPtr.Zero)
-            a11 = timer()
+            zeit_start = timer()
+            brückenbyte = ReadFile(handle_quelle, oBuffer, sektorblock, hSource_grösse, IntPtr.Zero)
+            zeit_jetzt = timer()
             If brückenbyte = True And Not hSource_grösse = 0 Then
-                send10l = timer()
-                brückenbyte = ReadFile(hSource_dest, oBuffer1, hSource_grösse, hSource_grösse_quelle, IntPtr.Zero)
-                a11 = timer()
+                zeit_start = timer()
+                brückenbyte = ReadFile(handle_ziel, oBuffer1, hSource_grösse, hSource_grösse_quelle, IntPtr.Zero)
+                zeit_jetzt = timer()
                 If brückenbyte = False Or Not hSource_grösse = hSource_grösse_quelle Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
-                    CloseHandle(hSource_dest)
-                    CloseHandle(hSource_src)
+                    CloseHandle(handle_ziel)
+                    CloseHandle(handle_quelle)
 
                     Exit Sub
                 End If
@@ -1030,33 +1030,33 @@ L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
 
                     LOGprint("Port " & port & " - IMG verify Error:  bad data on last sector ")
                     fehler_ = "055"
-                    CloseHandle(hSource_dest)
-                    CloseHandle(hSource_src)
+                    CloseHandle(handle_ziel)
+                    CloseHandle(handle_quelle)
                     Exit Sub
                 End If
                 bytekopie = bytekopie + hSource_grösse
-                If Not a11 - send10l = 0 Then RaiseEvent img_verify_response1(Form1, port, bytekopie, lrückenbyte1, sprachdatei(53), CInt(send10l))
+                If Not zeit_jetzt - zeit_start = 0 Then RaiseEvent img_verify_response1(Form1, port, bytekopie, lrückenbyte1, sprachdatei(53), CInt(zeit_start))
             Else
                 LOGprint("Port " & port & " - Verify Error :  can not be read last sector")
                 fehler_ = "06"
-                CloseHandle(hSource_dest)
-                CloseHandle(hSource_src)
+                CloseHandle(handle_ziel)
+                CloseHandle(handle_quelle)
                 Exit Sub
             End If
         End If
         ' Only reads happen on the stick in this method, so there is no flush before dismount and
         ' unlock.
-        DismountVolume(hSource_dest)
-        UnlockVolume(hSource_dest)
-        CloseHandle(hSource_dest)
-        CloseHandle(hSource_src)
+        DismountVolume(handle_ziel)
+        UnlockVolume(handle_ziel)
+        CloseHandle(handle_ziel)
+        CloseHandle(handle_quelle)
 
         RaiseEvent refresh_9(Me, 0, 0, 0, sprachdatei(20))
         Exit Sub
 L0:     LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "09"
-        CloseHandle(hSource_dest)
-        CloseHandle(hSource_src)
+        CloseHandle(handle_ziel)
+        CloseHandle(handle_quelle)
         RaiseEvent refresh_9(Me, 0, CType(bytekopie, String), 0, "err=" & Err.Description)
         Exit Sub
 

@@ -269,14 +269,14 @@ err1:
     Public Sub img_verify(ByVal ziel As String, ByVal quelle As String, ByVal port As String) 'Vergleicht ob IMG wirklich genau gleich ist
         On Error GoTo err1
         Dim quell_sektor, ziel_sektor, i As Long
-        Dim tatsächlich, wahr, tatsächlich2 As Long
+        Dim tatsächlich, gelesen_quelle, gelesen_ziel As Long
         Dim start As Long = 0
         Dim puffer1(), puffer2() As Byte
         Dim zyter As Single
         Dim cve As Boolean
         Dim quelle_sektor3, quelle2 As String
-        Dim adre1, adre2, adre3, block2, restblock As Long
-        Dim adre_tat, adre_wahr As Single
+        Dim handle_quelle, handle_ziel, adre3, block2, restblock As Long
+        Dim zeit_jetzt, zeit_start As Single
         Dim progress As Long
 
         progress = 0 ' Startwert fuer Fortschrittsanzeige
@@ -291,31 +291,31 @@ err1:
         p2 = quelle2
         ' Both share flags are needed so the volume can be opened while Windows still has it
         ' mounted.
-        adre2 = CreateFile(quelle_sektor3, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If adre2 = INVALID_HANDLE_VALUE Then
+        handle_ziel = CreateFile(quelle_sektor3, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
+        If handle_ziel = INVALID_HANDLE_VALUE Then
             fehler_ = "001"
             LOGprint("Port " & port & " - IMG verify Error : can not read destination handle")
-            CloseHandle(adre2)
+            CloseHandle(handle_ziel)
             Exit Sub
         End If
         ' The volume is locked so nothing writes to it while it is compared.
-        If LockVolume2(adre2) = False Then
+        If LockVolume2(handle_ziel) = False Then
             LOGprint("Port " & port & " - IMG verify Error : can not protect destination drive")
             fehler_ = "01"
-            CloseHandle(adre2)
+            CloseHandle(handle_ziel)
             Exit Sub
         End If
-        adre1 = CreateFile(quelle2, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
-        If adre1 = INVALID_HANDLE_VALUE Then
+        handle_quelle = CreateFile(quelle2, GENERIC_READ, FILE_SHARE_READ, IntPtr.Zero, OPEN_EXISTING, 0, IntPtr.Zero)
+        If handle_quelle = INVALID_HANDLE_VALUE Then
             LOGprint("Port " & port & " - IMG verify Error : can not read source handle")
             fehler_ = "02"
-            CloseHandle(adre2)
+            CloseHandle(handle_ziel)
             Exit Sub
         End If
         ' Reading this 100-byte header leaves the source pointer after it, so the loop compares
         ' image data from byte 100 against the volume from its first byte.
         ReDim puffer1(99)
-        cve = ReadFile(adre1, puffer1, 100, wahr, IntPtr.Zero)
+        cve = ReadFile(handle_quelle, puffer1, 100, gelesen_quelle, IntPtr.Zero)
         tatsächlich = 0
         ' The first 100 bytes of the image hold four 10-byte fields. Each byte's decimal text is
         ' joined and parsed, so bytes 0,0,0,0,0,0,0,5,1,2 give "0000000512", which is 512.
@@ -338,7 +338,7 @@ err1:
         ReDim puffer1(block2)
         ReDim puffer2(block2)
         RaiseEvent refresh_6(Me, 0, 0, 0, Module1.sprachdatei(16))
-        adre_wahr = timer()
+        zeit_start = timer()
         ' One cylinder per pass, counting down, so geometry_zlinder - quellsektor2 is the
         ' zero-based block number used in the log lines.
         For quellsektor2 = quellsektor2 To 1 Step -1
@@ -348,46 +348,46 @@ err1:
             If copystop = 1 Then
                 LOGprint("Port " & port & " - IMG verify canceled")
                 fehler_ = "08"
-                CloseHandle(adre2)
-                CloseHandle(adre1)
+                CloseHandle(handle_ziel)
+                CloseHandle(handle_quelle)
                 RaiseEvent refresh_6(Me, 0, 0, 0, Module1.sprachdatei(23))
                 Exit Sub
             End If
-            cve = ReadFile(adre1, puffer1, block2, wahr, IntPtr.Zero)
-            If cve = True And wahr <> 0 Then
+            cve = ReadFile(handle_quelle, puffer1, block2, gelesen_quelle, IntPtr.Zero)
+            If cve = True And gelesen_quelle <> 0 Then
                 ' The target read asks for exactly as many bytes as the source returned, keeping
                 ' both reads in step.
-                cve = ReadFile(adre2, puffer2, wahr, tatsächlich2, IntPtr.Zero)
-                adre_tat = timer()
-                If cve = False Or wahr <> tatsächlich2 Then
+                cve = ReadFile(handle_ziel, puffer2, gelesen_quelle, gelesen_ziel, IntPtr.Zero)
+                zeit_jetzt = timer()
+                If cve = False Or gelesen_quelle <> gelesen_ziel Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read all data from Flash numblock: " & geometry_zlinder - quellsektor2 & "/" & geometry_sekttorencylinder)
                     fehler_ = "032"
-                    CloseHandle(adre2)
-                    CloseHandle(adre1)
+                    CloseHandle(handle_ziel)
+                    CloseHandle(handle_quelle)
                     RaiseEvent refresh_6(Me, 0, 0, 0, Module1.sprachdatei(25))
                     Exit Sub
                 Else
                     If vergleichen(puffer1, puffer2) = False Then
                         LOGprint("Port " & port & " - IMG verify Error:  bad data on numblock: " & geometry_zlinder - quellsektor2 & "/" & geometry_sekttorencylinder)
                         fehler_ = "033"
-                        CloseHandle(adre2)
-                        CloseHandle(adre1)
+                        CloseHandle(handle_ziel)
+                        CloseHandle(handle_quelle)
                         RaiseEvent refresh_6(Me, 0, 0, 0, Module1.sprachdatei(25))
                         Exit Sub
                     Else 'ok
-                        progress += wahr
+                        progress += gelesen_quelle
                         ' timer has millisecond resolution, so progress events are skipped when no
-                        ' time has passed since adre_wahr.
-                        If adre_tat - adre_wahr <> 0 Then
-                            RaiseEvent img_verify_response1(Me, port, progress, ziel_sektor2, Module1.sprachdatei(53), (adre_wahr))
+                        ' time has passed since zeit_start.
+                        If zeit_jetzt - zeit_start <> 0 Then
+                            RaiseEvent img_verify_response1(Me, port, progress, ziel_sektor2, Module1.sprachdatei(53), (zeit_start))
                         End If
                     End If
                 End If
             Else
                 LOGprint("Port " & port & " - IMG verify Error :  can not be read all Data : numblck: " & geometry_zlinder - quellsektor2 & "/" & geometry_sekttorencylinder)
                 fehler_ = "04"
-                CloseHandle(adre2)
-                CloseHandle(adre1)
+                CloseHandle(handle_ziel)
+                CloseHandle(handle_quelle)
                 RaiseEvent refresh_6(Me, 0, 0, 0, Module1.sprachdatei(25))
                 Exit Sub
             End If
@@ -399,53 +399,53 @@ err1:
             Debug.WriteLine("Restblock: " & block2)
             ReDim puffer1(block2)
             ReDim puffer2(block2)
-            adre_wahr = -(adre_tat = timer()) 'Faustformer ;-)
-            cve = ReadFile(adre1, puffer1, block2, wahr, IntPtr.Zero)
-            If cve = True And wahr <> 0 Then
-                adre_wahr = timer()
-                cve = ReadFile(adre2, puffer2, wahr, tatsächlich2, IntPtr.Zero)
-                adre_tat = timer()
-                If cve = False Or wahr <> tatsächlich2 Then
+            zeit_start = -(zeit_jetzt = timer()) 'Faustformer ;-)
+            cve = ReadFile(handle_quelle, puffer1, block2, gelesen_quelle, IntPtr.Zero)
+            If cve = True And gelesen_quelle <> 0 Then
+                zeit_start = timer()
+                cve = ReadFile(handle_ziel, puffer2, gelesen_quelle, gelesen_ziel, IntPtr.Zero)
+                zeit_jetzt = timer()
+                If cve = False Or gelesen_quelle <> gelesen_ziel Then
                     LOGprint("Port " & port & " - IMG verify Error:  could not read last sector")
                     fehler_ = "05"
-                    CloseHandle(adre2)
-                    CloseHandle(adre1)
+                    CloseHandle(handle_ziel)
+                    CloseHandle(handle_quelle)
                     Exit Sub
                 Else
                     If vergleichen(puffer1, puffer2) = False Then
                         LOGprint("Port " & port & " - IMG verify Error:  bad data on last sector ")
                         fehler_ = "055"
-                        CloseHandle(adre2)
-                        CloseHandle(adre1)
+                        CloseHandle(handle_ziel)
+                        CloseHandle(handle_quelle)
                         Exit Sub
                     Else 'ok
-                        progress += wahr
-                        If adre_tat - adre_wahr <> 0 Then
-                            RaiseEvent img_verify_response1(Me, port, progress, ziel_sektor2, Module1.sprachdatei(53), (adre_wahr))
+                        progress += gelesen_quelle
+                        If zeit_jetzt - zeit_start <> 0 Then
+                            RaiseEvent img_verify_response1(Me, port, progress, ziel_sektor2, Module1.sprachdatei(53), (zeit_start))
                         End If
                     End If
                 End If
             Else
                 LOGprint("Port " & port & " - Verify Error :  can not be read last sector")
                 fehler_ = "06"
-                CloseHandle(adre2)
-                CloseHandle(adre1)
+                CloseHandle(handle_ziel)
+                CloseHandle(handle_quelle)
                 Exit Sub
             End If
         End If
 
         ' Only the fully successful path reaches dismount and unlock.
-        DismountVolume(adre2)
-        UnlockVolume(adre2)
-        CloseHandle(adre2)
-        CloseHandle(adre1)
+        DismountVolume(handle_ziel)
+        UnlockVolume(handle_ziel)
+        CloseHandle(handle_ziel)
+        CloseHandle(handle_quelle)
         RaiseEvent refresh_6(Me, 0, 0, 0, Module1.sprachdatei(26))
         Exit Sub
 err1:
         LOGprint("Port " & port & " - IMG Write Error: " & Err.Description)
         fehler_ = "07"
-        If adre2 > 0 Then CloseHandle(adre2)
-        If adre1 > 0 Then CloseHandle(adre1)
+        If handle_ziel > 0 Then CloseHandle(handle_ziel)
+        If handle_quelle > 0 Then CloseHandle(handle_quelle)
         RaiseEvent refresh_6(Me, 0, progress, 0, "err=" & Err.Description)
         Exit Sub
     End Sub
