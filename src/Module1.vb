@@ -16,8 +16,10 @@ Module Module1
     Public schlüsselversion As String = "2"
 
 
-    Public Declare Function SetFilePointer Lib "kernel32.dll" (ByVal hFile As IntPtr, ByVal lDistanceToMove As Long, _
-                                               ByVal lpDistanceToMoveHigh As Long, ByVal dwMoveMethod As Long) As Integer
+    ' SetFilePointerEx takes the whole 64-bit offset, so sectors beyond 2 GB are reached; the new
+    ' position is not asked for (lpNewFilePointer 0).
+    Public Declare Function SetFilePointer Lib "kernel32.dll" Alias "SetFilePointerEx" (ByVal hFile As IntPtr, ByVal liDistanceToMove As Long, _
+                                               ByVal lpNewFilePointer As IntPtr, ByVal dwMoveMethod As Integer) As Boolean
 
     Public Declare Function FlushFileBuffers Lib "kernel32.dll" (ByVal hFile As System.IntPtr) As Boolean
 

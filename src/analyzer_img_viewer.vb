@@ -582,7 +582,8 @@ L0:
                             End If
                             If oem_flag = "" Then
 
-                                adressbuch = 82
+                                ' FAT12 and FAT16 keep their type text at offset 54.
+                                adressbuch = 54
                                 If Chr(zylinderarray(adressbuch)) & "" & Chr(zylinderarray(adressbuch + 1)) & "" & Chr(zylinderarray(adressbuch + 2)) = "FAT" Then
 
                                     ListBox2.Items.Add(Chr(zylinderarray(adressbuch)) & " " & Chr(zylinderarray(adressbuch + 1)) & " " & Chr(zylinderarray(adressbuch + 2)) & " " & Chr(zylinderarray(adressbuch + 3)) & " " & Chr(zylinderarray(adressbuch + 4)) & " " & Chr(zylinderarray(adressbuch + 5)) & " " & Chr(zylinderarray(adressbuch + 6)) & " " & Chr(zylinderarray(adressbuch + 7)) & " Partition found")
@@ -1657,7 +1658,7 @@ L0:
         CloseHandle(quellhandle)
         Exit Sub
 L0:
-
+        CloseHandle(quellhandle)
         MsgBox("Error : " & Err.Description & vbCrLf & "Max Bytes: " & (anzahl_sektoren - 1) * geometry_bytesektoren)
     End Sub
     Private Sub int2_wert_eintragen(ByVal val As Int64, ByRef b0 As Byte, ByRef b1 As Byte, ByRef b2 As Byte, ByRef b3 As Byte)

@@ -300,19 +300,16 @@ long WriteFile(int h, const uint8_t *buf, uint32_t count, int32_t *done, void *o
     return 1;
 }
 
-/* the new position's low 32 bits (high 32 bits in *high when given); 0xFFFFFFFF on an error */
-uint32_t SetFilePointer(int h, int32_t distance, int32_t *high, uint32_t method)
+/* moves by the whole 64-bit distance; the new position in *moved when given */
+long SetFilePointerEx(int h, int64_t distance, int64_t *moved, uint32_t method)
 {
     struct handle *s = slot(h);
-    int64_t to = high ? (int64_t)((uint64_t)(uint32_t)*high << 32 | (uint32_t)distance) : distance;
     off_t pos;
-    if (!s) return 0xFFFFFFFFu;
-    if (method > 2 || (pos = lseek(s->fd, to, method == 0 ? SEEK_SET : method == 1 ? SEEK_CUR : SEEK_END)) < 0) {
-        last_error = method > 2 ? ERROR_INVALID_FUNCTION : ERROR_NEGATIVE_SEEK;
-        return 0xFFFFFFFFu;
-    }
-    if (high) *high = (int32_t)((uint64_t)pos >> 32);
-    return (uint32_t)pos;
+    if (!s) return 0;
+    if (method > 2 || (pos = lseek(s->fd, distance, method == 0 ? SEEK_SET : method == 1 ? SEEK_CUR : SEEK_END)) < 0)
+        return fail(method > 2 ? ERROR_INVALID_FUNCTION : ERROR_NEGATIVE_SEEK);
+    if (moved) *moved = pos;
+    return 1;
 }
 
 long FlushFileBuffers(int h)
