@@ -214,6 +214,8 @@ ByVal lpOverlapped As IntPtr) As Integer
         Exit Sub
 
 err_handler:
+        CloseHandle(Handle_Quelle)
+        CloseHandle(Handle_Ziel)
         RaiseEvent refresh_1(Me, 0, data_read, 0, "err=" & Err.Description)
     End Sub
 
@@ -400,16 +402,19 @@ err_handler:
                 ' FileStream below asks for read and write access to the same file.
                 CloseHandle(Handle_Quelle)
                 CloseHandle(Handle_Ziel)
+                Handle_Quelle = 0
+                Handle_Ziel = 0
 
                 For zaehler = 0 To 99
                     BUFFER(zaehler) = 0
                 Next zaehler
 
-                ' The header is rewritten with geometry_zlinder - ploop - 1 as the cylinder count,
-                ' so img_schreiben's loop runs over fewer cylinders than the drive reported.
+                ' The header is rewritten with geometry_zlinder - ploop, the cylinders read, as the
+                ' cylinder count, so img_schreiben's loop runs over fewer cylinders than the drive
+                ' reported.
                 LoopStart = 9
-                For zaehler = Len((geometry_zlinder - ploop - 1).ToString()) To 1 Step -1
-                    BUFFER(LoopStart) = CByte(Mid((geometry_zlinder - ploop - 1).ToString(), zaehler, 1))
+                For zaehler = Len((geometry_zlinder - ploop).ToString()) To 1 Step -1
+                    BUFFER(LoopStart) = CByte(Mid((geometry_zlinder - ploop).ToString(), zaehler, 1))
                     LoopStart = LoopStart - 1
                 Next zaehler
                 LoopStart = 19
@@ -442,7 +447,7 @@ err_handler:
                 PrintLine(ucb, "tracks_cluster=" & CStr(geometry_trackzylinder))
                 PrintLine(ucb, "sector_track=" & CStr(geometry_sekttorencylinder))
                 PrintLine(ucb, "byte_sector=" & CStr(geometry_bytesektoren))
-                PrintLine(ucb, "cluster_read=" & CStr(geometry_zlinder - ploop - 1))
+                PrintLine(ucb, "cluster_read=" & CStr(geometry_zlinder - ploop))
                 PrintLine(ucb, "max data=" & CStr(data_max))
                 PrintLine(ucb, "read data=" & CStr(data_read))
                 FileClose(ucb)
@@ -469,6 +474,8 @@ err_handler:
         Exit Sub
 
 err_handler:
+        CloseHandle(Handle_Quelle)
+        CloseHandle(Handle_Ziel)
         LOGprint("IMG Data Read Error: " + Err.Description)
         RaiseEvent refresh_1(Me, data_read, data_max, -3, "read error : " & Err.Description)
         'Beim Image-Brennmode vom Laufwerk/Diskette Imagedaten lesen und auf Datei sichern
@@ -559,12 +566,14 @@ err_handler:
         ' Für Quelle: Handle ermitteln.
         If Handle_Quelle2 = INVALID_HANDLE_VALUE Then
             MsgBox("Handle für Quelle2 konnte nicht ermittelt werden")
+            CloseHandle(Handle_Quelle1)
             CloseHandle(Handle_Quelle2)
             Exit Sub
         End If
 
         If LockVolume2(Handle_Quelle2) = False Then
             MsgBox("Konnte Laufwerk2 nicht sperren")
+            CloseHandle(Handle_Quelle1)
             CloseHandle(Handle_Quelle2)
             Exit Sub
         End If
@@ -572,6 +581,7 @@ err_handler:
         If geometry_zlinder2 = 0 Then
             MsgBox("Geometrie2 konnte nicht ermittelt werden")
             CloseHandle(Handle_Quelle1)
+            CloseHandle(Handle_Quelle2)
             Exit Sub
         End If
         'die Geometrieeigenschaften vergleichen
@@ -662,6 +672,8 @@ err_handler:
         RaiseEvent refresh_1(Me, g_data1, g_data1, -2, "finished")
         Exit Sub
 err_handler:
+        CloseHandle(Handle_Quelle1)
+        CloseHandle(Handle_Quelle2)
         LOGprint("IMG Data Read Error: " + Err.Description)
         RaiseEvent refresh_1(Me, data_read, g_data1, -3, "read error : " & Err.Description)
 
