@@ -286,9 +286,9 @@ siError:
             str1_ = "firstblock"
             x = Me.menge / 512
             x = Fix(x) * 512
-            ReDim byte1(CInt(Me.menge))
+            ReDim byte1(CInt(x))
 
-            For i = 0 To Me.menge
+            For i = 0 To x
                 byte1(i) = CByte(testbyte)
             Next
 
@@ -300,14 +300,15 @@ siError:
                 ''''''CreateFile
                 FileHandle = CreateFile(Me.ziel & "." & Format(w, "000"), &H40000000, 2, IntPtr.Zero, 1, 536870912, IntPtr.Zero)
 
-                ' Writes UBound(byte1) bytes, which equals the requested size because ReDim
-                ' byte1(n) gives n + 1 elements. For n = 1048576 the array holds 1048577 elements
-                ' and 1048576 bytes are written.
+                ' Writes UBound(byte1) bytes, the requested size rounded down to whole 512-byte
+                ' sectors (the file is opened without buffering), because ReDim byte1(n) gives
+                ' n + 1 elements. For menge = 1300 the array holds 1025 elements and 1024 bytes
+                ' are written.
                 CF_x = WriteFile(FileHandle, byte1, UBound(byte1), CFresponse, IntPtr.Zero)
                 CloseHandle(FileHandle)
                 ' Retries while WriteFile returns 0 and x3 is at most stop_ (2). A block therefore
-                ' gets at most four attempts (x3 = 0, 1, 2, 3) before the loop gives up without
-                ' raising an error.
+                ' gets at most four attempts (x3 = 0, 1, 2, 3) before the loop gives up and
+                ' raises a device I/O error below.
                 If ((CF_x = 0) And (x3 <= stop_)) Then
                 Else
                     Exit Do
@@ -318,6 +319,7 @@ siError:
 
             While timer() = summeblock
             End While
+            If CF_x = 0 Then Err.Raise(57)
             aktuellerblock = CLng(Me.menge / (timer() - summeblock))
             RaiseEvent fortschritt(Me, 1, 1, aktuellerblock)
 
@@ -363,6 +365,7 @@ LoopLabelMain:
 
                     End While
                 End If
+                If CF_x = 0 Then Err.Raise(57)
                 aktuellerblock = CLng(Me.dateigröße / (timer() - laufzeit_block))
                 RaiseEvent fortschritt(Me, CLng(w), i1, aktuellerblock)
                 ' copystop is only polled between blocks, so a stop request lets the current file
@@ -412,6 +415,7 @@ LoopLabelMain:
 
                     End While
                 End If
+                If CF_x = 0 Then Err.Raise(57)
                 aktuellerblock = CLng((Me.menge - (Fix(w) - 1) * Me.dateigröße) / (timer() - laufzeit_block))
                 RaiseEvent fortschritt(Me, CLng(w), CLng(w), aktuellerblock)
             End If
@@ -456,7 +460,7 @@ searchError1:
             RaiseEvent refresh_status(Me, "writing error " & Err.Description, 20, i1)
             If i1 < Fix(w) Then
                 startblock = i1 + 1
-                GoTo LoopLabelMain
+                Resume LoopLabelMain
             End If
         End If
         Exit Sub
@@ -620,7 +624,7 @@ searchError:
         ReDim byte1(CInt(Me.sektorgröße))
 
 
-        For i = 1 To Me.sektorgröße
+        For i = 0 To Me.sektorgröße
             byte1(i) = CByte(testbyte)
         Next
         RaiseEvent refresh_status(Me, "Schreibe Daten", 1, 0)
@@ -640,9 +644,9 @@ searchError:
         startzeit = timer() - startzeit
 
 
-        If Me.menge > Fix(x) * 1024 * 1024 Then
-            ReDim byte1(CInt(Me.menge - Fix(x) * 1024 * 1024))
-            For i = 1 To CLng(Me.menge - Fix(x) * 1024 * 1024)
+        If Me.menge > Fix(x) * Me.sektorgröße Then
+            ReDim byte1(CInt(Me.menge - Fix(x) * Me.sektorgröße))
+            For i = 0 To CLng(Me.menge - Fix(x) * Me.sektorgröße)
                 byte1(i) = CByte(testbyte)
             Next
             RaiseEvent refresh_status(Me, "Schreibe Daten  Restmenge", 1, 0)
