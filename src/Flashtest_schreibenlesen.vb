@@ -96,7 +96,7 @@ Public Class Flashtest_schreibenlesen
     ByVal lpOverlapped As IntPtr) As Integer
 
     Declare Function CloseHandle Lib "kernel32.dll" ( _
-        ByVal hObject As Long) _
+        ByVal hObject As IntPtr) _
         As Long
 
     Declare Function SetFilePointer Lib "kernel32.dll" ( _
@@ -748,9 +748,8 @@ formaterror:
         z = 0
         l2 = 0
         lesefehler = 0
-        ' Blockmenge becomes the count of all files on the drive including subdirectories, not
-        ' only the check files. Each extra file raises the upper bound by one.
-        Blockmenge = My.Computer.FileSystem.GetFiles(anylycer_drive, FileIO.SearchOption.SearchAllSubDirectories, New String() {}).Count
+        ' Blockmenge becomes the count of the check files in the drive's root.
+        Blockmenge = My.Computer.FileSystem.GetFiles(anylycer_drive, FileIO.SearchOption.SearchTopLevelOnly, New String() {"check.*"}).Count
 
         lese = timer()
         For x3 = 1 To Blockmenge

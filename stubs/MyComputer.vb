@@ -15,9 +15,9 @@ Namespace My
 
     Friend Class MyFileSystem
 
-        ''' <summary>The files under directory; its one caller names no wildcard, so every file.</summary>
+        ''' <summary>The files under directory that match the first wildcard (its one caller names one), or every file.</summary>
         Public Function GetFiles(ByVal directory As String, ByVal searchType As FileIO.SearchOption, ByVal ParamArray wildcards() As String) As ReadOnlyCollection(Of String)
-            Return Array.AsReadOnly(System.IO.Directory.GetFiles(directory, "*", If(searchType = FileIO.SearchOption.SearchAllSubDirectories, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly)))
+            Return Array.AsReadOnly(System.IO.Directory.GetFiles(directory, If(wildcards.Length > 0, wildcards(0), "*"), If(searchType = FileIO.SearchOption.SearchAllSubDirectories, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly)))
         End Function
 
     End Class
